@@ -1,0 +1,155 @@
+Imports Jallevex.DataBox2.Common
+Imports Jallevex.DataBox2.Services
+
+Public Class frmAccountChange
+    Private _acct As ConfigAccount
+    Private _config As Common.Config
+    Private _isEdit As Boolean
+
+    Friend Sub Init(ByVal isEdit As Boolean, ByVal config As Config, ByVal acct As ConfigAccount)
+        _isEdit = isEdit
+        _config = config
+        _acct = acct
+        If _isEdit Then
+            Me.txtOwner.Text = _acct.Owner
+            Me.txtId.ReadOnly = True 'id neni mozno menit
+            Me.txtId.Text = _acct.DataBoxId
+            Me.txtUser.Text = _acct.UserName
+            Me.txtPwd.Text = _acct.Pwd
+            Me.chckDisable.Checked = _acct.Disabled
+            Me.CheckBoxOVMDorucovani.Checked = _acct.IsOVM
+            Me.CheckBoxdoVlastnichRukou.Checked = _acct.DoVlastnichRukou
+            Me.chkTest.Checked = _acct.TestDS
+            Me.txtVODZ.Text = _acct.VoDZURL
+            Me.CheckBoxVODTOut.Checked = _acct.OdesilatVODZ
+            Me.CheckBoxVODZIN.Checked = _acct.AutomatickyStahovatVODZ
+            Me.TextBoxLimit.Text = _acct.LimitProObycejneZpravy.ToString()
+        End If
+    End Sub
+
+    Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
+        ' The duplicate check runs only when adding, because the ID is read-only when editing.
+        If Not _isEdit Then
+            Dim databoxId As String = txtId.Text.Trim()
+            If databoxId = "" Then
+                MsgBox("Id schránky je prázdné.", MsgBoxStyle.Information, Me.Text)
+                Return
+            End If
+
+            '2.4 jen unikatní Id of databox 
+            For Each o As ConfigAccount In _config.Accounts
+                ' The new ID is trimmed before this comparison, but the stored IDs are not.
+                If o.DataBoxId = databoxId Then
+                    MsgBox("Účet se zadaným ID datové schránky už existuje.", MsgBoxStyle.Information, Me.Text)
+                    Return
+                End If
+            Next
+
+            _acct = New ConfigAccount With {.DataBoxId = txtId.Text.Trim(),
+                    .Owner = txtOwner.Text,
+                .UserName = txtUser.Text,
+                    .Pwd = txtPwd.Text,
+                    .Disabled = chckDisable.Checked,
+                     .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
+                    .IsOVM = CheckBoxOVMDorucovani.Checked,
+                    .TestDS = chkTest.Checked,
+                    .VoDZURL = txtVODZ.Text(),
+                    .AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked,
+                     .OdesilatVODZ = CheckBoxVODTOut.Checked,
+                    .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
+        }
+            If Not _config.Accounts.Contains(_acct) Then
+                _config.Accounts.Add(_acct)
+            End If
+        Else
+            _acct.Owner = txtOwner.Text
+            _acct.Disabled = chckDisable.Checked
+            _acct.UserName = txtUser.Text
+            _acct.Pwd = txtPwd.Text
+            _acct.IsOVM = CheckBoxOVMDorucovani.Checked
+            _acct.DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked
+            _acct.TestDS = chkTest.Checked
+            _acct.VoDZURL = txtVODZ.Text
+            _acct.AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked
+            _acct.OdesilatVODZ = CheckBoxVODTOut.Checked
+            ' Long.Parse throws on empty or non-numeric limit text. In add mode the limit box
+            ' starts empty.
+            _acct.LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
+        End If
+
+        ' Setting OK tells the caller to keep the changes. Storno returns Cancel.
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Holding the mouse on any of these labels shows the password as plain text. The MouseUp
+    ''' handler masks it again.
+    ''' </summary>
+    Private Sub lblPwd_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblPwd.MouseDown, Label1.MouseDown, Label2.MouseDown
+        txtPwd.PasswordChar = String.Empty
+    End Sub
+
+    Private Sub lblPwd_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblPwd.MouseUp, Label1.MouseUp, Label2.MouseUp
+        txtPwd.PasswordChar = "*"
+    End Sub
+
+    ''' <summary>
+    ''' Lets the user check the login against the service. A new account is added to the config only
+    ''' for this check and taken out again at the end.
+    ''' </summary>
+    Private Sub ButtonValid_Click(sender As Object, e As EventArgs) Handles ButtonValid.Click
+        Dim bFirstTime As Boolean = False
+
+        If _acct Is Nothing Then
+            bFirstTime = True
+            _acct = New ConfigAccount With {.DataBoxId = txtId.Text.Trim(),
+                    .Owner = txtOwner.Text,
+                    .UserName = txtUser.Text,
+                    .Pwd = txtPwd.Text,
+                    .Disabled = chckDisable.Checked,
+                     .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
+                    .IsOVM = CheckBoxOVMDorucovani.Checked,
+                    .TestDS = chkTest.Checked,
+                    .VoDZURL = txtVODZ.Text(),
+                    .AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked,
+                     .OdesilatVODZ = CheckBoxVODTOut.Checked,
+                     .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
+        }
+            If Not _config.Accounts.Contains(_acct) Then
+                _config.Accounts.Add(_acct)
+            End If
+        End If
+        ' Only the login and password are copied from the form here. The other edits reach the
+        ' account only when OK is pressed.
+        _acct.UserName = txtUser.Text
+        _acct.Pwd = txtPwd.Text
+
+        ' The config is stored before the connector is built. The connector looks the account up
+        ' by the ID in txtId, not through _acct.
+        DataBoxInstance.Config.StoreChanges(DataBoxInstance, _config)
+
+        Dim wsConnector = New Connector(ConfigRunningValues.GetEnabledAcctByDataBoxIds({txtId.Text.Trim()})(0))
+        Dim ex As Exception = Nothing
+        Dim timeout As DateTime = Operations.GetPasswordInfoExpirationDate(wsConnector, ex)
+        If Not ex Is Nothing Then
+            System.Windows.Forms.MessageBox.Show("Nesprávné přihlašovací údaje. " + ex.Message, "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+        Else
+            ' A DateTime.MaxValue expiry is shown as a password that never expires.
+            If timeout = DateTime.MaxValue Then
+                System.Windows.Forms.MessageBox.Show("Platnost hesla neomezena.", "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+            Else
+                System.Windows.Forms.MessageBox.Show("Platnost hesla do " + timeout.ToString(), "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+            End If
+        End If
+
+        ' _acct is reset so a later check builds the account again from the form.
+        If (bFirstTime) Then
+            If _config.Accounts.Contains(_acct) Then
+                _config.Accounts.Remove(_acct)
+            End If
+            _acct = Nothing
+        End If
+    End Sub
+End Class

@@ -1,0 +1,330 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Me.btnSetup = New System.Windows.Forms.Button()
+        Me.downloadOutgoingMessagesGroupBox = New System.Windows.Forms.GroupBox()
+        Me.btnDownloadOutgoingMessages = New System.Windows.Forms.Button()
+        Me.btnDownloadOutgoingZfo = New System.Windows.Forms.Button()
+        Me.separateGroupBox = New System.Windows.Forms.GroupBox()
+        Me.commercialMessagesButton = New System.Windows.Forms.Button()
+        Me.sendButton = New System.Windows.Forms.Button()
+        Me.allButton = New System.Windows.Forms.Button()
+        Me.btnReceiveIncomingMessages = New System.Windows.Forms.Button()
+        Me.btnDeliveryInfo = New System.Windows.Forms.Button()
+        Me.btnDeliveryInfoChanges = New System.Windows.Forms.Button()
+        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnCheckIDDatabox = New System.Windows.Forms.Button()
+        Me.GroupBox2 = New System.Windows.Forms.GroupBox()
+        Me.btnZFO = New System.Windows.Forms.Button()
+        Me.ButtonVODZ = New System.Windows.Forms.Button()
+        Me.btnDownloadIncomingMsgToViewer = New System.Windows.Forms.Button()
+        Me.lblVerzeCaption = New System.Windows.Forms.Label()
+        Me.lblVerzeCislo = New System.Windows.Forms.Label()
+        Me.GroupBox3 = New System.Windows.Forms.GroupBox()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.DateTimePickerOdData = New System.Windows.Forms.DateTimePicker()
+        Me.downloadOutgoingMessagesGroupBox.SuspendLayout()
+        Me.separateGroupBox.SuspendLayout()
+        Me.GroupBox1.SuspendLayout()
+        Me.GroupBox2.SuspendLayout()
+        Me.GroupBox3.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'btnSetup
+        '
+        Me.btnSetup.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.btnSetup.Location = New System.Drawing.Point(303, 466)
+        Me.btnSetup.Name = "btnSetup"
+        Me.btnSetup.Size = New System.Drawing.Size(111, 23)
+        Me.btnSetup.TabIndex = 0
+        Me.btnSetup.Text = "Nastavení"
+        Me.btnSetup.UseVisualStyleBackColor = True
+        '
+        'downloadOutgoingMessagesGroupBox
+        '
+        Me.downloadOutgoingMessagesGroupBox.Controls.Add(Me.btnDownloadOutgoingMessages)
+        Me.downloadOutgoingMessagesGroupBox.Controls.Add(Me.btnDownloadOutgoingZfo)
+        Me.downloadOutgoingMessagesGroupBox.Location = New System.Drawing.Point(12, 206)
+        Me.downloadOutgoingMessagesGroupBox.Name = "downloadOutgoingMessagesGroupBox"
+        Me.downloadOutgoingMessagesGroupBox.Size = New System.Drawing.Size(402, 49)
+        Me.downloadOutgoingMessagesGroupBox.TabIndex = 3
+        Me.downloadOutgoingMessagesGroupBox.TabStop = False
+        Me.downloadOutgoingMessagesGroupBox.Text = "Stahování odchozích zpráv"
+        '
+        'btnDownloadOutgoingMessages
+        '
+        Me.btnDownloadOutgoingMessages.Location = New System.Drawing.Point(6, 18)
+        Me.btnDownloadOutgoingMessages.Name = "btnDownloadOutgoingMessages"
+        Me.btnDownloadOutgoingMessages.Size = New System.Drawing.Size(126, 23)
+        Me.btnDownloadOutgoingMessages.TabIndex = 0
+        Me.btnDownloadOutgoingMessages.Text = "Odchozí  zprávy"
+        Me.btnDownloadOutgoingMessages.UseVisualStyleBackColor = True
+        '
+        'btnDownloadOutgoingZfo
+        '
+        Me.btnDownloadOutgoingZfo.Location = New System.Drawing.Point(139, 18)
+        Me.btnDownloadOutgoingZfo.Name = "btnDownloadOutgoingZfo"
+        Me.btnDownloadOutgoingZfo.Size = New System.Drawing.Size(125, 23)
+        Me.btnDownloadOutgoingZfo.TabIndex = 1
+        Me.btnDownloadOutgoingZfo.Text = "Odchozí  ZFO"
+        Me.btnDownloadOutgoingZfo.UseVisualStyleBackColor = True
+        '
+        'separateGroupBox
+        '
+        Me.separateGroupBox.Controls.Add(Me.commercialMessagesButton)
+        Me.separateGroupBox.Controls.Add(Me.sendButton)
+        Me.separateGroupBox.Controls.Add(Me.allButton)
+        Me.separateGroupBox.Controls.Add(Me.btnReceiveIncomingMessages)
+        Me.separateGroupBox.Location = New System.Drawing.Point(12, 12)
+        Me.separateGroupBox.Name = "separateGroupBox"
+        Me.separateGroupBox.Size = New System.Drawing.Size(402, 73)
+        Me.separateGroupBox.TabIndex = 4
+        Me.separateGroupBox.TabStop = False
+        Me.separateGroupBox.Text = "Jednotlivé operace"
+        '
+        'commercialMessagesButton
+        '
+        Me.commercialMessagesButton.Enabled = False
+        Me.commercialMessagesButton.Location = New System.Drawing.Point(270, 43)
+        Me.commercialMessagesButton.Name = "commercialMessagesButton"
+        Me.commercialMessagesButton.Size = New System.Drawing.Size(126, 23)
+        Me.commercialMessagesButton.TabIndex = 5
+        Me.commercialMessagesButton.Text = "Komerční zprávy"
+        Me.commercialMessagesButton.UseVisualStyleBackColor = True
+        '
+        'sendButton
+        '
+        Me.sendButton.Location = New System.Drawing.Point(6, 19)
+        Me.sendButton.Name = "sendButton"
+        Me.sendButton.Size = New System.Drawing.Size(126, 23)
+        Me.sendButton.TabIndex = 0
+        Me.sendButton.Text = "Odeslání zpráv"
+        Me.sendButton.UseVisualStyleBackColor = True
+        '
+        'allButton
+        '
+        Me.allButton.Location = New System.Drawing.Point(6, 44)
+        Me.allButton.Name = "allButton"
+        Me.allButton.Size = New System.Drawing.Size(126, 23)
+        Me.allButton.TabIndex = 3
+        Me.allButton.Text = "Provést vše"
+        Me.allButton.UseVisualStyleBackColor = True
+        '
+        'btnReceiveIncomingMessages
+        '
+        Me.btnReceiveIncomingMessages.Location = New System.Drawing.Point(270, 19)
+        Me.btnReceiveIncomingMessages.Name = "btnReceiveIncomingMessages"
+        Me.btnReceiveIncomingMessages.Size = New System.Drawing.Size(126, 23)
+        Me.btnReceiveIncomingMessages.TabIndex = 2
+        Me.btnReceiveIncomingMessages.Text = "Stažení zpráv"
+        Me.btnReceiveIncomingMessages.UseVisualStyleBackColor = True
+        '
+        'btnDeliveryInfo
+        '
+        Me.btnDeliveryInfo.Location = New System.Drawing.Point(6, 20)
+        Me.btnDeliveryInfo.Name = "btnDeliveryInfo"
+        Me.btnDeliveryInfo.Size = New System.Drawing.Size(257, 23)
+        Me.btnDeliveryInfo.TabIndex = 1
+        Me.btnDeliveryInfo.Text = "Stažení doručenek odchozí zprávy - celkové"
+        Me.btnDeliveryInfo.UseVisualStyleBackColor = True
+        '
+        'btnDeliveryInfoChanges
+        '
+        Me.btnDeliveryInfoChanges.Location = New System.Drawing.Point(6, 49)
+        Me.btnDeliveryInfoChanges.Name = "btnDeliveryInfoChanges"
+        Me.btnDeliveryInfoChanges.Size = New System.Drawing.Size(257, 23)
+        Me.btnDeliveryInfoChanges.TabIndex = 5
+        Me.btnDeliveryInfoChanges.Text = "Stažení doručenek odchozí zprávy - změny"
+        Me.btnDeliveryInfoChanges.UseVisualStyleBackColor = True
+        '
+        'GroupBox1
+        '
+        Me.GroupBox1.Controls.Add(Me.Button1)
+        Me.GroupBox1.Controls.Add(Me.btnDeliveryInfo)
+        Me.GroupBox1.Controls.Add(Me.btnDeliveryInfoChanges)
+        Me.GroupBox1.Location = New System.Drawing.Point(12, 91)
+        Me.GroupBox1.Name = "GroupBox1"
+        Me.GroupBox1.Size = New System.Drawing.Size(402, 109)
+        Me.GroupBox1.TabIndex = 6
+        Me.GroupBox1.TabStop = False
+        Me.GroupBox1.Text = "Doručenky"
+        '
+        'Button1
+        '
+        Me.Button1.Location = New System.Drawing.Point(6, 78)
+        Me.Button1.Name = "Button1"
+        Me.Button1.Size = New System.Drawing.Size(257, 23)
+        Me.Button1.TabIndex = 1
+        Me.Button1.Text = "Stažení doručenek příchozí zprávy - celkové"
+        Me.Button1.UseVisualStyleBackColor = True
+        '
+        'btnCheckIDDatabox
+        '
+        Me.btnCheckIDDatabox.Location = New System.Drawing.Point(6, 20)
+        Me.btnCheckIDDatabox.Name = "btnCheckIDDatabox"
+        Me.btnCheckIDDatabox.Size = New System.Drawing.Size(257, 23)
+        Me.btnCheckIDDatabox.TabIndex = 7
+        Me.btnCheckIDDatabox.Text = "Dohledání datové schránky"
+        Me.btnCheckIDDatabox.UseVisualStyleBackColor = True
+        '
+        'GroupBox2
+        '
+        Me.GroupBox2.Controls.Add(Me.btnZFO)
+        Me.GroupBox2.Controls.Add(Me.ButtonVODZ)
+        Me.GroupBox2.Controls.Add(Me.btnDownloadIncomingMsgToViewer)
+        Me.GroupBox2.Controls.Add(Me.btnCheckIDDatabox)
+        Me.GroupBox2.Location = New System.Drawing.Point(12, 261)
+        Me.GroupBox2.Name = "GroupBox2"
+        Me.GroupBox2.Size = New System.Drawing.Size(402, 138)
+        Me.GroupBox2.TabIndex = 8
+        Me.GroupBox2.TabStop = False
+        Me.GroupBox2.Text = "Rozšířené funkce"
+        '
+        'btnZFO
+        '
+        Me.btnZFO.Location = New System.Drawing.Point(6, 107)
+        Me.btnZFO.Name = "btnZFO"
+        Me.btnZFO.Size = New System.Drawing.Size(257, 23)
+        Me.btnZFO.TabIndex = 8
+        Me.btnZFO.Text = "Stažení ZFO"
+        Me.btnZFO.UseVisualStyleBackColor = True
+        '
+        'ButtonVODZ
+        '
+        Me.ButtonVODZ.Location = New System.Drawing.Point(6, 78)
+        Me.ButtonVODZ.Name = "ButtonVODZ"
+        Me.ButtonVODZ.Size = New System.Drawing.Size(257, 23)
+        Me.ButtonVODZ.TabIndex = 8
+        Me.ButtonVODZ.Text = "Stažení velkoobjemové datové zprávy podle ID"
+        Me.ButtonVODZ.UseVisualStyleBackColor = True
+        '
+        'btnDownloadIncomingMsgToViewer
+        '
+        Me.btnDownloadIncomingMsgToViewer.Location = New System.Drawing.Point(6, 49)
+        Me.btnDownloadIncomingMsgToViewer.Name = "btnDownloadIncomingMsgToViewer"
+        Me.btnDownloadIncomingMsgToViewer.Size = New System.Drawing.Size(257, 23)
+        Me.btnDownloadIncomingMsgToViewer.TabIndex = 8
+        Me.btnDownloadIncomingMsgToViewer.Text = "Stažení datové zprávy podle ID do prohlížeče"
+        Me.btnDownloadIncomingMsgToViewer.UseVisualStyleBackColor = True
+        '
+        'lblVerzeCaption
+        '
+        Me.lblVerzeCaption.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.lblVerzeCaption.AutoSize = True
+        Me.lblVerzeCaption.Location = New System.Drawing.Point(9, 471)
+        Me.lblVerzeCaption.Name = "lblVerzeCaption"
+        Me.lblVerzeCaption.Size = New System.Drawing.Size(38, 13)
+        Me.lblVerzeCaption.TabIndex = 9
+        Me.lblVerzeCaption.Text = "Verze:"
+        '
+        'lblVerzeCislo
+        '
+        Me.lblVerzeCislo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.lblVerzeCislo.AutoSize = True
+        Me.lblVerzeCislo.Location = New System.Drawing.Point(53, 471)
+        Me.lblVerzeCislo.Name = "lblVerzeCislo"
+        Me.lblVerzeCislo.Size = New System.Drawing.Size(19, 13)
+        Me.lblVerzeCislo.TabIndex = 10
+        Me.lblVerzeCislo.Text = "---"
+        '
+        'GroupBox3
+        '
+        Me.GroupBox3.Controls.Add(Me.Label1)
+        Me.GroupBox3.Controls.Add(Me.DateTimePickerOdData)
+        Me.GroupBox3.Location = New System.Drawing.Point(12, 405)
+        Me.GroupBox3.Name = "GroupBox3"
+        Me.GroupBox3.Size = New System.Drawing.Size(401, 55)
+        Me.GroupBox3.TabIndex = 11
+        Me.GroupBox3.TabStop = False
+        Me.GroupBox3.Text = "Filtrace"
+        '
+        'Label1
+        '
+        Me.Label1.AutoSize = True
+        Me.Label1.Location = New System.Drawing.Point(11, 27)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(23, 13)
+        Me.Label1.TabIndex = 9
+        Me.Label1.Text = "od:"
+        '
+        'DateTimePickerOdData
+        '
+        Me.DateTimePickerOdData.Location = New System.Drawing.Point(40, 21)
+        Me.DateTimePickerOdData.Name = "DateTimePickerOdData"
+        Me.DateTimePickerOdData.Size = New System.Drawing.Size(128, 21)
+        Me.DateTimePickerOdData.TabIndex = 0
+        '
+        'frmMain
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(430, 498)
+        Me.Controls.Add(Me.btnSetup)
+        Me.Controls.Add(Me.GroupBox3)
+        Me.Controls.Add(Me.lblVerzeCislo)
+        Me.Controls.Add(Me.lblVerzeCaption)
+        Me.Controls.Add(Me.GroupBox2)
+        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.separateGroupBox)
+        Me.Controls.Add(Me.downloadOutgoingMessagesGroupBox)
+        Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(238, Byte))
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.MaximizeBox = False
+        Me.Name = "frmMain"
+        Me.Text = "Jallevex DS"
+        Me.downloadOutgoingMessagesGroupBox.ResumeLayout(False)
+        Me.separateGroupBox.ResumeLayout(False)
+        Me.GroupBox1.ResumeLayout(False)
+        Me.GroupBox2.ResumeLayout(False)
+        Me.GroupBox3.ResumeLayout(False)
+        Me.GroupBox3.PerformLayout()
+        Me.ResumeLayout(False)
+        Me.PerformLayout()
+
+    End Sub
+    Friend WithEvents btnSetup As System.Windows.Forms.Button
+    Private WithEvents downloadOutgoingMessagesGroupBox As System.Windows.Forms.GroupBox
+    Private WithEvents btnDownloadOutgoingMessages As System.Windows.Forms.Button
+    Private WithEvents btnDownloadOutgoingZfo As System.Windows.Forms.Button
+    Private WithEvents separateGroupBox As System.Windows.Forms.GroupBox
+    Private WithEvents commercialMessagesButton As System.Windows.Forms.Button
+    Private WithEvents sendButton As System.Windows.Forms.Button
+    Private WithEvents allButton As System.Windows.Forms.Button
+    Private WithEvents btnDeliveryInfo As System.Windows.Forms.Button
+    Private WithEvents btnReceiveIncomingMessages As System.Windows.Forms.Button
+    Private WithEvents btnDeliveryInfoChanges As System.Windows.Forms.Button
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Private WithEvents btnCheckIDDatabox As System.Windows.Forms.Button
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Private WithEvents btnDownloadIncomingMsgToViewer As System.Windows.Forms.Button
+    Friend WithEvents lblVerzeCaption As System.Windows.Forms.Label
+    Friend WithEvents lblVerzeCislo As System.Windows.Forms.Label
+    Private WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents GroupBox3 As GroupBox
+    Friend WithEvents Label1 As Label
+    Friend WithEvents DateTimePickerOdData As DateTimePicker
+    Private WithEvents ButtonVODZ As Button
+    Private WithEvents btnZFO As Button
+End Class

@@ -1,0 +1,6 @@
+Namespace ISDSServices.WSDB_Access
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0")> _
+Public Delegate Sub ChangeISDSPasswordCompletedEventHandler(ByVal sender As Object, ByVal e As ChangeISDSPasswordCompletedEventArgs)
+End Namespace

@@ -1,0 +1,6 @@
+Namespace ISDSServices.WSDB_Search
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0")> _
+Public Delegate Sub FindDataBoxCompletedEventHandler(ByVal sender As Object, ByVal e As FindDataBoxCompletedEventArgs)
+End Namespace

@@ -1,0 +1,6 @@
+Namespace ISDSServices.WSDM_Info
+
+'''<remarks/>
+<System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0")> _
+Public Delegate Sub GetListForNotificationsCompletedEventHandler(ByVal sender As Object, ByVal e As GetListForNotificationsCompletedEventArgs)
+End Namespace
