@@ -117,7 +117,7 @@ Public Class ConnectionPool
     End Sub
 
     Private Sub EventSessionClosed(ByVal sender As Object, ByVal e As EventArgs)
-        With DirectCast(sender, SessionDbObject)
+        With DirectCast(sender, Session)
             RemoveHandler .SessionClosed, AddressOf EventSessionClosed
             If _sessionDict.ContainsKey(DirectCast(sender, Session).SessionGId) Then
                 _sessionDict.Remove(DirectCast(sender, Session).SessionGId)

@@ -30,17 +30,17 @@ Friend Class SessionDbObject
         If _isInternalCommand Then Exit Sub
         Dim fConstraintName As String = Nothing
         For Each fErr As SqlError In e.Errors
-            Dim fEvent As Results.StmtEvent = Nothing
+            Dim fEvent As StmtEvent = Nothing
             ' Number 0 is a PRINT or informational message that carries no error number.
             If fErr.Number = 0 Then
                 'INFO SERVER print messages 
                 If _params.SuppressPrints Then Continue For
-                fEvent = New Results.StmtEvent(fErr.Message)
+                fEvent = New StmtEvent(fErr.Message)
             Else
                 'Raise SQL Server Database Engine errors
                 If fErr.Number >= 50000 Then
                     'ERROR from RAISERROR with number >= 50000
-                    fEvent = New Results.StmtEvent(fErr)
+                    fEvent = New StmtEvent(fErr)
                     ' Severity above 10 is an error. Once FireInfoMessageEventOnUserErrors is
                     ' set, errors up to severity 16 arrive here instead of as a SqlException,
                     ' so the statement is failed and the batch aborted here.
@@ -57,13 +57,13 @@ Friend Class SessionDbObject
 
                 ElseIf fErr.Number < 50000 Then
                     'Messaggio di SQL Server
-                    fEvent = New Results.StmtEvent(fErr)
+                    fEvent = New StmtEvent(fErr)
                     ' Severity 10 and below only adds the event, leaving the statement state
                     ' untouched.
                     If fErr.Class > 10 Then
                         'Server SQL Other error
                         'completion statement with error
-                        Dim fexSqlState As SqlStmtStateEnum
+                        Dim fexSqlState As SqlStmtStateEnum = SqlStmtStateEnum.SystemError
                         Dim fConstraintDetails() As String
                         Select Case fErr.Number
                             Case 547

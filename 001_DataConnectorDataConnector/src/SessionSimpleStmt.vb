@@ -27,7 +27,7 @@ Partial Public Class SessionSimpleStmt
         If inTran Then
             TransactionBegin(fBatchState, fEx)
         End If
-        CommandDelete(table, keys, timeout, fResult, fBatchState)
+        MyBase.CommandDelete(table, keys, timeout, fResult, fBatchState)
         If fBatchState.ExecuteInTransaction Then
             If fBatchState.TransactionState = SqlTransactionHandlingEnum.TransactionPending Then
                 ' Severity above 10 is a SQL Server error; 10 and below is informational only,
@@ -54,7 +54,7 @@ Partial Public Class SessionSimpleStmt
         If inTran Then
             TransactionBegin(fBatchState, fEx)
         End If
-        CommandInsert(table, params, returnIdentity, timeout, fResult, fBatchState)
+        MyBase.CommandInsert(table, params, returnIdentity, timeout, fResult, fBatchState)
         If fBatchState.ExecuteInTransaction Then
             If fBatchState.TransactionState = SqlTransactionHandlingEnum.TransactionPending Then
                 If fResult.Severity > 10 Then
@@ -83,7 +83,7 @@ Partial Public Class SessionSimpleStmt
         If inTran Then
             TransactionBegin(fBatchState, fEx)
         End If
-        CommandSelect(command, timeout, readMetadata, fResult, fBatchState)
+        MyBase.CommandSelect(command, timeout, readMetadata, fResult, fBatchState)
         If fBatchState.ExecuteInTransaction Then
             If fBatchState.TransactionState = SqlTransactionHandlingEnum.TransactionPending Then
                 If fResult.Severity > 10 Then
@@ -103,7 +103,7 @@ Partial Public Class SessionSimpleStmt
         If inTran Then
             TransactionBegin(fBatchState, fEx)
         End If
-        CommandUpdate(table, params, keys, timeout, fResult, fBatchState)
+        MyBase.CommandUpdate(table, params, keys, timeout, fResult, fBatchState)
         If fBatchState.ExecuteInTransaction Then
             If fBatchState.TransactionState = SqlTransactionHandlingEnum.TransactionPending Then
                 If fResult.Severity > 10 Then
@@ -158,7 +158,7 @@ Partial Public Class SessionSimpleStmt
     Public Function TableFirstFreeValue(ByVal table As String, ByVal column As String, ByVal defaultValue As Integer, ByVal keys() As SqlParam, ByVal timeout As Integer) As StmtReturnScalarValueResult
         Dim fResult As New StmtReturnScalarValueResult
         ' Always runs outside a transaction.
-        TableFirstFreeValue(table, column, defaultValue, keys, False, timeout, fResult, New Batches.SessionBatchState(False))
+        MyBase.TableFirstFreeValue(table, column, defaultValue, keys, False, timeout, fResult, New Batches.SessionBatchState(False))
         Return fResult
     End Function
 

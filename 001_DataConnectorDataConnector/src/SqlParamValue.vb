@@ -59,7 +59,7 @@ Public Class SqlParamValue
     ''' Nothing or an empty array gives an empty array, never Nothing. For example, {1, "a"}
     ''' gives two params in the same order, each with RemoveDbNull True.
     ''' </summary>
-    Public Shared Function CreateParams(ByVal values() As Object) As SqlParamValue()
+    Public Shared Function CreateParams(ByVal ParamArray values() As Object) As SqlParamValue()
         If values Is Nothing OrElse values.Length = 0 Then
             Return New SqlParamValue() {}
         Else

@@ -164,7 +164,7 @@ Public Class Batch
         End If
 
         Dim ste As SessionBatchCmdBase =
-            New SessionBatchCmdInsertCommand(table, params, timeout, _sbs, fEx)
+            New SessionBatchCmdUpdateCommand(table, params, keys, timeout, _sbs, fEx)
         If fEx IsNot Nothing Then
             _sbs.BatchPrepareException = CType(fEx, SqlBatchPrepareException)
             Throw fEx

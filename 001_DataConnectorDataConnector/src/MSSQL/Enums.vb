@@ -26,6 +26,7 @@ End Enum
 
 Public Enum SqlConnectStateEnum As Byte
     Ok = 1
+    Connected = Ok
     Exception = 2
 End Enum
 
@@ -48,11 +49,28 @@ Public Enum SqlStmtStateEnum As Byte
     PrimaryKeyViolation = &H40 '64
     RoutineMetadataSPNotFound = &H5E
     RoutineMetadataSPParamsCountDiff = &H5F
+    Success = OK
+    Finished = OK
+    stDone = OK
+    Complete = OK
+    Executed = OK
+    Dataset = OK
+    SqlError = UserError
+    SQLServerUserMessage = UserError
+    ServerTimeout = ExecTimeout
+    SpNameNotFound = RoutineMetadataSPNotFound
+    RaiseError = RoutineMetadataSPNotFound
+    RaiseWarning = RoutineMetadataSPParamsCountDiff
 End Enum
 
 Public Enum SqlStmtParamsModeEnum As Byte
     ReturnAllParams = 0
     ReturnOnlyRWParams = 1
+    namedParams = ReturnOnlyRWParams
+End Enum
+
+Public Enum SelectStrategy As Integer
+    SELECTONLY = 0
 End Enum
 
 Public Enum SqlTransactionHandlingEnum As Byte

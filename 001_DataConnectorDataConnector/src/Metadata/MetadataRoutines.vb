@@ -34,7 +34,7 @@ Namespace Metadata
       End Get
     End Property
 
-    Default Public ReadOnly Property Parameter(ByVal name As String) As MetadataRoutineParam
+    Default Public ReadOnly Property Item(ByVal name As String) As MetadataRoutineParam
       Get
         Dim param As MetadataRoutineParam = Nothing
         ' Returns Nothing for an unknown name instead of throwing.
@@ -42,7 +42,7 @@ Namespace Metadata
         Return param
       End Get
     End Property
-    Default Public ReadOnly Property Parameter(ByVal index As Integer) As MetadataRoutineParam
+    Default Public ReadOnly Property Item(ByVal index As Integer) As MetadataRoutineParam
       Get
         Return _params(_params.Keys(index))
       End Get

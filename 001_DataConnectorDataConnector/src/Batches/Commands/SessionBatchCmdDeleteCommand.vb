@@ -62,7 +62,7 @@ Friend Class SessionBatchCmdDeleteCommand
                     ' already exist in the state, or adding the command fails.
                     If TypeOf k Is ISqlParamSBP Then
                         Dim prop As BatchProperty =
-                            sbs.Item(CType(k, ISqlParamSBP).PropertyName)
+                            sbs(CType(k, ISqlParamSBP).PropertyName)
                         If prop Is Nothing Then
                             Dim args() As String = {k.Name}
                             fEx = New SqlBatchPrepareException("EX_SQL_BATCHPREPARE_PROPERTYNOTFOUND",

@@ -55,7 +55,7 @@ Friend Class SessionBatchCmdInsertCommand
                     ' the state fails here, not when the batch runs.
                     If TypeOf p Is ISqlParamSBP Then
                         Dim prop As BatchProperty =
-                            sbs.Item(CType(p, ISqlParamSBP).PropertyName)
+                            sbs(CType(p, ISqlParamSBP).PropertyName)
                         If prop Is Nothing Then
                             Dim args() As String = {p.Name}
                             fEx = New SqlBatchPrepareException("EX_SQL_BATCHPREPARE_PROPERTYNOTFOUND",

@@ -58,7 +58,7 @@ Friend Class SessionBatchCmdSetLastResultScalarAsSBP
     Friend Overrides Sub Exec(ByVal sbc As BatchHelper, sbs As SessionBatchState)
         ' With no previous result, nothing is copied and Result keeps its old value.
         If sbs.LastResult IsNot Nothing Then
-            Dim gp As BatchProperty = sbs.Item(_gpName)
+            Dim gp As BatchProperty = sbs(_gpName)
             ' Only a scalar result is copied. Any other result, or an unknown property name,
             ' leaves the property as it was, but a StmtGlobalPropertyResult is still recorded.
             If gp IsNot Nothing AndAlso TypeOf sbs.LastResult Is StmtReturnScalarValueResult Then

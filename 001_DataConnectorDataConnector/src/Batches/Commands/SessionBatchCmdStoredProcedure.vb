@@ -9,7 +9,7 @@ Namespace Batches.Commands
         Inherits SessionBatchCmdBase
         Private _name As String
         Private _paramValues As ISqlParamValue()
-        Private _params As ISqlParamValue()
+        Private _params As ISqlParam()
         Private _mode As SqlStmtParamsModeEnum
         Private _timeout As Integer
         ''' <summary>
