@@ -159,7 +159,7 @@ Public Class Config
     ''' Applies the edited copy onto this instance. Returns bit flags: 1 means settings changed
     ''' and 2 means accounts changed. For example, a changed account password alone returns 2.
     ''' </summary>
-    Private Function Merge(config As Config) As Integer
+    Friend Function Merge(config As Config) As Integer
         Dim found, result As Boolean
 
         Merge = 0

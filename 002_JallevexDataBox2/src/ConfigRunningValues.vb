@@ -115,7 +115,7 @@ Public Class ConfigRunningValues
     ''' <summary>
     ''' Vraci seznam aktivnich uctu
     ''' </summary>
-    Public Shared Function GetEnabledAcctByDataBoxIds(ByVal dataBoxId() As String) As List(Of ConfigRunningAccount)
+    Public Shared Function GetEnabledAcctByDataBoxIds(ByVal ParamArray dataBoxId() As String) As List(Of ConfigRunningAccount)
         Dim lst As New List(Of ConfigRunningAccount)
 
         ' Nothing or an empty array gives an empty list. Unknown IDs are skipped silently, and

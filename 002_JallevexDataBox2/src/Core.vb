@@ -64,7 +64,7 @@ Public Class Fncs
     Public Shared Function DataDecrypt(ByVal inStream As Array) As IO.MemoryStream
 
         Dim memStr As New IO.MemoryStream
-        Dim cryptoStr As New Security.Cryptography.CryptoStream(memStr, tdesDecryptor, Security.Cryptography.CryptoStreamMode.Write)
+        Dim cryptoStr As New Security.Cryptography.CryptoStream(memStr, tdes.CreateDecryptor(tdesKey, tdesIV), Security.Cryptography.CryptoStreamMode.Write)
 
         cryptoStr.Write(CType(inStream, Byte()), 0, inStream.Length)
 
@@ -78,7 +78,7 @@ Public Class Fncs
     Public Shared Function DataEncrypt(ByVal data() As Byte, ByVal offset As Integer, ByVal len As Integer, ByRef newLen As Integer) As IO.MemoryStream
         Dim tdes As New System.Security.Cryptography.TripleDESCryptoServiceProvider
         Dim memStr As New IO.MemoryStream
-        Dim cryptoStr As New Security.Cryptography.CryptoStream(memStr, tdesEncryptor, Security.Cryptography.CryptoStreamMode.Write)
+        Dim cryptoStr As New Security.Cryptography.CryptoStream(memStr, tdes.CreateEncryptor(tdesKey, tdesIV), Security.Cryptography.CryptoStreamMode.Write)
         cryptoStr.Write(data, offset, len)
         cryptoStr.FlushFinalBlock()
         newLen = memStr.Length

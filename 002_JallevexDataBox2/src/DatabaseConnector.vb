@@ -63,7 +63,7 @@ Public Class DatabaseConnector
     ''' These calls use the session set by Connect, so Connect must have succeeded first. Only
     ''' dataConnector storage is served; any other type reaches NotImplementedException.
     ''' </summary>
-    Public Function RawInsert(tableName As String, params() As SqlParam, inTran As Boolean, timeout As Integer) As Results.StmtCommandResult
+    Public Function RawInsert(tableName As String, params() As SqlParam, Optional inTran As Boolean = False, Optional timeout As Integer = -2) As Results.StmtCommandResult
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
                 Return _ss.ExecuteSimpleStmt.CommandInsert(tableName, params, inTran, timeout)
@@ -81,7 +81,7 @@ Public Class DatabaseConnector
         Throw New NotImplementedException
     End Function
 
-    Public Function RawUpdate(tableName As String, params() As SqlParam, keys() As SqlParam, inTran As Boolean, timeout As Integer) As Results.StmtCommandResult
+    Public Function RawUpdate(tableName As String, params() As SqlParam, keys() As SqlParam, Optional inTran As Boolean = False, Optional timeout As Integer = -2) As Results.StmtCommandResult
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
                 Return _ss.ExecuteSimpleStmt.CommandUpdate(tableName, params, keys, inTran, timeout)
@@ -90,7 +90,7 @@ Public Class DatabaseConnector
         Throw New NotImplementedException
     End Function
 
-    Public Function RawDelete(tableName As String, keys() As SqlParam, inTran As Boolean, timeout As Integer) As Results.StmtCommandResult
+    Public Function RawDelete(tableName As String, keys() As SqlParam, Optional inTran As Boolean = False, Optional timeout As Integer = -2) As Results.StmtCommandResult
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
                 Return _ss.ExecuteSimpleStmt.CommandDelete(tableName, keys, inTran, timeout)
@@ -167,7 +167,7 @@ Public Class DatabaseConnector
 
     End Function
 
-    Public Function ExecuteSelect(query As String, inTran As Boolean, timeout As Integer) As Results.StmtCommandResult
+    Public Function ExecuteSelect(query As String, Optional inTran As Boolean = False, Optional timeout As Integer = -2) As Results.StmtCommandResult
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
                 Return _ss.ExecuteSimpleStmt.CommandSelect(query, inTran, timeout)
@@ -176,7 +176,7 @@ Public Class DatabaseConnector
         Throw New NotImplementedException
     End Function
 
-    Public Function CreateBatch(inTransaction As Boolean, properties() As String) As Batches.Batch
+    Public Function CreateBatch(inTransaction As Boolean, ParamArray properties() As String) As Batches.Batch
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
                 Return _ss.CreateBatch(inTransaction, properties)

@@ -38,6 +38,19 @@ Public Enum LoggerMsgTypeEnum As Byte
     Warning = 30
     [Error] = 40
     Critical = 50
+    Information = Info
+    LogInfo = Info
+    LogWarning = Warning
+    Error_ = [Error]
+    Err_Neuspech = [Error]
+    LogError = [Error]
+    Exception = Critical
+    LogCriticalError = Critical
+    OperationError = Critical
+End Enum
+
+Public Enum LoggerMsgIdEnum
+    OperationCanceledByUser = -2
 End Enum
 
 ''' <summary>
@@ -46,6 +59,8 @@ End Enum
 Public Enum StorageTypeEnum
     Local = 0
     WS = 1
+    dataConnector = 0
+    sqlOleDB = 1
 End Enum
 
 Public Enum CertificateTypeEnum

@@ -35,8 +35,8 @@ Public Class Connector
     Private _internalCI As IWSConnect
 
     ''' <summary>
-    ''' When these are left empty, each client keeps its built-in URL. The test/production rewrite
-    ''' still applies.
+    ''' When these are left empty, each client keeps its URL from IWSConnect.WS or its built-in URL.
+    ''' The test/production rewrite still applies.
     ''' </summary>
     Public Property DataBoxInfoUri As String
     Public Property DataBoxSearchUri As String
@@ -103,6 +103,7 @@ Public Class Connector
         System.Net.ServicePointManager.Expect100Continue = False
         If useTemporary OrElse _objWSInfo Is Nothing Then
             ws = New WSInfo()
+            ws.Url = UrlFromWS(ws.Url)
             If Not String.IsNullOrEmpty(DataBoxInfoUri) Then
                 If Not ws.Url = DataBoxInfoUri Then
                     ws.Url = DataBoxInfoUri
@@ -138,6 +139,7 @@ Public Class Connector
         System.Net.ServicePointManager.Expect100Continue = False
         If useTemporary OrElse _objWSOperations Is Nothing Then
             ws = New WSOperations()
+            ws.Url = UrlFromWS(ws.Url)
             If Not String.IsNullOrEmpty(DataBoxOperationsUri) Then
                 If Not ws.Url = DataBoxOperationsUri Then
                     ws.Url = DataBoxOperationsUri
@@ -203,6 +205,7 @@ Public Class Connector
         System.Net.ServicePointManager.Expect100Continue = False
         If useTemporary OrElse _objWSSearch Is Nothing Then
             ws = New WSSearch()
+            ws.Url = UrlFromWS(ws.Url)
             If Not String.IsNullOrEmpty(DataBoxSearchUri) Then
                 If Not ws.Url = DataBoxSearchUri Then
                     ws.Url = DataBoxSearchUri
@@ -227,6 +230,15 @@ Public Class Connector
 
 
         Return ws
+    End Function
+
+    ''' <summary>
+    ''' With IWSConnect.WS set, a client's address is WS followed by the path of its built-in
+    ''' address (/DS/dx, /DS/dz, /DS/df, /DS/DsManage). Without it, the built-in address stays.
+    ''' </summary>
+    Friend Function UrlFromWS(builtInUrl As String) As String
+        If String.IsNullOrEmpty(Me._internalCI.WS) Then Return builtInUrl
+        Return Me._internalCI.WS.TrimEnd("/"c) & New Uri(builtInUrl).AbsolutePath
     End Function
 
     ''' <summary>

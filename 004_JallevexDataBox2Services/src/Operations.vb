@@ -396,6 +396,8 @@ Public Class Operations
         Try
             System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
             System.Net.ServicePointManager.Expect100Continue = False
+            ' A set OVM flag is sent only with its Specified gate.
+            If input.dmEnvelope.dmOVM.HasValue Then input.dmEnvelope.dmOVMSpecified = True
             mdo = ci.CallWSOperations(False).CreateMessage(input)
             If mdo IsNot Nothing Then
                 If mdo.dmStatus.dmStatusCode <> "0000" Then fEx = New ISDSException(mdo.dmStatus.dmStatusCode, mdo.dmStatus.dmStatusMessage)
@@ -431,7 +433,7 @@ Public Class Operations
                 .dmLegalTitleSect = input.dmEnvelope.dmLegalTitleSect,
                 .dmLegalTitleYear = input.dmEnvelope.dmLegalTitleYear,
                 .dmOVM = input.dmEnvelope.dmOVM,
-                .dmOVMSpecified = input.dmEnvelope.dmOVMSpecified,
+                .dmOVMSpecified = input.dmEnvelope.dmOVM.HasValue,
                 .dmPersonalDelivery = input.dmEnvelope.dmPersonalDelivery,
                 .dmPersonalDeliverySpecified = False,
                 .dmRecipientIdent = input.dmEnvelope.dmRecipientIdent,
@@ -590,6 +592,11 @@ Public Class Operations
         ' TestDS switches to the test environment's endpoint. Production is used otherwise.
         If ci.InternalCI.TestDS Then
             uri = "https://ws1.czebox.cz/DS/DsManage"
+        End If
+        uri = ci.UrlFromWS(uri)
+        ' Over plain http (a local address from the settings) the credentials go without TLS.
+        If uri.StartsWith("http:", StringComparison.OrdinalIgnoreCase) Then
+            httpBinding.Security.Mode = BasicHttpSecurityMode.TransportCredentialOnly
         End If
 
         Dim wsua As New System.ServiceModel.EndpointAddress(uri)

@@ -144,6 +144,18 @@ Namespace DataObjects
 
 #End Region
 
+        ''' <summary>
+        ''' Typ vyhledání/nalezení klienta (hodnoty jako v IncomingDownloadMessages)
+        ''' </summary>
+        Public Enum ISKlientFoundTypeEnum As Byte
+            UnsupportedIsdsDbType = 1
+            OneMatch = 2
+            RecipientNotOnISNoDbMatch = 4
+            RecipientOnISNoDbMatch = 10
+            RecipientNotOnISMatch = 11
+            NoSupportedIsdsDbType = 13
+        End Enum
+
 
     End Class
 End Namespace

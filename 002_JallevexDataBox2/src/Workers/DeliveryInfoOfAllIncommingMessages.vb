@@ -9,6 +9,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
     Implements IOperationWorker
 
     Private WithEvents _interOp As InterOpObject
+    Private _acct As ConfigRunningValues.ConfigRunningAccount
 
     Private _thrdDownloadARE As ManualResetEvent  'Po dokončení stahování seznamu příchozích zpráv
     Private _thrdDownload As Thread               'Vlákno pro stahování seznamu příchozích zpráv
@@ -59,7 +60,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
         Try
             ' With no enabled account, indexing the empty array throws. That exception is replaced
             ' below by an ArgumentException that names the id, with Nothing shown as empty.
-            _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds(dataBoxId).ToArray(0)
+            _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds(dataBoxId).ToArray()(0)
         Catch lex As Exception
             ex = lex
         End Try
@@ -195,7 +196,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
 
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Stahování seznamu přijatých zpráv ze systému Contoso pro DS " & _acct.Owner)
                 ' The list and its error are read from _partResult once this call returns.
-                Info_GetListOfReceivedMessages(ccon, _partResult, _fromDate, _toDate, _organizationUnitNumber, _messageStatus)
+                Operations.Info_GetListOfReceivedMessages(ccon, _partResult, _fromDate, _toDate, _organizationUnitNumber, _messageStatus)
                 Try
                     If Not ccon Is Nothing Then ccon.Close()
                 Catch lex As Exception
@@ -442,7 +443,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Stahování doručenky (" & CStr(cnt) & "/" & CStr(cntTotal) & ")")
                 ' A failure on one receipt is logged and skipped, and the remaining receipts
                 ' continue. It does not change _opState.
-                infoRaw = Info_GetDeliveryInfo(ccon, itm.dmID, True, ex)
+                infoRaw = Operations.Info_GetDeliveryInfo(ccon, itm.dmID, True, ex)
                 If Not ex Is Nothing Then
                     _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Doručenka " & itm.dmID, ex)
                     ' A failed download never reaches the store thread, so both steps are added

@@ -6,6 +6,7 @@ Namespace Workers
     Implements IOperationWorker
 
     Private WithEvents _interOp As InterOpObject
+    Private _acct As ConfigRunningValues.ConfigRunningAccount
 
     ''' <summary>
     ''' Signalled by ThrdDownloadInfo when the list download and database check end, on every path,
@@ -54,7 +55,7 @@ Namespace Workers
       _toDate = toDate
       Dim ex As Exception = Nothing
       Try
-        _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds(New String() {dataBoxId}).ToArray(0)
+        _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds(New String() {dataBoxId}).ToArray()(0)
       Catch ex2 As Exception
         ex = ex2
       End Try

@@ -12,6 +12,7 @@ Partial Public Class DeliveryInfoOfChanges
 
 #Region "Private declarations"
     Private WithEvents _interOp As InterOpObject
+    Private _acct As ConfigRunningValues.ConfigRunningAccount
     Private _thrdDownloadARE As Threading.ManualResetEvent
     Private _thrdDownload As Threading.Thread
     Private _thrdWork As Threading.Thread
@@ -47,9 +48,9 @@ Partial Public Class DeliveryInfoOfChanges
 
         Dim ex0 As Exception = Nothing
         Try
-            ' ToArray(0) throws when no enabled account matches the id. Any failure here is
+            ' ToArray()(0) throws when no enabled account matches the id. Any failure here is
             ' rethrown as an ArgumentException naming the id.
-            _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds(New String() {dataBoxId}).ToArray(0)
+            _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds(New String() {dataBoxId}).ToArray()(0)
         Catch ex As Exception
             ex0 = ex
         End Try

@@ -1,7 +1,6 @@
 Option Strict On
 
 Imports System.Text
-Imports DataConnector = DataConnector
 Imports Jallevex.DataBox2.Services
 Imports Jallevex.DataBox2.Services.ISDSServices.WSDM_Operations
 Imports Jallevex.DataBox2.Services.ISDSServices.WSDM_Info
@@ -10,6 +9,7 @@ Namespace Workers
 Partial Public Class IncomingDownloadMessages
     Implements IOperationWorker
     Private WithEvents _interOp As InterOpObject
+    Private _acct As ConfigRunningValues.ConfigRunningAccount
 #Region "Operation"
     Private _thrdDownloadARE As Threading.ManualResetEvent
     Private _thrdDownload As Threading.Thread
@@ -68,7 +68,7 @@ Partial Public Class IncomingDownloadMessages
         Try
             ' Any failure of the lookup, including no enabled account for the id, surfaces as an
             ' ArgumentException naming the id; the original exception is not kept.
-            _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds(dataBoxId).ToArray(0)
+            _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds(dataBoxId).ToArray()(0)
         Catch ex As Exception
             fEx = ex
         End Try
@@ -931,7 +931,7 @@ Partial Public Class IncomingDownloadMessages
         Friend Sub New()
             _lst = New Dictionary(Of String, tRecord)
         End Sub
-        Sub CallStop() Implements IListOfMessagesPartialResult.CallStop
+        Sub CallStop()
             _isStopCommand = True
         End Sub
         Public ReadOnly Property Exception As Exception

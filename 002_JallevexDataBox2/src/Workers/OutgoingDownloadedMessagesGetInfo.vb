@@ -10,6 +10,7 @@ Namespace Workers
 
 
         Private WithEvents _interOp As InterOpObject
+        Private _acct As ConfigRunningValues.ConfigRunningAccount
         Private _thrdDownload As Thread
 
         Private _connector As Services.Connector
@@ -203,7 +204,12 @@ Namespace Workers
 
                         _interOp.WorkerSetMessage(5, WorkerMessageTypeEnum.LabelInfo1Text,
                                                   "ISDS: Nastala chyba při stahování.")
+                        _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
                     End If
+                    ' probudí vlákno ThrdToDB, aby skončilo
+                    SyncLock _syncObj
+                        If Not _closed Then _are.Set()
+                    End SyncLock
                 End If
 
                 _waitForDBThrd.WaitOne()
@@ -211,7 +217,7 @@ Namespace Workers
 
                 Close()
 
-                _interOp.WorkerFinishedWork(Not _callStop, "", Nothing)
+                _interOp.WorkerFinishedWork(Not _callStop AndAlso state <> 3, "", fEx)
             End Sub
 
             Private Sub Close()

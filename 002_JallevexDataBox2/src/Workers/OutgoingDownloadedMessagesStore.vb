@@ -11,6 +11,7 @@ Namespace Workers
     ''' Events raised by the shared InterOp object are handled by this worker through WithEvents.
     ''' </summary>
     Private WithEvents _interOp As InterOpObject
+    Private _acct As ConfigRunningValues.ConfigRunningAccount
 
     Private _thrdWork As Threading.Thread
     Private _thrdDownloadUsers As Threading.Thread

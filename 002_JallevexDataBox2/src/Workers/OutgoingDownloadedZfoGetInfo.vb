@@ -7,6 +7,7 @@ Namespace Workers
         Implements IOperationWorker
 
         Private WithEvents _interOp As InterOpObject
+        Private _acct As ConfigRunningValues.ConfigRunningAccount
         Private _thrdWork As Thread
         Private _log As OperationLog
         Private _dbConnector As DatabaseConnector

@@ -7,6 +7,7 @@ Partial Public Class OutgoingDownloadedZfoStore
     Implements IOperationWorker
 
     Private WithEvents _interOp As InterOpObject
+    Private _acct As ConfigRunningValues.ConfigRunningAccount
     Private _thrdWork As Threading.Thread
     Private _thrdZfoDownload As Threading.Thread
     Private _storeQueueAREComplete As Threading.ManualResetEvent
@@ -29,7 +30,7 @@ Partial Public Class OutgoingDownloadedZfoStore
         _zfoPack = zfoPack
 
         _storeQueueAREComplete = New Threading.ManualResetEvent(False)
-        _storeQueue = New StoreQueue(_interOp, dataBoxId, _storeQueueAREComplete, toDo.Count)
+        _storeQueue = New StoreQueue(_interOp, dataBoxId, _storeQueueAREComplete, toDo.Count, overwriteArchive)
     End Sub
     Public Sub Start(ByRef fEx As Exception) Implements IOperationWorker.Start
         _thrdWork = New Threading.Thread(AddressOf ThrdWork)
@@ -389,8 +390,10 @@ Partial Public Class OutgoingDownloadedZfoStore
         Private _dbConnector As DatabaseConnector
         Private _maxCnt As Integer
         Private _callStop As Boolean
-        Friend Sub New(interOp As InterOpObject, dataBoxId As String, queueAREComplete As Threading.ManualResetEvent, maxCnt As Integer)
+        Private _overwriteArchive As Boolean
+        Friend Sub New(interOp As InterOpObject, dataBoxId As String, queueAREComplete As Threading.ManualResetEvent, maxCnt As Integer, overwriteArchive As Boolean)
             _dataBoxId = dataBoxId
+            _overwriteArchive = overwriteArchive
             ' The event starts signalled, the same as in ZfoPackQueue, so the first pass checks
             ' the queue at once.
             _are = New Threading.AutoResetEvent(True)
@@ -507,8 +510,8 @@ Partial Public Class OutgoingDownloadedZfoStore
                 ' The connection is opened lazily on the first item that has data to store.
                 If Not _dbConnector.IsConnected Then _dbConnector.Connect(ex)
                 ' Parameter order for the stored procedure is box id, message id, pack state as a
-                ' byte, original size, then the stored bytes.
-                prms = New Object() {_dataBoxId, result.MsgId, CByte(result.PackState), result.OrgSize, result.Data}
+                ' byte, original size, the stored bytes, then whether an archived ZFO is overwritten.
+                prms = New Object() {_dataBoxId, result.MsgId, CByte(result.PackState), result.OrgSize, result.Data, _overwriteArchive}
                 rso = _dbConnector.ExecuteSP("DataboxOutgoingDownloadedZfoStoreSp", DataConnector.DataConnector.SqlParamValue.CreateParams(prms), True, 60, _interOp)
             End If
         End Sub

@@ -9,6 +9,7 @@ Namespace Workers
         Implements IOperationWorker
 
         Private WithEvents _interOp As InterOpObject
+        Private _acct As ConfigRunningValues.ConfigRunningAccount
         Private _thrdWork As Threading.Thread
         Private _callStop As Boolean
         Private _callStopInternal As Boolean

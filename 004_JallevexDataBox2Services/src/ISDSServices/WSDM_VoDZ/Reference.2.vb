@@ -1198,4 +1198,622 @@ Namespace ISDSServices.WSDM_VoDZ
         End Property
     End Class
     
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://isds.czechpoint.cz/v20")>  _
+    Public Class BigMessageDownload
+        
+        Private dmIDField As String
+        
+        '''<remarks/>
+        Public Property dmID() As String
+            Get
+                Return Me.dmIDField
+            End Get
+            Set
+                Me.dmIDField = value
+            End Set
+        End Property
+    End Class
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://isds.czechpoint.cz/v20")>  _
+    Public Class SignedBigMessageDownload
+        
+        Private dmIDField As String
+        
+        '''<remarks/>
+        Public Property dmID() As String
+            Get
+                Return Me.dmIDField
+            End Get
+            Set
+                Me.dmIDField = value
+            End Set
+        End Property
+    End Class
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://isds.czechpoint.cz/v20")>  _
+    Public Class SignedSentBigMessageDownload
+        
+        Private dmIDField As String
+        
+        '''<remarks/>
+        Public Property dmID() As String
+            Get
+                Return Me.dmIDField
+            End Get
+            Set
+                Me.dmIDField = value
+            End Set
+        End Property
+    End Class
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://isds.czechpoint.cz/v20")>  _
+    Public Class UploadAttachmentResponseDmAttHash1
+        
+        Private AttHashAlgField As String
+        
+        Private valueField As String
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property AttHashAlg() As String
+            Get
+                Return Me.AttHashAlgField
+            End Get
+            Set
+                Me.AttHashAlgField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlTextAttribute()>  _
+        Public Property Value() As String
+            Get
+                Return Me.valueField
+            End Get
+            Set
+                Me.valueField = value
+            End Set
+        End Property
+    End Class
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://isds.czechpoint.cz/v20")>  _
+    Public Class UploadAttachmentResponseDmAttHash2
+        
+        Private AttHashAlgField As String
+        
+        Private valueField As String
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property AttHashAlg() As String
+            Get
+                Return Me.AttHashAlgField
+            End Get
+            Set
+                Me.AttHashAlgField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlTextAttribute()>  _
+        Public Property Value() As String
+            Get
+                Return Me.valueField
+            End Get
+            Set
+                Me.valueField = value
+            End Set
+        End Property
+    End Class
+    
+    ''' <summary>
+    ''' attsNum is the number of attachments, fetched one by one with DownloadAttachment (attNum 0
+    ''' to attsNum - 1).
+    ''' </summary>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://isds.czechpoint.cz/v20")>  _
+    Public Class BigMessageDownloadResponseDmReturnedMessage
+        
+        Private dmDmField As BigMessageDownloadResponseDmReturnedMessageDmDm
+        
+        Private dmHashField As tHash
+        
+        Private dmQTimestampField() As Byte
+        
+        Private dmDeliveryTimeField As System.Nullable(Of Date)
+        
+        Private dmAcceptanceTimeField As System.Nullable(Of Date)
+        
+        Private dmMessageStatusField As String
+        
+        Private dmAttachmentSizeField As String
+        
+        Private attsNumField As String
+        
+        Private dmTypeField As String
+        
+        '''<remarks/>
+        Public Property dmDm() As BigMessageDownloadResponseDmReturnedMessageDmDm
+            Get
+                Return Me.dmDmField
+            End Get
+            Set
+                Me.dmDmField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        Public Property dmHash() As tHash
+            Get
+                Return Me.dmHashField
+            End Get
+            Set
+                Me.dmHashField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="base64Binary", IsNullable:=true)>  _
+        Public Property dmQTimestamp() As Byte()
+            Get
+                Return Me.dmQTimestampField
+            End Get
+            Set
+                Me.dmQTimestampField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmDeliveryTime() As System.Nullable(Of Date)
+            Get
+                Return Me.dmDeliveryTimeField
+            End Get
+            Set
+                Me.dmDeliveryTimeField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmAcceptanceTime() As System.Nullable(Of Date)
+            Get
+                Return Me.dmAcceptanceTimeField
+            End Get
+            Set
+                Me.dmAcceptanceTimeField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="integer")>  _
+        Public Property dmMessageStatus() As String
+            Get
+                Return Me.dmMessageStatusField
+            End Get
+            Set
+                Me.dmMessageStatusField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="integer", IsNullable:=true)>  _
+        Public Property dmAttachmentSize() As String
+            Get
+                Return Me.dmAttachmentSizeField
+            End Get
+            Set
+                Me.dmAttachmentSizeField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="integer")>  _
+        Public Property attsNum() As String
+            Get
+                Return Me.attsNumField
+            End Get
+            Set
+                Me.attsNumField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlAttributeAttribute()>  _
+        Public Property dmType() As String
+            Get
+                Return Me.dmTypeField
+            End Get
+            Set
+                Me.dmTypeField = value
+            End Set
+        End Property
+    End Class
+    
+    '''<remarks/>
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("wsdl", "4.8.4161.0"),  _
+     System.SerializableAttribute(),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code"),  _
+     System.Xml.Serialization.XmlTypeAttribute(AnonymousType:=true, [Namespace]:="http://isds.czechpoint.cz/v20")>  _
+    Public Class BigMessageDownloadResponseDmReturnedMessageDmDm
+        
+        Private dmIDField As String
+        
+        Private dbIDSenderField As String
+        
+        Private dmSenderField As String
+        
+        Private dmSenderAddressField As String
+        
+        Private dmSenderTypeField As Integer
+        
+        Private dmRecipientField As String
+        
+        Private dmRecipientAddressField As String
+        
+        Private dmAmbiguousRecipientField As System.Nullable(Of Boolean)
+        
+        Private dmAmbiguousRecipientFieldSpecified As Boolean
+        
+        Private dmSenderOrgUnitField As String
+        
+        Private dmSenderOrgUnitNumField As String
+        
+        Private dbIDRecipientField As String
+        
+        Private dmRecipientOrgUnitField As String
+        
+        Private dmRecipientOrgUnitNumField As String
+        
+        Private dmToHandsField As String
+        
+        Private dmAnnotationField As String
+        
+        Private dmRecipientRefNumberField As String
+        
+        Private dmSenderRefNumberField As String
+        
+        Private dmRecipientIdentField As String
+        
+        Private dmSenderIdentField As String
+        
+        Private dmLegalTitleLawField As String
+        
+        Private dmLegalTitleYearField As String
+        
+        Private dmLegalTitleSectField As String
+        
+        Private dmLegalTitleParField As String
+        
+        Private dmLegalTitlePointField As String
+        
+        Private dmPersonalDeliveryField As System.Nullable(Of Boolean)
+        
+        Private dmAllowSubstDeliveryField As System.Nullable(Of Boolean)
+        
+        '''<remarks/>
+        Public Property dmID() As String
+            Get
+                Return Me.dmIDField
+            End Get
+            Set
+                Me.dmIDField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dbIDSender() As String
+            Get
+                Return Me.dbIDSenderField
+            End Get
+            Set
+                Me.dbIDSenderField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmSender() As String
+            Get
+                Return Me.dmSenderField
+            End Get
+            Set
+                Me.dmSenderField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmSenderAddress() As String
+            Get
+                Return Me.dmSenderAddressField
+            End Get
+            Set
+                Me.dmSenderAddressField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        Public Property dmSenderType() As Integer
+            Get
+                Return Me.dmSenderTypeField
+            End Get
+            Set
+                Me.dmSenderTypeField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmRecipient() As String
+            Get
+                Return Me.dmRecipientField
+            End Get
+            Set
+                Me.dmRecipientField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmRecipientAddress() As String
+            Get
+                Return Me.dmRecipientAddressField
+            End Get
+            Set
+                Me.dmRecipientAddressField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmAmbiguousRecipient() As System.Nullable(Of Boolean)
+            Get
+                Return Me.dmAmbiguousRecipientField
+            End Get
+            Set
+                Me.dmAmbiguousRecipientField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlIgnoreAttribute()>  _
+        Public Property dmAmbiguousRecipientSpecified() As Boolean
+            Get
+                Return Me.dmAmbiguousRecipientFieldSpecified
+            End Get
+            Set
+                Me.dmAmbiguousRecipientFieldSpecified = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmSenderOrgUnit() As String
+            Get
+                Return Me.dmSenderOrgUnitField
+            End Get
+            Set
+                Me.dmSenderOrgUnitField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="integer", IsNullable:=true)>  _
+        Public Property dmSenderOrgUnitNum() As String
+            Get
+                Return Me.dmSenderOrgUnitNumField
+            End Get
+            Set
+                Me.dmSenderOrgUnitNumField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dbIDRecipient() As String
+            Get
+                Return Me.dbIDRecipientField
+            End Get
+            Set
+                Me.dbIDRecipientField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmRecipientOrgUnit() As String
+            Get
+                Return Me.dmRecipientOrgUnitField
+            End Get
+            Set
+                Me.dmRecipientOrgUnitField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="integer", IsNullable:=true)>  _
+        Public Property dmRecipientOrgUnitNum() As String
+            Get
+                Return Me.dmRecipientOrgUnitNumField
+            End Get
+            Set
+                Me.dmRecipientOrgUnitNumField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmToHands() As String
+            Get
+                Return Me.dmToHandsField
+            End Get
+            Set
+                Me.dmToHandsField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmAnnotation() As String
+            Get
+                Return Me.dmAnnotationField
+            End Get
+            Set
+                Me.dmAnnotationField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmRecipientRefNumber() As String
+            Get
+                Return Me.dmRecipientRefNumberField
+            End Get
+            Set
+                Me.dmRecipientRefNumberField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmSenderRefNumber() As String
+            Get
+                Return Me.dmSenderRefNumberField
+            End Get
+            Set
+                Me.dmSenderRefNumberField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmRecipientIdent() As String
+            Get
+                Return Me.dmRecipientIdentField
+            End Get
+            Set
+                Me.dmRecipientIdentField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmSenderIdent() As String
+            Get
+                Return Me.dmSenderIdentField
+            End Get
+            Set
+                Me.dmSenderIdentField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="integer", IsNullable:=true)>  _
+        Public Property dmLegalTitleLaw() As String
+            Get
+                Return Me.dmLegalTitleLawField
+            End Get
+            Set
+                Me.dmLegalTitleLawField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(DataType:="integer", IsNullable:=true)>  _
+        Public Property dmLegalTitleYear() As String
+            Get
+                Return Me.dmLegalTitleYearField
+            End Get
+            Set
+                Me.dmLegalTitleYearField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmLegalTitleSect() As String
+            Get
+                Return Me.dmLegalTitleSectField
+            End Get
+            Set
+                Me.dmLegalTitleSectField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmLegalTitlePar() As String
+            Get
+                Return Me.dmLegalTitleParField
+            End Get
+            Set
+                Me.dmLegalTitleParField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmLegalTitlePoint() As String
+            Get
+                Return Me.dmLegalTitlePointField
+            End Get
+            Set
+                Me.dmLegalTitlePointField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmPersonalDelivery() As System.Nullable(Of Boolean)
+            Get
+                Return Me.dmPersonalDeliveryField
+            End Get
+            Set
+                Me.dmPersonalDeliveryField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property dmAllowSubstDelivery() As System.Nullable(Of Boolean)
+            Get
+                Return Me.dmAllowSubstDeliveryField
+            End Get
+            Set
+                Me.dmAllowSubstDeliveryField = value
+            End Set
+        End Property
+    End Class
+    
 End Namespace
