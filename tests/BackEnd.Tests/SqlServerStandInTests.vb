@@ -1,0 +1,139 @@
+' Tests of the SQL Server stand-in (stubs/SqlServer) through the product's DataConnector library.
+<Xunit.Collection("SqlServer")>
+Public Class SqlServerStandInTests
+    Private ReadOnly _db As SqlServerFixture
+
+    Public Sub New(db As SqlServerFixture)
+        _db = db
+    End Sub
+
+    Private Function Connect(Optional password As String = SqlServerFixture.Password) As DataConnector.DataConnector.Results.ConnectResult
+        Dim engine As New DataConnector.DataConnector.Engine
+        Dim pool = engine.ConnectionPools.Create(New DataConnector.DataConnector.ConnectionPoolParams(
+            "t" & Guid.NewGuid().ToString("N"), _db.Server, SqlServerFixture.Database, False, SqlServerFixture.User, password, 10, "Czech", "Info", 5, True, 3, 5))
+        Return pool.CreateConnect()
+    End Function
+
+    Private Function Session() As DataConnector.DataConnector.Session
+        Dim r = Connect()
+        Assert(r.State = DataConnector.DataConnector.SqlConnectStateEnum.Connected, If(r.Exception Is Nothing, "", r.Exception.Message))
+        Return r.Session
+    End Function
+
+    Private Shared Sub Assert(condition As Boolean, Optional message As String = "")
+        Xunit.Assert.True(condition, message)
+    End Sub
+
+    Private Shared Function P(name As String, value As Object) As DataConnector.DataConnector.SqlParam
+        Return New DataConnector.DataConnector.SqlParam(name, value)
+    End Function
+
+    Private Shared Function Rows(s As DataConnector.DataConnector.Session, query As String) As List(Of Object())
+        Dim r = s.ExecuteSimpleStmt.CommandSelect(query, 0, 20)
+        Assert(r.Exception Is Nothing, If(r.Exception Is Nothing, "", r.Exception.Message))
+        Return r.Results(0).Data
+    End Function
+
+    <Xunit.Fact>
+    Public Sub OnlyTheConfiguredLoginConnects()
+        Dim ok = Connect()
+        Xunit.Assert.Equal(DataConnector.DataConnector.SqlConnectStateEnum.Connected, ok.State)
+        ok.Session.Close(True)
+        ' The pool reads the procedures' metadata when it is made, so a wrong login fails there.
+        Dim ex = Xunit.Assert.Throws(Of Data.SqlClient.SqlException)(Function() Connect("wrong"))
+        Xunit.Assert.Equal(18456, ex.Number)
+    End Sub
+
+    <Xunit.Fact>
+    Public Sub InsertReturnsItsIdentityAndSelectGivesDeclaredTypes()
+        Dim s = Session()
+        Dim made As New Date(2024, 3, 5, 14, 30, 15)
+        Dim ins = s.ExecuteSimpleStmt.CommandInsertWithReturnIdentity("Items", {P("Name", "Select"), P("Qty", CByte(3)), P("Made", made), P("Data", New Byte() {1, 2, 3})}, False, 20)
+        Assert(ins.Exception Is Nothing)
+        Dim id = CInt(ins.Value)
+        Dim row = Rows(s, "SELECT Id, Name, Qty, Active, Made, Data, Code FROM Items WHERE Id = " & id)(0)
+        Xunit.Assert.Equal(Of Object)(id, row(0))
+        Xunit.Assert.Equal(Of Object)("Select", row(1))
+        Xunit.Assert.Equal(Of Object)(CByte(3), row(2))
+        Xunit.Assert.Equal(Of Object)(True, row(3))
+        Xunit.Assert.Equal(Of Object)(made, row(4))
+        Xunit.Assert.Equal(New Byte() {1, 2, 3}, CType(row(5), Byte()))
+        Xunit.Assert.IsType(Of DBNull)(row(6))
+        Dim second = s.ExecuteSimpleStmt.CommandInsertWithReturnIdentity("Items", {P("Name", "Select2")}, False, 20)
+        Xunit.Assert.Equal(id + 1, CInt(second.Value))
+        s.Close(True)
+    End Sub
+
+    <Xunit.Fact>
+    Public Sub UpdateAndDeleteMatchTheirKeysIncludingANullKey()
+        Dim s = Session()
+        s.ExecuteSimpleStmt.CommandInsert("Items", {P("Name", "Keyed"), P("Qty", CByte(1))}, False, 20)
+        s.ExecuteSimpleStmt.CommandInsert("Items", {P("Name", "Keyed"), P("Code", "C1"), P("Qty", CByte(1))}, False, 20)
+        Dim upd = s.ExecuteSimpleStmt.CommandUpdate("Items", {P("Qty", CByte(9))}, {P("Name", "Keyed"), P("Code", Nothing)}, True, 20)
+        Assert(upd.Exception Is Nothing)
+        Dim qty = Rows(s, "SELECT Code, Qty FROM Items WHERE Name = 'Keyed' ORDER BY Id")
+        Xunit.Assert.Equal(Of Object)(CByte(9), qty(0)(1))
+        Xunit.Assert.Equal(Of Object)(CByte(1), qty(1)(1))
+        Dim del = s.ExecuteSimpleStmt.CommandDelete("Items", {P("Name", "Keyed"), P("Code", "C1")}, False, 20)
+        Assert(del.Exception Is Nothing)
+        Dim left = Rows(s, "SELECT Code FROM Items WHERE Name = 'Keyed'")
+        Xunit.Assert.Single(left)
+        Xunit.Assert.IsType(Of DBNull)(left(0)(0))
+        s.Close(True)
+    End Sub
+
+    <Xunit.Fact>
+    Public Sub ProcedureGivesOutputReturnValueAndTwoResultSets()
+        Dim s = Session()
+        Dim r = s.ExecuteSimpleStmt.ExecuteStoredProcedure("ItemAdd", DataConnector.DataConnector.SqlParamValue.CreateParams("Proc", CByte(4), Nothing), DataConnector.DataConnector.SqlStmtParamsModeEnum.namedParams, True, 20)
+        Assert(r.Exception Is Nothing, If(r.Exception Is Nothing, "", r.Exception.Message))
+        Xunit.Assert.Equal(0, CInt(r.Severity))
+        Dim id = CInt(r.ReturnedParams(0).Value)
+        Xunit.Assert.Equal(2, r.Results.Count)
+        Xunit.Assert.Equal(Of Object)(id, r.Results(0).Data(0)(0))
+        Xunit.Assert.Equal(Of Object)(CByte(4), r.Results(0).Data(0)(2))
+        Xunit.Assert.Equal(Rows(s, "SELECT COUNT(*) FROM Items")(0)(0), r.Results(1).Data(0)(0))
+        Xunit.Assert.Equal("added Proc", r.Events(0).PrintText)
+
+        Dim again = s.ExecuteSimpleStmt.ExecuteStoredProcedure("ItemAdd", DataConnector.DataConnector.SqlParamValue.CreateParams("Proc", CByte(4), Nothing), DataConnector.DataConnector.SqlStmtParamsModeEnum.namedParams, True, 20)
+        Xunit.Assert.Equal(1, CInt(again.Severity))
+        Xunit.Assert.Contains("Item Proc exists", again.Exception.Message)
+        Xunit.Assert.Equal(1, Rows(s, "SELECT COUNT(*) FROM Items WHERE Name = 'Proc'")(0)(0))
+        s.Close(True)
+    End Sub
+
+    <Xunit.Fact>
+    Public Sub BatchInTransactionIsRolledBackAfterRaiserror()
+        Dim s = Session()
+        Dim batch = s.CreateBatch(True, {})
+        batch.CommandInsert("Items", {P("Name", "Batched")}, 20)
+        batch.StoredProcedure("ItemFail", DataConnector.DataConnector.SqlParamValue.CreateParams("Batched"), DataConnector.DataConnector.SqlStmtParamsModeEnum.namedParams, 20)
+        Dim state = batch.ExecuteBatch()
+        batch.Close()
+        Xunit.Assert.NotEqual(DataConnector.DataConnector.SqlStmtStateEnum.OK, state.State)
+        Xunit.Assert.Equal(0, Rows(s, "SELECT COUNT(*) FROM Items WHERE Name = 'Batched'")(0)(0))
+        s.Close(True)
+    End Sub
+
+    <Xunit.Fact>
+    Public Sub MssqlDbReadsWritesCallsProceduresAndRollsBack()
+        Dim cs = "Data Source=" & _db.Server & ";Initial Catalog=" & SqlServerFixture.Database & ";User ID=" & SqlServerFixture.User & ";Password=" & SqlServerFixture.Password
+        Dim db = DataConnector.DataConnector.MSSQL.Db.OpenConnection(cs, 1)
+        db.SQLRawInsert("Items", {"Name", "Qty"}, {"Raw", CByte(2)}, Nothing, False, 20)
+        Xunit.Assert.Equal(1, db.SQLRawUpdate("Items", {"Qty"}, {CByte(7)}, {"Name"}, {"Raw"}, True, 20))
+        Xunit.Assert.Equal(Of Object)(CByte(7), db.ReadSync("SELECT Qty FROM Items WHERE Name = 'Raw'", False, 20)(0)(0))
+
+        Dim params As Object() = {"RawProc", CByte(1), Nothing}
+        Xunit.Assert.Equal(0, db.SQLExecSP("ItemAdd", params))
+        Xunit.Assert.Equal(Of Object)(params(2), db.ReadSync("SELECT Id FROM Items WHERE Name = 'RawProc'", False, 20)(0)(0))
+
+        db.TranBegin()
+        db.SQLRawDelete("Items", {"Name"}, {"Raw"}, False, 20)
+        Xunit.Assert.Equal(1, db.TranGetTranCount())
+        db.TranRollback()
+        Xunit.Assert.Single(db.ReadSync("SELECT Id FROM Items WHERE Name = 'Raw'", False, 20))
+        db.SQLRawDelete("Items", {"Name"}, {"Raw"}, True, 20)
+        Xunit.Assert.Empty(db.ReadSync("SELECT Id FROM Items WHERE Name = 'Raw'", False, 20))
+        db.CloseConnection(True, Nothing)
+    End Sub
+End Class
