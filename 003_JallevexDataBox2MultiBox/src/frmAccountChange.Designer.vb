@@ -158,7 +158,7 @@ Partial Class frmAccountChange
         'ButtonValid
         '
         Me.ButtonValid.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ButtonValid.Location = New System.Drawing.Point(-36, 323)
+        Me.ButtonValid.Location = New System.Drawing.Point(12, 323)
         Me.ButtonValid.Name = "ButtonValid"
         Me.ButtonValid.Size = New System.Drawing.Size(75, 23)
         Me.ButtonValid.TabIndex = 11

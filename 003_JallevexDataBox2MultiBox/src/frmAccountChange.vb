@@ -3,7 +3,7 @@ Imports Jallevex.DataBox2.Services
 
 Public Class frmAccountChange
     Private _acct As ConfigAccount
-    Private _config As Common.Config
+    Private _config As Config
     Private _isEdit As Boolean
 
     Friend Sub Init(ByVal isEdit As Boolean, ByVal config As Config, ByVal acct As ConfigAccount)
@@ -24,6 +24,8 @@ Public Class frmAccountChange
             Me.CheckBoxVODTOut.Checked = _acct.OdesilatVODZ
             Me.CheckBoxVODZIN.Checked = _acct.AutomatickyStahovatVODZ
             Me.TextBoxLimit.Text = _acct.LimitProObycejneZpravy.ToString()
+        Else
+            Me.TextBoxLimit.Text = "0"
         End If
     End Sub
 
@@ -72,8 +74,7 @@ Public Class frmAccountChange
             _acct.VoDZURL = txtVODZ.Text
             _acct.AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked
             _acct.OdesilatVODZ = CheckBoxVODTOut.Checked
-            ' Long.Parse throws on empty or non-numeric limit text. In add mode the limit box
-            ' starts empty.
+            ' Long.Parse throws on empty or non-numeric limit text.
             _acct.LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
         End If
 
@@ -84,14 +85,14 @@ Public Class frmAccountChange
     End Sub
 
     ''' <summary>
-    ''' Holding the mouse on any of these labels shows the password as plain text. The MouseUp
+    ''' Holding the mouse on the password label shows the password as plain text. The MouseUp
     ''' handler masks it again.
     ''' </summary>
-    Private Sub lblPwd_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblPwd.MouseDown, Label1.MouseDown, Label2.MouseDown
+    Private Sub lblPwd_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblPwd.MouseDown
         txtPwd.PasswordChar = String.Empty
     End Sub
 
-    Private Sub lblPwd_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblPwd.MouseUp, Label1.MouseUp, Label2.MouseUp
+    Private Sub lblPwd_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lblPwd.MouseUp
         txtPwd.PasswordChar = "*"
     End Sub
 
@@ -149,6 +150,8 @@ Public Class frmAccountChange
             If _config.Accounts.Contains(_acct) Then
                 _config.Accounts.Remove(_acct)
             End If
+            ' Stored again so that the account added only for this check leaves the database too.
+            DataBoxInstance.Config.StoreChanges(DataBoxInstance, _config)
             _acct = Nothing
         End If
     End Sub

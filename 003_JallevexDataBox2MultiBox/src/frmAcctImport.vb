@@ -49,6 +49,15 @@ Public Class frmAcctImport
                 ' the first account with a matching DataBoxId is removed.
                 For Each tmpAcct As ConfigAccount In Me._accts
                     If tmpAcct.DataBoxId <> acct.DataBoxId Then Continue For
+                    ' The file holds only owner, ID, login and Disabled: the replaced account's
+                    ' other settings are kept.
+                    acct.IsOVM = tmpAcct.IsOVM
+                    acct.DoVlastnichRukou = tmpAcct.DoVlastnichRukou
+                    acct.TestDS = tmpAcct.TestDS
+                    acct.VoDZURL = tmpAcct.VoDZURL
+                    acct.OdesilatVODZ = tmpAcct.OdesilatVODZ
+                    acct.AutomatickyStahovatVODZ = tmpAcct.AutomatickyStahovatVODZ
+                    acct.LimitProObycejneZpravy = tmpAcct.LimitProObycejneZpravy
                     Me._accts.Remove(tmpAcct)
                     Exit For
                 Next

@@ -18,6 +18,12 @@ Public Class frmDownloadIncomingMsgToViewer
         End Property
     End Class
 
+    ''' <summary>
+    ''' Set by frmMain for the large-message button: the message is then downloaded as a large (VoDZ)
+    ''' message through the account's VoDZ address.
+    ''' </summary>
+    Friend IsVoDZ As Boolean
+
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click
         Me.DialogResult = Windows.Forms.DialogResult.OK
         Me.Close()
@@ -37,7 +43,7 @@ Public Class frmDownloadIncomingMsgToViewer
         If lstAccts.Count < 1 Then
             btnStahnout.Enabled = False
             txtID.Enabled = False
-            MsgBox("Neexistuje účet, přes který by bylo možné ověřovat datové schránky.", MsgBoxStyle.Exclamation, "Ověření datových schránek")
+            MsgBox("Neexistuje účet, přes který by bylo možné stahovat datové zprávy.", MsgBoxStyle.Exclamation, "Stažení datové zprávy")
         End If
     End Sub
 
@@ -64,7 +70,12 @@ Public Class frmDownloadIncomingMsgToViewer
             Exit Sub
         End Try
 
-        Dim downloadedMsg As Services.IncomingMessage = Operations.Operations_SignedMessageDownload(connector, txtID.Text, except)
+        Dim downloadedMsg As Services.IncomingMessage
+        If IsVoDZ Then
+            downloadedMsg = Operations.DownloadVODZ(connector, except, txtID.Text)
+        Else
+            downloadedMsg = Operations.Operations_SignedMessageDownload(connector, txtID.Text, except)
+        End If
         ' Download errors come back through except rather than being thrown.
         If Not except Is Nothing Then
             txtState.Text = except.Message

@@ -72,7 +72,9 @@ Public Class frmMain
 
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         'cislo verze 
-        lblVerzeCislo.Text = Assembly.GetEntryAssembly().GetName().Version.ToString
+        ' The program's own assembly: GetEntryAssembly is Nothing where the window runs hosted in
+        ' another application domain.
+        lblVerzeCislo.Text = Assembly.GetExecutingAssembly().GetName().Version.ToString
         ' The default start date is 90 days before today. All per-account downloads read the
         ' picker, so changing this changes all of them.
         DateTimePickerOdData.Value = Today.AddDays(-90)
@@ -80,10 +82,11 @@ Public Class frmMain
 
     ''' <summary>
     ''' This handler serves both the viewer button and the large-message button, so both open
-    ''' FormDownloadVODZ.
+    ''' the viewer; the large-message button makes it download a large (VoDZ) message.
     ''' </summary>
     Private Sub btnDownloadIncomingMsgToViewer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDownloadIncomingMsgToViewer.Click, ButtonVODZ.Click
-        Dim downloadVodzForm As New FormDownloadVODZ
+        Dim downloadVodzForm As New frmDownloadIncomingMsgToViewer
+        downloadVodzForm.IsVoDZ = sender Is ButtonVODZ
         downloadVodzForm.ShowDialog()
     End Sub
 

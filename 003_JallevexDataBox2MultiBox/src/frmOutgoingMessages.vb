@@ -60,7 +60,6 @@ Public Class frmOutgoingMessages
             btnDownload.Enabled = True
         End If
         If chckSelection.Checked Then chckSelection.Checked = False
-        chckSelection.Checked = True
         CheckUncheckAll(True)
     End Sub
 

@@ -34,6 +34,10 @@ Public Class frmOveritIDDatoveSchranky
         ' Cleared first so that a failed lookup never leaves the previous owner's details on
         ' screen.
         PropertyGrid1.SelectedObject = Nothing
+        If txtID.Text.Trim = "" Then
+            txtState.Text = "Nebylo zadáno ID datové schránky."
+            Exit Sub
+        End If
 
         ' The connector is created on the first lookup and reused for every later one.
         If _ci Is Nothing Then _ci = New Services.Connector(_acct)
@@ -41,6 +45,8 @@ Public Class frmOveritIDDatoveSchranky
 
         If Not ex Is Nothing Then
             txtState.Text = ex.Message
+        ElseIf l.Count < 1 Then
+            txtState.Text = "Datová schránka nebyla nalezena."
         Else
             txtState.Text = "OK"
             ' Only the first returned owner is shown.

@@ -48,6 +48,32 @@ Public Class frmSettings
         CertificateSelect()
     End Sub
     '---------------------------------------------------
+    ''' <summary>
+    ''' Lets the user pick a certificate from the current user's personal store (where the running
+    ''' values look it up), keeps its hash and shows it in txtCertDesc.
+    ''' </summary>
+    Private Sub CertificateSelect()
+        Dim store As New X509Store(StoreName.My, StoreLocation.CurrentUser)
+        Dim lst As New ListBox With {.Dock = DockStyle.Fill, .DisplayMember = "Subject"}
+        store.Open(OpenFlags.ReadOnly)
+        For Each c As X509Certificate2 In store.Certificates
+            lst.Items.Add(c)
+        Next
+        store.Close()
+
+        Dim dlg As New Form With {.Text = "Výběr certifikátu", .StartPosition = FormStartPosition.CenterParent, .Size = New Size(480, 260)}
+        Dim btn As New Button With {.Text = "Vybrat", .Dock = DockStyle.Bottom, .DialogResult = DialogResult.OK}
+        dlg.Controls.Add(lst)
+        dlg.Controls.Add(btn)
+        dlg.AcceptButton = btn
+        If dlg.ShowDialog(Me) = DialogResult.OK AndAlso lst.SelectedItem IsNot Nothing Then
+            Dim cert As X509Certificate2 = lst.SelectedItem
+            _config.CertHash = cert.GetCertHashString()
+            txtCertDesc.Text = cert.Subject & " (" & cert.Issuer & ", platnost do " & cert.NotAfter.ToShortDateString & ")"
+        End If
+        dlg.Dispose()
+    End Sub
+    '---------------------------------------------------
     Private Sub tsbAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tsbAdd.Click
         ActionAccountAdd()
     End Sub
@@ -91,6 +117,7 @@ Public Class frmSettings
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         ' Only the web service address is trimmed; the other fields are stored as typed.
         _config.WS = txtWS.Text.Trim
+        _config.CertType = cboCertType.SelectedIndex
         _config.ISDbPrefix = txtISDbPrefix.Text
         _config.UseProxy = chckUseProxy.Checked
         _config.ProxyServer = txtProxyServer.Text

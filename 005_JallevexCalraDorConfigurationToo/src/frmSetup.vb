@@ -94,9 +94,11 @@ Public Class frmSetup
                 End If
             Next
             ' Replaces the list, so a database typed earlier is kept only if it passes the check.
+            Dim chosen As String = cboDatabase.Text
             cboDatabase.DataSource = dt
             cboDatabase.DisplayMember = "name"
             cboDatabase.ValueMember = "name"
+            If cboDatabase.FindStringExact(chosen) >= 0 Then cboDatabase.SelectedIndex = cboDatabase.FindStringExact(chosen)
 
             Fncs.DBEngine.ConnectionPools.Close("Test")
             MsgBox("Test přihlášení k serveru byl úspěšný.", MsgBoxStyle.Information, Me.Text)

@@ -1,6 +1,3 @@
-Imports Jallevex.DataBox2
-Imports Xunit
-
 Public Class CoreRulesTests
 
     <Fact>

@@ -1,6 +1,3 @@
-Imports DataConnector.DataConnector
-Imports Xunit
-
 Public Class DataConnectorRulesTests
 
     <Fact>

@@ -1,9 +1,3 @@
-Imports System.Security.Cryptography.Pkcs
-Imports System.Security.Cryptography.X509Certificates
-Imports System.Text
-Imports Jallevex.DataBox2.Services
-Imports Xunit
-
 ' Rules of the ISDS clients (004) that need no server: reading signed answers, and the address
 ' Connector gives each client.
 Public Class ServicesTests

@@ -9,6 +9,10 @@ Public Class SqlServerFixture
     Public Const User As String = "tester"
     Public Const Password As String = "Heslo.123"
     Public Const Database As String = "StandInTest"
+    ''' <summary>
+    ''' The program's database, installed from 002_JallevexDataBox2/sql/JallevexDS.sql.
+    ''' </summary>
+    Public Const JallevexDb As String = "JallevexDS"
     Public ReadOnly Port As Integer
     Public ReadOnly DataFolder As String
     Private ReadOnly _server As Diagnostics.Process
@@ -57,8 +61,9 @@ GO
         l.Start()
         Port = CType(l.LocalEndpoint, Net.IPEndPoint).Port
         l.Stop()
-        Dim psi As New Diagnostics.ProcessStartInfo("mono", String.Format("""{0}"" --port {1} --data ""{2}"" --login {3}:{4} --script {5}=""{6}""",
-            IO.Path.Combine(root, "bin", "SqlServer.exe"), Port, DataFolder, User, Password, Database, scriptFile)) With {
+        Dim psi As New Diagnostics.ProcessStartInfo("mono", String.Format("""{0}"" --port {1} --data ""{2}"" --login {3}:{4} --script {5}=""{6}"" --script {7}=""{8}""",
+            IO.Path.Combine(root, "bin", "SqlServer.exe"), Port, DataFolder, User, Password, Database, scriptFile,
+            JallevexDb, IO.Path.Combine(root, "002_JallevexDataBox2", "sql", "JallevexDS.sql"))) With {
             .UseShellExecute = False, .RedirectStandardOutput = True}
         _server = Diagnostics.Process.Start(psi)
         Dim lines As New Text.StringBuilder

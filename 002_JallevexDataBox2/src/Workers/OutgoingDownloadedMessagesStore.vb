@@ -823,9 +823,9 @@ Namespace Workers
         ' The parameter order must match the stored procedure's parameter list. Optional flags
         ' without a value are passed as Nothing.
         params = New Object() {_dataBoxId, result.MsgId, acceptanceTimeMs,
-          deliveryTimeMs, result.Status, IIf(msgData.dmAllowSubstDelivery.HasValue, msgData.dmAllowSubstDelivery.Value, Nothing),
+          deliveryTimeMs, result.Status, msgData.dmAllowSubstDelivery,
           msgData.dmAnnotation, msgData.dmLegalTitleLaw, msgData.dmLegalTitlePar, msgData.dmLegalTitlePoint,
-          msgData.dmLegalTitleSect, msgData.dmLegalTitleYear, IIf(msgData.dmPersonalDelivery.HasValue, msgData.dmPersonalDelivery.Value, Nothing), msgData.dbIDRecipient,
+          msgData.dmLegalTitleSect, msgData.dmLegalTitleYear, msgData.dmPersonalDelivery, msgData.dbIDRecipient,
           msgData.dmRecipient, msgData.dmRecipientAddress, msgData.dmRecipientIdent, msgData.dmRecipientOrgUnit,
           msgData.dmRecipientOrgUnitNum, msgData.dmRecipientRefNumber, msgData.dbIDSender, msgData.dmSender,
           msgData.dmSenderAddress, msgData.dmSenderIdent, msgData.dmSenderOrgUnit, msgData.dmSenderOrgUnitNum,

@@ -55,6 +55,7 @@ Namespace Workers
             ' A foreground thread keeps the process alive until the work finishes or stops.
             _thrdWork.IsBackground = False
             _thrdWork.Name = "SendMessages_Work"
+            _interOp.WorkerBeginWork()
             _thrdWork.Start()
         End Sub
 

@@ -1,0 +1,96 @@
+' The setup program (005): frmSetup loads the saved file, checks the login and saves the file that
+' the main program reads.
+<Collection("SqlServer")>
+Public Class SetupProgramTests
+    Implements IDisposable
+
+    Private ReadOnly _db As SqlServerFixture
+    Private ReadOnly _configPath As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "JallevexDS.config")
+
+    Public Sub New(db As SqlServerFixture)
+        _db = db
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.File.Delete(_configPath)
+    End Sub
+
+    ''' <summary>
+    ''' Clicks the button and closes the message box it shows; returns the number of boxes shown.
+    ''' </summary>
+    Private Shared Function ClickClosingMessages(button As Windows.Forms.Button) As Integer
+        Dim shown As Integer = 0
+        Dim timer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler timer.Tick, Sub()
+                                   For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms
+                                       If f.Modal AndAlso Not TypeOf f Is Jallevex.CalraDor.ConfigurationTool.frmSetup Then
+                                           shown += 1
+                                           f.Close()
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+        timer.Start()
+        button.PerformClick()
+        timer.Stop()
+        Return shown
+    End Function
+
+    Private Function ShowSetup() As Jallevex.CalraDor.ConfigurationTool.frmSetup
+        Dim f As New Jallevex.CalraDor.ConfigurationTool.frmSetup
+        f.Show()
+        Return f
+    End Function
+
+    <Fact>
+    Public Sub SavedFileFillsTheFieldsOnLoad()
+        ConfigDB.StoreDBConfig(_db.Server, SqlServerFixture.JallevexDb, False, SqlServerFixture.User, SqlServerFixture.Password)
+        Using f = ShowSetup()
+            Assert.Equal(_db.Server, f.txtServer.Text)
+            Assert.Equal(SqlServerFixture.JallevexDb, f.cboDatabase.Text)
+            Assert.Equal(SqlServerFixture.User, f.txtUser.Text)
+            Assert.Equal(SqlServerFixture.Password, f.txtPwd.Text)
+            Assert.True(f.txtUser.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CheckListsOnlyDatabasesHoldingSettingsAndKeepsTheChosenOne()
+        Using f = ShowSetup()
+            f.txtServer.Text = _db.Server
+            f.txtUser.Text = SqlServerFixture.User
+            f.txtPwd.Text = SqlServerFixture.Password
+            f.cboDatabase.Text = SqlServerFixture.JallevexDb
+            Assert.Equal(1, ClickClosingMessages(f.btnCheck))
+            Dim names = CType(f.cboDatabase.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("name"))).ToList()
+            Assert.Contains(SqlServerFixture.JallevexDb, names)
+            Assert.DoesNotContain(SqlServerFixture.Database, names)
+            Assert.Equal(SqlServerFixture.JallevexDb, f.cboDatabase.Text)
+
+            ' A wrong login is told to the user and lists nothing; the check can be run again.
+            f.txtPwd.Text = "wrong"
+            f.cboDatabase.DataSource = Nothing
+            Assert.Equal(1, ClickClosingMessages(f.btnCheck))
+            Assert.Null(f.cboDatabase.DataSource)
+            f.txtPwd.Text = SqlServerFixture.Password
+            Assert.Equal(1, ClickClosingMessages(f.btnCheck))
+            Assert.NotNull(f.cboDatabase.DataSource)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OkWritesTheFileTheMainProgramReads()
+        Using f = ShowSetup()
+            f.txtServer.Text = _db.Server
+            f.cboDatabase.Text = SqlServerFixture.JallevexDb
+            f.txtUser.Text = SqlServerFixture.User
+            f.txtPwd.Text = SqlServerFixture.Password
+            f.btnOK.PerformClick()
+            Assert.Equal(Windows.Forms.DialogResult.OK, f.DialogResult)
+        End Using
+        Dim core As New Core(ConfigDB.LoadDBConfig(_configPath))
+        core.LoadConfig()
+        Assert.NotNull(core.Config)
+    End Sub
+
+End Class
