@@ -61,6 +61,8 @@ Public Class frmOutgoingMessages
         End If
         If chckSelection.Checked Then chckSelection.Checked = False
         CheckUncheckAll(True)
+        ' Once the Staženo filter has been used, the grid shows a filtered copy; it is built again.
+        If BindingSourceZpravy.DataSource IsNot _lst Then CheckBoxStazeno_CheckedChanged(Nothing, Nothing)
     End Sub
 
     ''' <summary>
@@ -160,18 +162,17 @@ Public Class frmOutgoingMessages
 
     ''' <summary>
     ''' The grid shows a new list built from _lst that holds the same items, so ticks made in the
-    ''' grid reach _lst. Later searches fill only _lst, though, and do not show here until this
-    ''' filter changes.
+    ''' grid reach _lst. In Zfo mode a message counts as downloaded when it has its ZFO.
     ''' </summary>
     Private Sub CheckBoxStazeno_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxStazeno.CheckStateChanged
         If CheckBoxStazeno.CheckState = CheckState.Checked Then
-            BindingSourceZpravy.DataSource = New BindingList(Of OutgoingDownloadedMessage)((From x In _lst Where x.ISIsMessageIn).ToList)
+            BindingSourceZpravy.DataSource = New BindingList(Of OutgoingDownloadedMessage)((From x In _lst Where If(_processType = ProcessDownloadTypeEnum.Zfo, x.HasZfo, x.ISIsMessageIn)).ToList)
         End If
         If CheckBoxStazeno.CheckState = CheckState.Indeterminate Then
             BindingSourceZpravy.DataSource = _lst
         End If
         If CheckBoxStazeno.CheckState = CheckState.Unchecked Then
-            BindingSourceZpravy.DataSource = New BindingList(Of OutgoingDownloadedMessage)((From x In _lst Where Not x.ISIsMessageIn).ToList)
+            BindingSourceZpravy.DataSource = New BindingList(Of OutgoingDownloadedMessage)((From x In _lst Where Not If(_processType = ProcessDownloadTypeEnum.Zfo, x.HasZfo, x.ISIsMessageIn)).ToList)
         End If
         BindingSourceZpravy.ResetBindings(True)
     End Sub

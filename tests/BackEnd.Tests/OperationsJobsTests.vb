@@ -40,7 +40,7 @@ Public Class OperationsJobsTests
 
     ''' <summary>An outbox item of the FO account for the PO box, with one file of the given size (none for 0); returns its ExternalId.</summary>
     Private Function Outbox(annotation As String, fileSize As Integer) As Integer
-        Dim id = CInt(Sql("INSERT INTO databoxPodatelna (Owner, IDRecipient, Annotation) VALUES (N'Jan Novák', @p0, @p1); SELECT scope_identity()", IsdsFixture.PoBox, annotation))
+        Dim id = CInt(Sql("INSERT INTO databoxPodatelna (Owner, IDRecipient, Annotation, PersonalDelivery) VALUES (N'Jan Novák', @p0, @p1, 1); SELECT scope_identity()", IsdsFixture.PoBox, annotation))
         If fileSize > 0 Then Sql("INSERT INTO databoxPodatelnaFiles (ExternalId, FileDescr, FileMetaType, MimeType, FileState, BinaryItem, FileOrgSize) VALUES (@p0, N'dopis.txt', N'main', N'text/plain', 0, @p1, @p2)", id, New Byte(fileSize - 1) {}, fileSize)
         Return id
     End Function
@@ -70,7 +70,11 @@ Public Class OperationsJobsTests
     End Sub
 
     Private Function Received(box As String) As List(Of String)
-        Return Operations.Info_GetListOfReceivedMessages(_f.Isds.Connect(box), Nothing, Today.AddDays(-1), Nothing, Nothing, "-1").Select(Function(r) r.dmID).ToList()
+        Return ReceivedRecords(box).Select(Function(r) r.dmID).ToList()
+    End Function
+
+    Private Function ReceivedRecords(box As String) As List(Of ISDSServices.WSDM_Info.tRecord)
+        Return Operations.Info_GetListOfReceivedMessages(_f.Isds.Connect(box), Nothing, Today.AddDays(-1), Nothing, Nothing, "-1")
     End Function
 
     <Fact>
@@ -79,7 +83,8 @@ Public Class OperationsJobsTests
         Click("sendButton")
         For Each ext In {small, large}
             Assert.Equal("OD", Sql("SELECT Stav FROM databoxPodatelna WHERE ExternalId = @p0", ext))
-            Assert.Contains(CStr(Sql("SELECT Id FROM databoxOutgoingMessages WHERE ExternalId = @p0 AND SendStav = 1", ext)), Received(IsdsFixture.PoBox))
+            Dim id = CStr(Sql("SELECT Id FROM databoxOutgoingMessages WHERE ExternalId = @p0 AND SendStav = 1", ext))
+            Assert.True(ReceivedRecords(IsdsFixture.PoBox).Single(Function(r) r.dmID = id).dmPersonalDelivery, "personal delivery")
         Next
     End Sub
 
@@ -157,6 +162,14 @@ Public Class OperationsJobsTests
             End Using
         Next
         Assert.Equal(1, Sql("SELECT count(*) FROM databoxOutgoingMessages WHERE Id = @p0 AND DataBoxId = @p1 AND HasZfo = 1 AND Zfo IS NOT NULL", id, IsdsFixture.PoBox))
+
+        ' The "Staženo" filter set before a search applies to the rows found; in Zfo mode it means "has its ZFO".
+        Using frm As New Jallevex.DataBox2.MultiBox.frmOutgoingMessages
+            frm.Init(Jallevex.DataBox2.MultiBox.ProcessDownloadTypeEnum.Zfo)
+            frm.Show()
+            DirectCast(frm.Controls.Find("CheckBoxStazeno", True)(0), Windows.Forms.CheckBox).CheckState = Windows.Forms.CheckState.Checked
+            Assert.Contains(Search(frm), Function(r) r.MsgId = id)
+        End Using
     End Sub
 
     <Fact>
