@@ -58,8 +58,6 @@ Public Class Fncs
     Private Shared tdesKey() As Byte = New Byte() {&H1, &H2, &H3, &H4, &H5, &H6, &H7, &H8, &H9, &HA, &HB, &HC, &HD, &HE, &HF, &H10, &H11, &H12, &H13, &H14, &H15, &H16, &H17, &H18}
     Private Shared tdesIV() As Byte = New Byte() {&H1, &H2, &H3, &H4, &H5, &H6, &H7, &H8}
     Private Shared tdes As New System.Security.Cryptography.TripleDESCryptoServiceProvider
-    Private Shared tdesDecryptor As System.Security.Cryptography.ICryptoTransform = tdes.CreateDecryptor(tdesKey, tdesIV)
-    Private Shared tdesEncryptor As System.Security.Cryptography.ICryptoTransform = tdes.CreateEncryptor(tdesKey, tdesIV)
 
     Public Shared Function DataDecrypt(ByVal inStream As Array) As IO.MemoryStream
 

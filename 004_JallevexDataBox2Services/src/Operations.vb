@@ -396,8 +396,6 @@ Public Class Operations
         Try
             System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
             System.Net.ServicePointManager.Expect100Continue = False
-            ' A set OVM flag is sent only with its Specified gate.
-            If input.dmEnvelope.dmOVM.HasValue Then input.dmEnvelope.dmOVMSpecified = True
             mdo = ci.CallWSOperations(False).CreateMessage(input)
             If mdo IsNot Nothing Then
                 If mdo.dmStatus.dmStatusCode <> "0000" Then fEx = New ISDSException(mdo.dmStatus.dmStatusCode, mdo.dmStatus.dmStatusMessage)
@@ -433,7 +431,7 @@ Public Class Operations
                 .dmLegalTitleSect = input.dmEnvelope.dmLegalTitleSect,
                 .dmLegalTitleYear = input.dmEnvelope.dmLegalTitleYear,
                 .dmOVM = input.dmEnvelope.dmOVM,
-                .dmOVMSpecified = input.dmEnvelope.dmOVM.HasValue,
+                .dmOVMSpecified = input.dmEnvelope.dmOVMSpecified,
                 .dmPersonalDelivery = input.dmEnvelope.dmPersonalDelivery,
                 .dmPersonalDeliverySpecified = input.dmEnvelope.dmPersonalDelivery.HasValue,
                 .dmRecipientIdent = input.dmEnvelope.dmRecipientIdent,

@@ -295,7 +295,7 @@ Namespace Workers
                 If IsDBNull(rowEnv("SenderOrgUnitNum")) = False Then .dmSenderOrgUnitNum = rowEnv("SenderOrgUnitNum")
                 If IsDBNull(rowEnv("SenderRefNumber")) = False Then .dmSenderRefNumber = rowEnv("SenderRefNumber")
                 If IsDBNull(rowEnv("ToHands")) = False Then .dmToHands = rowEnv("ToHands")
-                If IsDBNull(rowEnv("OVM")) = False Then .dmOVM = rowEnv("OVM")
+                If IsDBNull(rowEnv("OVM")) = False Then .dmOVM = rowEnv("OVM") : .dmOVMSpecified = True
             End With
 
             ' With no file rows, dmFiles stays Nothing, and SendAndFinalize then rejects the
