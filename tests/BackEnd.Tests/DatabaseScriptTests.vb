@@ -40,14 +40,7 @@ Public Class DatabaseScriptTests
 
     ''' <summary>A check or test data written beside the program, with values as @p0, @p1, …</summary>
     Private Function Sql(text As String, ParamArray values As Object()) As Object
-        Using c As New Data.SqlClient.SqlConnection("Data Source=" & _db.Server & ";Initial Catalog=" & SqlServerFixture.JallevexDb & ";User ID=" & SqlServerFixture.User & ";Password=" & SqlServerFixture.Password),
-              cmd As New Data.SqlClient.SqlCommand(text, c)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            c.Open()
-            Return cmd.ExecuteScalar()
-        End Using
+        Return SqlServerFixture.Scalar("Data Source=" & _db.Server & ";Initial Catalog=" & SqlServerFixture.JallevexDb & ";User ID=" & SqlServerFixture.User & ";Password=" & SqlServerFixture.Password, text, values)
     End Function
 
     <Fact>

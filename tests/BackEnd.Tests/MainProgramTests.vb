@@ -129,7 +129,7 @@ Public Class MainProgramTests
     End Sub
 
     ''' <summary>Runs act, answers the message box (Mono's MessageBoxForm) it shows; returns that box's text ("" when none showed).</summary>
-    Private Shared Function WithMsgBox(act As Action, Optional answer As Windows.Forms.DialogResult = Windows.Forms.DialogResult.OK) As String
+    Friend Shared Function WithMsgBox(act As Action, Optional answer As Windows.Forms.DialogResult = Windows.Forms.DialogResult.OK) As String
         Dim text As String = ""
         WithDialog("MessageBoxForm", Sub(d)
                                          text = CStr(d.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(d))

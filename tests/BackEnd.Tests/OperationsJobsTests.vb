@@ -29,13 +29,7 @@ Public Class OperationsJobsTests
     End Sub
 
     Private Function Sql(text As String, ParamArray values As Object()) As Object
-        Using c As New Data.SqlClient.SqlConnection(_cs), cmd As New Data.SqlClient.SqlCommand(text, c)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            c.Open()
-            Return cmd.ExecuteScalar()
-        End Using
+        Return SqlServerFixture.Scalar(_cs, text, values)
     End Function
 
     ''' <summary>An outbox item of the FO account for the PO box, with one file of the given size (none for 0); returns its ExternalId.</summary>

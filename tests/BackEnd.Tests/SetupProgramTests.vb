@@ -15,31 +15,21 @@ Public Class SetupProgramTests
         IO.File.Delete(_configPath)
     End Sub
 
-    ''' <summary>
-    ''' Clicks the button and closes the message box it shows; returns the number of boxes shown.
-    ''' </summary>
-    Private Shared Function ClickClosingMessages(button As Windows.Forms.Button) As Integer
-        Dim shown As Integer = 0
-        Dim timer As New Windows.Forms.Timer With {.Interval = 100}
-        AddHandler timer.Tick, Sub()
-                                   For Each f As Windows.Forms.Form In Windows.Forms.Application.OpenForms
-                                       If f.Modal AndAlso Not TypeOf f Is Jallevex.CalraDor.ConfigurationTool.frmSetup Then
-                                           shown += 1
-                                           f.Close()
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-        timer.Start()
-        button.PerformClick()
-        timer.Stop()
-        Return shown
-    End Function
-
     Private Function ShowSetup() As Jallevex.CalraDor.ConfigurationTool.frmSetup
         Dim f As New Jallevex.CalraDor.ConfigurationTool.frmSetup
         f.Show()
         Return f
+    End Function
+
+    Private Sub FillLogin(f As Jallevex.CalraDor.ConfigurationTool.frmSetup)
+        f.txtServer.Text = _db.Server
+        f.txtUser.Text = SqlServerFixture.User
+        f.txtPwd.Text = SqlServerFixture.Password
+        f.cboDatabase.Text = SqlServerFixture.JallevexDb
+    End Sub
+
+    Private Shared Function Check(f As Jallevex.CalraDor.ConfigurationTool.frmSetup) As String
+        Return MainProgramTests.WithMsgBox(AddressOf f.btnCheck.PerformClick)
     End Function
 
     <Fact>
@@ -57,11 +47,8 @@ Public Class SetupProgramTests
     <Fact>
     Public Sub CheckListsOnlyDatabasesHoldingSettingsAndKeepsTheChosenOne()
         Using f = ShowSetup()
-            f.txtServer.Text = _db.Server
-            f.txtUser.Text = SqlServerFixture.User
-            f.txtPwd.Text = SqlServerFixture.Password
-            f.cboDatabase.Text = SqlServerFixture.JallevexDb
-            Assert.Equal(1, ClickClosingMessages(f.btnCheck))
+            FillLogin(f)
+            Assert.Contains("úspěšný", Check(f))
             Dim names = CType(f.cboDatabase.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) CStr(r("name"))).ToList()
             Assert.Contains(SqlServerFixture.JallevexDb, names)
             Assert.DoesNotContain(SqlServerFixture.Database, names)
@@ -70,10 +57,10 @@ Public Class SetupProgramTests
             ' A wrong login is told to the user and lists nothing; the check can be run again.
             f.txtPwd.Text = "wrong"
             f.cboDatabase.DataSource = Nothing
-            Assert.Equal(1, ClickClosingMessages(f.btnCheck))
+            Assert.Contains("selhal", Check(f))
             Assert.Null(f.cboDatabase.DataSource)
             f.txtPwd.Text = SqlServerFixture.Password
-            Assert.Equal(1, ClickClosingMessages(f.btnCheck))
+            Assert.Contains("úspěšný", Check(f))
             Assert.NotNull(f.cboDatabase.DataSource)
         End Using
     End Sub
@@ -81,10 +68,7 @@ Public Class SetupProgramTests
     <Fact>
     Public Sub OkWritesTheFileTheMainProgramReads()
         Using f = ShowSetup()
-            f.txtServer.Text = _db.Server
-            f.cboDatabase.Text = SqlServerFixture.JallevexDb
-            f.txtUser.Text = SqlServerFixture.User
-            f.txtPwd.Text = SqlServerFixture.Password
+            FillLogin(f)
             f.btnOK.PerformClick()
             Assert.Equal(Windows.Forms.DialogResult.OK, f.DialogResult)
         End Using

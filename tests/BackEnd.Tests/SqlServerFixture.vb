@@ -83,6 +83,19 @@ GO
         End Get
     End Property
 
+    ''' <summary>
+    ''' Runs a check or test data on a database of the stand-in, with values as @p0, @p1, …
+    ''' </summary>
+    Public Shared Function Scalar(connectionString As String, text As String, ParamArray values As Object()) As Object
+        Using c As New Data.SqlClient.SqlConnection(connectionString), cmd As New Data.SqlClient.SqlCommand(text, c)
+            For i = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            c.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             _server.Kill()
