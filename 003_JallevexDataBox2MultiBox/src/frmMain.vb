@@ -68,6 +68,7 @@ Public Class frmMain
     Private Sub btnCheckIDDatabox_Click(sender As Object, e As EventArgs) Handles btnCheckIDDatabox.Click
         Dim frmSchranka As New frmOveritIDDatoveSchranky
         frmSchranka.ShowDialog()
+        frmSchranka.Dispose()
     End Sub
 
     Private Sub frmMain_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -88,6 +89,7 @@ Public Class frmMain
         Dim downloadVodzForm As New frmDownloadIncomingMsgToViewer
         downloadVodzForm.IsVoDZ = sender Is ButtonVODZ
         downloadVodzForm.ShowDialog()
+        downloadVodzForm.Dispose()
     End Sub
 
     Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
@@ -104,6 +106,7 @@ Public Class frmMain
     Private Sub btnZFOVODZ_Click(sender As Object, e As EventArgs) Handles btnZFO.Click
         Dim zfoVodzForm = New frmZFOVODZ
         zfoVodzForm.ShowDialog()
+        zfoVodzForm.Dispose()
     End Sub
 #End Region
 

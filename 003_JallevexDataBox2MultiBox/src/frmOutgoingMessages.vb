@@ -40,6 +40,9 @@ Public Class frmOutgoingMessages
         ' All rows are shown here, even though CheckBoxStazeno starts Unchecked, which would
         ' otherwise show only the not-stored rows.
         BindingSourceZpravy.DataSource = _lst
+        ' Bound again now that the source has its list, or Mono's grid leaves the cells empty.
+        dgv.DataSource = Nothing
+        dgv.DataSource = BindingSourceZpravy
     End Sub
 
     Private Sub btnSearch_Click(sender As Object, e As EventArgs) Handles btnSearch.Click

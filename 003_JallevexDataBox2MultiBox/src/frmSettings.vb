@@ -91,6 +91,7 @@ Public Class frmSettings
 
         frm.Init(False, _config, Nothing)
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
     '---------------------------------------------------
     Private Sub ActionAccountEdit()
@@ -103,6 +104,7 @@ Public Class frmSettings
         ' show the edits.
         frm.Init(True, _config, dgv.SelectedRows(0).DataBoundItem)
         If (frm.ShowDialog() = DialogResult.OK) Then dgv.Refresh()
+        frm.Dispose()
     End Sub
     '---------------------------------------------------
     Private Sub ActionAccountDelete()
@@ -151,6 +153,7 @@ Public Class frmSettings
 
         frm.Init(_config.Accounts)
         frm.ShowDialog()
+        frm.Dispose()
     End Sub
     '---------------------------------------------------
     Private Sub tsbImport_Click(sender As Object, e As EventArgs) Handles tsbImport.Click
@@ -228,6 +231,7 @@ Public Class frmSettings
         ' this method.
         frm.Init(newaccts, _config.Accounts)
         If (frm.ShowDialog() = DialogResult.OK) Then Me.Refresh()
+        frm.Dispose()
     End Sub
     '---------------------------------------------------
 End Class

@@ -19,7 +19,17 @@ Public Class Box
     Public Property pnLastName As String
     Public Property ic As String
     Public Property biDate As Date?
-    Public Property address As String
+    Public Property adCity As String
+    Public Property adStreet As String
+    Public Property adNumberInStreet As String
+    Public Property adNumberInMunicipality As String
+    Public Property adZipCode As String
+    Public Property adState As String
+
+    ''' <summary>The owner's address as messages show it, e.g. "Lipová 12, 60200 Brno".</summary>
+    Public Function Address() As String
+        Return adStreet & " " & If(adNumberInStreet, adNumberInMunicipality) & ", " & adZipCode & " " & adCity
+    End Function
 
     ''' <summary>The owner's name as messages show it.</summary>
     Public Function Name() As String

@@ -90,7 +90,8 @@ Public Class Store
             Case "FindDataBox"
                 Dim q As WSDB_Search.tDbOwnerInfo = CType(request, WSDB_Search.tFindDBInput).dbOwnerInfo
                 Dim found = State.Boxes.Where(Function(b) q Is Nothing OrElse String.IsNullOrEmpty(q.dbID) OrElse b.dbID = q.dbID).
-                    Select(Function(b) New WSDB_Search.tDbOwnerInfoExt With {.dbID = b.dbID, .ic = b.ic, .pnFirstName = b.pnFirstName, .pnLastName = b.pnLastName, .biDate = b.biDate,
+                    Select(Function(b) New WSDB_Search.tDbOwnerInfoExt With {.dbID = b.dbID, .ic = b.ic, .pnFirstName = b.pnFirstName, .pnLastName = b.pnLastName, .firmName = b.firmName, .biDate = b.biDate,
+                                                                           .adCity = b.adCity, .adStreet = b.adStreet, .adNumberInStreet = b.adNumberInStreet, .adNumberInMunicipality = b.adNumberInMunicipality, .adZipCode = b.adZipCode, .adState = b.adState,
                                                                            .dbType = CType([Enum].Parse(GetType(WSDB_Search.tDbType), b.dbType), WSDB_Search.tDbType)}).ToArray()
                 Dim st As New WSDB_Search.tDbReqStatus With {.dbStatusCode = If(found.Length = 0, "5001", "0000"),
                                                             .dbStatusMessage = If(found.Length = 0, "Žádná schránka neodpovídá zadání.", "Provedeno úspěšně."), .dbStatusRefNumber = ""}
@@ -173,10 +174,10 @@ Public Class Store
         State.NextMessageId += 1
         dm.dbIDSender = sb.dbID
         dm.dmSender = sb.Name()
-        dm.dmSenderAddress = sb.address
+        dm.dmSenderAddress = sb.Address()
         dm.dmSenderType = SenderType(sb.dbType)
         dm.dmRecipient = rb.Name()
-        dm.dmRecipientAddress = rb.address
+        dm.dmRecipientAddress = rb.Address()
         dm.dmAmbiguousRecipient = False
         dm.dmAmbiguousRecipientSpecified = True
         dm.dmFiles = files

@@ -289,7 +289,9 @@ Public Class MainProgramTests
             id.Text = IsdsFixture.PoBox
             Ctl(Of Windows.Forms.Button)(frm, "btnDohledat").PerformClick()
             Xunit.Assert.Equal("OK", state.Text)
-            Xunit.Assert.Equal("27074358", DirectCast(grid.SelectedObject, Jallevex.DataBox2.Services.ISDSServices.WSDB_Search.tDbOwnerInfoExt).ic)
+            Dim found = DirectCast(grid.SelectedObject, Jallevex.DataBox2.Services.ISDSServices.WSDB_Search.tDbOwnerInfoExt)
+            Xunit.Assert.Equal("27074358", found.ic)
+            Xunit.Assert.Equal("Stavby Morava s.r.o.", found.firmName)
 
             For Each unknown In {"xxxxxxx", ""}
                 id.Text = unknown

@@ -151,6 +151,8 @@ Public Class OperationsJobsTests
                 frm.Show()
                 Dim row = Search(frm).Single(Function(r) r.MsgId = id)
                 Assert.True(row.ChckDownload, type.ToString() & " ticked")
+                Dim dgv = DirectCast(frm.Controls.Find("dgv", True)(0), Windows.Forms.DataGridView)
+                Assert.Contains(dgv.Rows.Cast(Of Windows.Forms.DataGridViewRow)(), Function(r) id.Equals(r.Cells("colId").Value))
                 Run(Sub() DirectCast(frm.Controls.Find("btnDownload", True)(0), Windows.Forms.Button).PerformClick())
                 If type = Jallevex.DataBox2.MultiBox.ProcessDownloadTypeEnum.Message Then Assert.True(Search(frm).Single(Function(r) r.MsgId = id).ISIsMessageIn, "stored")
             End Using

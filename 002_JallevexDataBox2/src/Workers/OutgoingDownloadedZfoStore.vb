@@ -273,11 +273,16 @@ Partial Public Class OutgoingDownloadedZfoStore
             End SyncLock
         End Sub
         ''' <summary>
-        ''' This only sets the flag and does not signal the event. The consumer sees it the next
-        ''' time it wakes and takes the lock.
+        ''' Sets the flag and wakes the consumer, which may already wait with an empty queue.
         ''' </summary>
         Friend Sub OpComplete()
             _isDownloadComplete = True
+            If _are IsNot Nothing Then
+                Try
+                    _are.Set()
+                Catch ex As Exception
+                End Try
+            End If
         End Sub
         Private Sub Close()
             ' Close is reached only from the thread's Finally. After it, AddResult rejects items
@@ -427,6 +432,12 @@ Partial Public Class OutgoingDownloadedZfoStore
         End Sub
         Friend Sub OpComplete()
             _isComplete = True
+            If _are IsNot Nothing Then
+                Try
+                    _are.Set()
+                Catch ex As Exception
+                End Try
+            End If
         End Sub
         Private Sub Close()
             If _closed Then Exit Sub

@@ -125,7 +125,21 @@ Namespace ISDSServices.WSDB_Search
         
         Private pnLastNameField As String
         
+        Private firmNameField As String
+        
         Private biDateField As System.Nullable(Of Date)
+        
+        Private adCityField As String
+        
+        Private adStreetField As String
+        
+        Private adNumberInStreetField As String
+        
+        Private adNumberInMunicipalityField As String
+        
+        Private adZipCodeField As String
+        
+        Private adStateField As String
         
         '''<remarks/>
         <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
@@ -183,6 +197,17 @@ Namespace ISDSServices.WSDB_Search
         End Property
         
         '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property firmName() As String
+            Get
+                Return Me.firmNameField
+            End Get
+            Set
+                Me.firmNameField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
         <System.Xml.Serialization.XmlElementAttribute(DataType:="date", IsNullable:=true)>  _
         Public Property biDate() As System.Nullable(Of Date)
             Get
@@ -190,6 +215,72 @@ Namespace ISDSServices.WSDB_Search
             End Get
             Set
                 Me.biDateField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property adCity() As String
+            Get
+                Return Me.adCityField
+            End Get
+            Set
+                Me.adCityField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property adStreet() As String
+            Get
+                Return Me.adStreetField
+            End Get
+            Set
+                Me.adStreetField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property adNumberInStreet() As String
+            Get
+                Return Me.adNumberInStreetField
+            End Get
+            Set
+                Me.adNumberInStreetField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property adNumberInMunicipality() As String
+            Get
+                Return Me.adNumberInMunicipalityField
+            End Get
+            Set
+                Me.adNumberInMunicipalityField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property adZipCode() As String
+            Get
+                Return Me.adZipCodeField
+            End Get
+            Set
+                Me.adZipCodeField = value
+            End Set
+        End Property
+        
+        '''<remarks/>
+        <System.Xml.Serialization.XmlElementAttribute(IsNullable:=true)>  _
+        Public Property adState() As String
+            Get
+                Return Me.adStateField
+            End Get
+            Set
+                Me.adStateField = value
             End Set
         End Property
     End Class
