@@ -93,10 +93,6 @@ Public Class Program
         Try
             Dim user As User = Login(ctx.Request.Headers("Authorization"))
             If user Is Nothing Then
-                ' The challenge closes its connection, body read, so the client sends its retry with
-                ' credentials on a new one: a retry on the kept-alive connection could go unanswered.
-                ctx.Request.InputStream.CopyTo(Stream.Null)
-                ctx.Response.KeepAlive = False
                 ctx.Response.StatusCode = 401
                 ctx.Response.AddHeader("WWW-Authenticate", "Basic realm=""ISDS""")
                 ctx.Response.Close()

@@ -229,11 +229,24 @@ Public Class MainProgramTests
         Using d As New Jallevex.DataBox2.MultiBox.frmAccountChange
             d.Init(True, cfg, cfg.Accounts.First(Function(a) a.DataBoxId = IsdsFixture.FoBox))
             d.Show()
-            Dim said = WithMsgBox(Sub() d.ButtonValid.PerformClick())
+            ' Mono's HttpWebRequest awaits parts of a request without ConfigureAwait(False), so a WCF call
+            ' made on a thread that holds the WinForms SynchronizationContext now and then posts its
+            ' continuation to that thread, which is blocked waiting for it, until the 30 s timeout. The
+            ' stand-in has answered by then; the check is clicked without that context.
+            Dim check = Function() WithMsgBox(Sub()
+                                                  Dim ui = Threading.SynchronizationContext.Current
+                                                  Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+                                                  Try
+                                                      d.ButtonValid.PerformClick()
+                                                  Finally
+                                                      Threading.SynchronizationContext.SetSynchronizationContext(ui)
+                                                  End Try
+                                              End Sub)
+            Dim said = check()
             Xunit.Assert.StartsWith("Platnost hesla do ", said)
             Xunit.Assert.Contains("2031", said)
             Ctl(Of Windows.Forms.TextBox)(d, "txtPwd").Text = "Spatne-heslo"
-            said = WithMsgBox(Sub() d.ButtonValid.PerformClick())
+            said = check()
             Xunit.Assert.StartsWith("Nesprávné přihlašovací údaje.", said)
         End Using
     End Sub
