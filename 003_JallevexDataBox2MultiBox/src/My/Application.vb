@@ -7,6 +7,8 @@ Namespace My
 
         Public Sub New()
             MyBase.New(Global.Microsoft.VisualBasic.ApplicationServices.AuthenticationMode.Windows)
+            ' Mono's HttpWebRequest awaits without ConfigureAwait(False): with the WinForms context, a synchronous WCF call on the UI thread can wait on itself until it times out
+            Global.System.Windows.Forms.WindowsFormsSynchronizationContext.AutoInstall = False
             Me.IsSingleInstance = False
             Me.EnableVisualStyles = True
             Me.ShutdownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
