@@ -41,9 +41,9 @@ Public Class Config
             If IsCopy Then Return
             If value Is Nothing Then value = ""
             ' Pads the password with "|" plus tildes up to 47 characters, so "abc" becomes
-            ' "abc|" and 43 tildes, or 94 UTF-16 bytes to encrypt. A value over 46 characters
-            ' gives a negative count, and New String throws.
-            Dim s = value + "|" + New String("~", 46 - value.Length)
+            ' "abc|" and 43 tildes, or 94 UTF-16 bytes to encrypt. A longer value keeps one
+            ' tilde, so the "|~" marker is still found.
+            Dim s = value + "|" + New String("~", Math.Max(1, 46 - value.Length))
             Dim b = System.Text.Encoding.Unicode.GetBytes(s)
             Dim encLen As Integer
             _pwdCrypted = Fncs.DataEncrypt(b, 0, b.Length, encLen).ToArray
@@ -266,6 +266,7 @@ Public Class Config
         If OK = 0 Then Return
         Dim dbConnector As New DatabaseConnector(core)
         dbConnector.Connect(ex)
+        If ex IsNot Nothing Then Throw ex
         If (OK And 1) <> 0 Then
             dbConnector.RawUpdate("databoxSettings",
                                   New SqlParam() {
@@ -380,7 +381,7 @@ Public Class ConfigAccount
             _pwd = value
             If value Is Nothing Then value = ""
             ' Same padding as Config.ProxyPwd. It always encrypts, whatever IsCopy says.
-            Dim s = value + "|" + New String("~", 46 - value.Length)
+            Dim s = value + "|" + New String("~", Math.Max(1, 46 - value.Length))
             Dim b = System.Text.Encoding.Unicode.GetBytes(s)
             Dim encLen As Integer
             _pwdCrypted = Fncs.DataEncrypt(b, 0, b.Length, encLen).ToArray
@@ -391,6 +392,7 @@ Public Class ConfigAccount
             Return _pwdCrypted
         End Get
         Set(value As Byte())
+            _pwdCrypted = value
             Dim ms = Fncs.DataDecrypt(value)
             Dim s = System.Text.Encoding.Unicode.GetString(ms.ToArray)
             ' Keeps the text before the first "|~" marker. Invalid data raises

@@ -35,7 +35,7 @@ Public Class Core
            Dim dbConnector As New DatabaseConnector(Me)
            dbConnector.Connect(ex)
            Try
-               _config = Config.LoadSettings(dbConnector)
+               If ex Is Nothing Then _config = Config.LoadSettings(dbConnector)
            Catch exLoad As Exception
                ex = exLoad
            End Try
@@ -82,7 +82,7 @@ Public Class Fncs
         newLen = memStr.Length
 
         cryptoStr.Close()
-        DataEncrypt = memStr
+        DataEncrypt = New IO.MemoryStream(memStr.ToArray)
         memStr = Nothing
     End Function
     Friend Shared Function GetSerializedStringFromStateChangesRecords(ByVal list As Dictionary(Of String, Integer)) As String
@@ -161,6 +161,11 @@ Public Class Fncs
 
         Dim gzs As New IO.Compression.GZipStream(ms, IO.Compression.CompressionMode.Decompress, True)
         decLen = gzs.Read(outByte, 0, deflatedLen)
+        Do While decLen < deflatedLen
+            Dim n As Integer = gzs.Read(outByte, decLen, deflatedLen - decLen)
+            If n = 0 Then Exit Do
+            decLen += n
+        Loop
         gzs.Close()
         gzs = Nothing
         ms.Close()

@@ -5,8 +5,8 @@ Public Class DataBoxManager
     Private Shared dbc As DatabaseConnector
 
     ''' <summary>
-    ''' Writes one row to databoxOperationLog, stamped with local time from Now. exception must
-    ''' not be Nothing, because GetExceptionText reads it directly.
+    ''' Writes one row to databoxOperationLog, stamped with local time from Now. A status with no
+    ''' exception leaves the Exception column empty.
     ''' </summary>
     Public Shared Sub StoreOperationStatus(dbc As DatabaseConnector, dataBoxId As String, operation As String, statusCode As String, statusMessage As String, statusRefNumber As String, messageId As String, messageTableName As String, exception As Exception, externalId As String)
         dbc.RawInsert("databoxOperationLog", {
@@ -16,7 +16,7 @@ Public Class DataBoxManager
                           New SqlParam("StatusCode", statusCode),
                           New SqlParam("RefNumber", statusRefNumber),
                           New SqlParam("Time", Now),
-                          New SqlParam("Exception", GetExceptionText(exception)),
+                          New SqlParam("Exception", If(exception Is Nothing, Nothing, GetExceptionText(exception))),
                           New SqlParam("ExternalId", externalId),
                           New SqlParam("DataBoxId", dataBoxId)
                       }, False, -2)

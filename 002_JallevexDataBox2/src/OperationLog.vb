@@ -139,8 +139,8 @@ Public Class OperationLog
             End If
         End SyncLock
 
-        ' Runs after the lock is released. Once the connector is dropped, later event writes fail
-        ' inside the Try and return False.
+        ' Close takes the lock itself, so an event write under way finishes first. Once the
+        ' connector is dropped, later event writes fail inside the Try and return False.
         Close()
         Return ok
     End Function
@@ -183,12 +183,12 @@ Public Class OperationLog
     Public Function OperationEventWrite(ByVal msgType As LoggerMsgTypeEnum, ByVal msgId As Integer, ByVal msg As String, ByVal ex As String) As Boolean
         Select Case msgType
             Case LoggerMsgTypeEnum.Error
-                _errorCount += 1
+                Threading.Interlocked.Increment(_errorCount)
             Case LoggerMsgTypeEnum.Warning
-                _warningsCount += 1
+                Threading.Interlocked.Increment(_warningsCount)
             ' A critical event counts as an error and also marks the operation as critical.
             Case LoggerMsgTypeEnum.Critical
-                _errorCount += 1 : _isCritical = True
+                Threading.Interlocked.Increment(_errorCount) : _isCritical = True
         End Select
 
         Return OperationEventWriteInternal(msgType, msgId, msg, ex)
@@ -199,11 +199,11 @@ Public Class OperationLog
         Dim exStr As String = Nothing
         Select Case msgType
             Case LoggerMsgTypeEnum.Error
-                _errorCount += 1
+                Threading.Interlocked.Increment(_errorCount)
             Case LoggerMsgTypeEnum.Warning
-                _warningsCount += 1
+                Threading.Interlocked.Increment(_warningsCount)
             Case LoggerMsgTypeEnum.Critical
-                _errorCount += 1 : _isCritical = True
+                Threading.Interlocked.Increment(_errorCount) : _isCritical = True
         End Select
 
         If ex IsNot Nothing Then
@@ -240,9 +240,9 @@ Public Class OperationLog
             Else
                 ' Severity 10 and below counts as a warning; 11 and above counts as an error.
                 If stmtEvent.Error.Class < 11 Then
-                    [type] = LoggerMsgTypeEnum.Warning : _warningsCount += 1
+                    [type] = LoggerMsgTypeEnum.Warning : Threading.Interlocked.Increment(_warningsCount)
                 Else
-                    [type] = LoggerMsgTypeEnum.Error : _errorCount += 1
+                    [type] = LoggerMsgTypeEnum.Error : Threading.Interlocked.Increment(_errorCount)
                 End If
 
                 msgId = stmtEvent.Error.Number : ex = stmtEvent.Error.Message
@@ -261,9 +261,11 @@ Public Class OperationLog
     ''' Safe to call more than once, because the connector reference is cleared.
     ''' </summary>
     Public Sub Close()
-        If _dataConnector IsNot Nothing Then
-            _dataConnector.Close()
-            _dataConnector = Nothing
-        End If
+        SyncLock _syncObj
+            If _dataConnector IsNot Nothing Then
+                _dataConnector.Close()
+                _dataConnector = Nothing
+            End If
+        End SyncLock
     End Sub
 End Class

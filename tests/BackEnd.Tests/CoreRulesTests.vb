@@ -44,6 +44,12 @@ Public Class CoreRulesTests
             Assert.NotEqual(data, enc)
             Assert.Equal(data, Fncs.DataDecrypt(enc).ToArray())
         Next
+        ' The returned stream is read from its start, as a stream is.
+        Dim encLen As Integer
+        Dim encStream = Fncs.DataEncrypt(data, 0, data.Length, encLen)
+        Dim read(encLen - 1) As Byte
+        Assert.Equal(encLen, encStream.Read(read, 0, encLen))
+        Assert.Equal(data, Fncs.DataDecrypt(read).ToArray())
     End Sub
 
     <Fact>

@@ -239,6 +239,28 @@ Public Class DatabaseScriptTests
     End Sub
 
     <Fact>
+    Public Sub LoadingAndStoringSettingsReportTheLostConnection()
+        ' The database takes the pool's first connection, then drops the next ones, as a server going away.
+        Dim gate As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        Dim inner, outer As Net.Sockets.TcpClient
+        gate.Start()
+        Task.Run(Sub()
+                     inner = gate.AcceptTcpClient()
+                     outer = New Net.Sockets.TcpClient("127.0.0.1", _db.Port)
+                     inner.GetStream().CopyToAsync(outer.GetStream())
+                     outer.GetStream().CopyToAsync(inner.GetStream())
+                     Do : gate.AcceptTcpClient().Close() : Loop
+                 End Sub)
+        Dim core As New Core(StorageTypeEnum.dataConnector, "127.0.0.1," & CType(gate.LocalEndpoint, Net.IPEndPoint).Port, SqlServerFixture.JallevexDb, False, SqlServerFixture.User, SqlServerFixture.Password)
+        Assert.Throws(Of Data.SqlClient.SqlException)(Sub() core.LoadConfig())
+        Dim cfg As New Config With {.WS = "http://127.0.0.1:1/", .ProxyPwd = ""}
+        Dim cp = cfg.GetCopy()
+        cp.WS = "http://127.0.0.1:2/"
+        Assert.Throws(Of Data.SqlClient.SqlException)(Sub() cfg.StoreChanges(core, cp))
+        gate.Stop() : inner.Close() : outer.Close()
+    End Sub
+
+    <Fact>
     Public Sub OperationLogWritesItsRowAndEvents()
         Dim log = OperationLog.CreateLog(_core, "Operace " & _box)
         Assert.True(log.WriteBegin("box=" & _box))
@@ -263,5 +285,8 @@ Public Class DatabaseScriptTests
                             "AND StatusCode = N'0000' AND RefNumber = N'ref-1' AND ExternalId = N'17' AND Time IS NOT NULL", _box))
         ' the exception with its inner one below a dashed line
         Assert.Matches("(?s)vnější.*-----------.*vnitřní", CStr(Sql("SELECT Exception FROM databoxOperationLog WHERE DataBoxId = @p0", _box)))
+        ' a status with no exception
+        DataBoxManager.StoreOperationStatus(_dbc, _box, "SendMessage", "0000", "Provedeno", "ref-2", "5002", "databoxOutgoingMessages", Nothing, "18")
+        Assert.Equal(1, Sql("SELECT count(*) FROM databoxOperationLog WHERE DataBoxId = @p0 AND MessageId = N'5002' AND Exception IS NULL", _box))
     End Sub
 End Class
