@@ -81,6 +81,7 @@ CREATE TABLE databoxOperationLog (
     MessageId nvarchar(255) NULL,
     Operation nvarchar(255) NULL,
     StatusCode nvarchar(255) NULL,
+    StatusMessage nvarchar(max) NULL,
     RefNumber nvarchar(255) NULL,
     Time datetime NOT NULL,
     Exception nvarchar(max) NULL,

@@ -14,6 +14,7 @@ Public Class DataBoxManager
                           New SqlParam("MessageId", messageId),
                           New SqlParam("Operation", operation),
                           New SqlParam("StatusCode", statusCode),
+                          New SqlParam("StatusMessage", statusMessage),
                           New SqlParam("RefNumber", statusRefNumber),
                           New SqlParam("Time", Now),
                           New SqlParam("Exception", If(exception Is Nothing, Nothing, GetExceptionText(exception))),
