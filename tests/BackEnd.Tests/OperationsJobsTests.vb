@@ -123,6 +123,52 @@ Public Class OperationsJobsTests
         Assert.NotNull(Sql("SELECT Events FROM databoxIncomingMessages WHERE Id = @p0 AND DeliveryInfo IS NOT NULL", id))
     End Sub
 
+    ''' <summary>Runs a worker without a window until it ends; returns the state it ended in.</summary>
+    Private Shared Function EndState(create As Func(Of InterOpObject, IOperationWorker)) As WorkerWorkStateEnum
+        Dim interOp As New InterOpObject(Jallevex.DataBox2.MultiBox.Program.DataBoxInstance, Nothing, Nothing, False, False, False, Nothing)
+        Dim fEx As Exception = Nothing
+        create(interOp).Start(fEx)
+        Assert.Null(fEx)
+        Assert.True(interOp.WaitForEnd.WaitOne(60000), "ended")
+        Return interOp.State
+    End Function
+
+    <Fact>
+    Public Sub FailedReceiveAndDeliveryInfoRunsAreNotReportedAsSuccess()
+        SetAccounts("Spatne-heslo")
+        Dim box = IsdsFixture.FoBox, since As Date? = Today.AddDays(-1)
+        For Each create In New Func(Of InterOpObject, IOperationWorker)() {
+                Function(i) New Workers.IncomingDownloadMessages(i, box, since, Nothing, Nothing, "-1", True),
+                Function(i) New Workers.DeliveryInfoOfAllIncommingMessages(i, box, since, Nothing, Nothing, "-1"),
+                Function(i) New Workers.DeliveryInfoOfAllSentMessages(i, box, since, Nothing),
+                Function(i) New Workers.DeliveryInfoOfChanges(i, box, since, Nothing)}
+            Assert.NotEqual(WorkerWorkStateEnum.CompleteOk, EndState(create))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ReceiveAndDeliveryInfoRunsCloseTheirDatabaseSessions()
+        _f.Isds.Send(IsdsFixture.PoBox, IsdsFixture.FoBox, "Přijatá", "text")
+        _f.Isds.Send(IsdsFixture.FoBox, IsdsFixture.PoBox, "Odeslaná", "text")
+        Dim pool = Jallevex.DataBox2.MultiBox.Program.DataBoxInstance.ConfigDB.PoolDS
+        For Each button In {"btnReceiveIncomingMessages", "Button1", "btnDeliveryInfo", "btnDeliveryInfoChanges"}
+            Dim before = pool.CurrentSessionCount
+            Click(button)
+            Assert.True(before = pool.CurrentSessionCount, button)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MessageWithoutFilesIsReceived()
+        Dim input As New ISDSServices.WSDM_Operations.tMessageCreateInput With {
+            .dmEnvelope = New ISDSServices.WSDM_Operations.tMessageCreateInputDmEnvelope With {.dbIDRecipient = IsdsFixture.FoBox, .dmAnnotation = "Bez souborů"}}
+        Dim ex As Exception = Nothing
+        Dim id = Operations.Operations_CreateMessage(_f.Isds.Connect(IsdsFixture.PoBox), input, ex)
+        Assert.Null(ex)
+        Click("btnReceiveIncomingMessages")
+        Assert.Equal(1, Sql("SELECT count(*) FROM databoxIncomingMessages WHERE Id = @p0", id))
+    End Sub
+
     <Fact>
     Public Sub DoAllSendsReceivesAndStoresDeliveryInfos()
         Dim ext = Outbox("Vše", 10)

@@ -180,7 +180,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
 
         Finally
             _log.WriteEnd(_opMessage)
-            _interOp.WorkerFinishedWork(_opState Or Not _callStop, _opMessage, _opException)
+            _interOp.WorkerFinishedWork(_opState AndAlso Not _callStop, _opMessage, _opException)
         End Try
     End Sub
 
@@ -350,7 +350,14 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
             _nothingToDo = True
         Finally
-            _thrdDownloadARE.Set()
+            If Not _dbConnectorVerify Is Nothing Then _dbConnectorVerify.Close()
+            ' An early exit has already set the event, and ThrdWork may have closed it since.
+            If Not _thrdDownloadARE Is Nothing Then
+                Try
+                    _thrdDownloadARE.Set()
+                Catch ex2 As Exception
+                End Try
+            End If
         End Try
     End Sub
 
@@ -480,6 +487,8 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
             _opException = sex
             _opState = False
             _callStopInternal = True
+            ' The store thread may wait on its queue; completion wakes it to see the stop.
+            ThrdStoreResultComplete()
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo stahování doručenek příchozích zpráv.")
             _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo stahování doručenek příchozích zpráv.", sex)
         Finally

@@ -176,7 +176,7 @@ Namespace Workers
         End Try
       Finally
         _log.WriteEnd(_opMessage)
-        _interOp.WorkerFinishedWork(_opState Or (_callStop = False), _opMessage, _opException)
+        _interOp.WorkerFinishedWork(_opState AndAlso (_callStop = False), _opMessage, _opException)
       End Try
     End Sub
 
@@ -332,7 +332,14 @@ Namespace Workers
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
         _nothingToDo = True
       Finally
-        _thrdDownloadARE.Set()
+        If _dbConnectorVerify IsNot Nothing Then _dbConnectorVerify.Close()
+        ' An early return has already set the event, and ThrdWork may have closed it since.
+        If _thrdDownloadARE IsNot Nothing Then
+          Try
+            _thrdDownloadARE.Set()
+          Catch exx As Exception
+          End Try
+        End If
       End Try
     End Sub
 
@@ -461,8 +468,10 @@ Namespace Workers
         _opMessage = "Selhalo stahování doručenek odchozích zpráv."
         _opException = fex
         _opState = False
-        ' Tells the store thread to stop without reporting a user stop.
+        ' Tells the store thread to stop without reporting a user stop; completion wakes it if it
+        ' waits on its queue.
         _callStopInternal = True
+        ThrdStoreResultComplete()
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo stahování doručenek odchozích zpráv.")
         _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, "Selhalo stahování doručenek odchozích zpráv.", fex)
       Finally
@@ -590,7 +599,12 @@ Namespace Workers
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo ukládání doručenek odchozích zpráv.")
         _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, "Selhalo ukládání doručenek odchozích zpráv.", fex)
       Finally
-        _thrdStoreDeliveryARE.Set()
+        If _thrdStoreDeliveryARE IsNot Nothing Then
+          Try
+            _thrdStoreDeliveryARE.Set()
+          Catch exx As Exception
+          End Try
+        End If
       End Try
     End Sub
 

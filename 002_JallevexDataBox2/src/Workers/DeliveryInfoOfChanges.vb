@@ -177,7 +177,7 @@ Partial Public Class DeliveryInfoOfChanges
             Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, Me._opMessage, ex)
         Finally
             Me._log.WriteEnd(Me._opMessage)
-            Me._interOp.WorkerFinishedWork(Me._opState Or Not Me._callStop, Me._opMessage, Me._opException)
+            Me._interOp.WorkerFinishedWork(Me._opState AndAlso Not Me._callStop, Me._opMessage, Me._opException)
         End Try
     End Sub
 
@@ -342,7 +342,16 @@ Partial Public Class DeliveryInfoOfChanges
             Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, Me._opMessage)
             Me._nothingToDo = True
         Finally
-            Me._thrdDownloadARE.Set()
+            If Me._dbConnectorVerify IsNot Nothing Then
+                Me._dbConnectorVerify.Close()
+            End If
+            ' An early exit has already set the event, and ThrdWork may have closed it since.
+            If Me._thrdDownloadARE IsNot Nothing Then
+                Try
+                    Me._thrdDownloadARE.Set()
+                Catch setEx As Exception
+                End Try
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -452,6 +461,10 @@ Partial Public Class DeliveryInfoOfChanges
                 conn.Close()
             End If
         Catch ex As Exception
+            Try
+                If conn IsNot Nothing Then conn.Close()
+            Catch closeEx As Exception
+            End Try
             Me._opMessage = "Selhalo stahování doručenky odchozí zprávy."
             Me._opException = ex
             Me._opState = False
@@ -580,7 +593,12 @@ Partial Public Class DeliveryInfoOfChanges
             Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo ukládání změnových doručenek odchozíh zpráv.")
             Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, "Selhalo ukládání změnových doručenek odchozíh zpráv.", ex)
         Finally
-            Me._thrdStoreDeliveryARE.Set()
+            If Me._thrdStoreDeliveryARE IsNot Nothing Then
+                Try
+                    Me._thrdStoreDeliveryARE.Set()
+                Catch setEx As Exception
+                End Try
+            End If
         End Try
     End Sub
 

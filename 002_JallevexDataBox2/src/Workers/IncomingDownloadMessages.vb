@@ -209,7 +209,7 @@ Partial Public Class IncomingDownloadMessages
             _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
         Finally
             _log.WriteEnd(_opMessage)
-            _interOp.WorkerFinishedWork(_opState Or Not _callStop, _opMessage, _opException)
+            _interOp.WorkerFinishedWork(_opState AndAlso Not _callStop, _opMessage, _opException)
         End Try
 
     End Sub
@@ -353,7 +353,14 @@ Partial Public Class IncomingDownloadMessages
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
             _nothingToDo = True
         Finally
-            _thrdDownloadARE.Set()
+            If _dbConnectorVerify IsNot Nothing Then _dbConnectorVerify.Close()
+            ' An early exit has already set the event, and ThrdWork may have closed it since.
+            If _thrdDownloadARE IsNot Nothing Then
+                Try
+                    _thrdDownloadARE.Set()
+                Catch ex As Exception
+                End Try
+            End If
         End Try
     End Sub
     ''' <summary>
@@ -583,12 +590,16 @@ Partial Public Class IncomingDownloadMessages
             _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Bylo staženo " & CStr(counter) & " příchozích zpráv.", Nothing)
             If conn IsNot Nothing Then conn.Close()
         Catch ex As Exception
+            If conn IsNot Nothing Then conn.Close()
             _opException = ex
             _opMessage = "Selhalo stahování příchozí zprávy."
             _opState = False
             _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
             _nothingToDo = True
+            ' The store thread may wait on its queue; completion lets it store what is queued and
+            ' end.
+            ThrdStoreResultComplete()
         Finally
             _thrdDownloadDeliveryARE.Set()
         End Try
@@ -709,7 +720,12 @@ Partial Public Class IncomingDownloadMessages
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, _opMessage)
             _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
         Finally
-            _thrdStoreDeliveryARE.Set()
+            If _thrdStoreDeliveryARE IsNot Nothing Then
+                Try
+                    _thrdStoreDeliveryARE.Set()
+                Catch ex As Exception
+                End Try
+            End If
         End Try
     End Sub
     Public Sub StoreIncomingMessageToDB(result As VerifiedItemInfo, dbConnector As DatabaseConnector, ByRef connector As Services.Connector, ByRef fEx As Exception)
@@ -775,7 +791,7 @@ Partial Public Class IncomingDownloadMessages
 
             With result.IncomingMessage.ReturnedMessage
                 With .dmDm
-                    Dim stw As New List(Of String)(result.IncomingMessage.ReturnedMessage.dmDm.dmFiles.Length)
+                    Dim stw As New List(Of String)(If(.dmFiles Is Nothing, 0, .dmFiles.Length))
                     If .dmFiles IsNot Nothing Then
                         For Each fil As Services.ISDSServices.WSDM_Operations.tFilesArrayDmFile In result.IncomingMessage.ReturnedMessage.dmDm.dmFiles
                             ' A duplicate description gets a suffix that counts the earlier files
@@ -788,7 +804,7 @@ Partial Public Class IncomingDownloadMessages
                                 fil.dmFileDescr = IO.Path.GetFileNameWithoutExtension(fil.dmFileDescr) & "_" & c1.ToString & IO.Path.GetExtension(fil.dmFileDescr)
                             End If
                             Dim uf As String = Nothing
-                            Dim ob As Integer
+                            Dim ob As Integer = 0
                             Dim content As Byte() = Nothing
                             Dim state2 As ZfoPackStateEnum
                             Dim name As String
