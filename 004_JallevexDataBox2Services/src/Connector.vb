@@ -252,6 +252,12 @@ Public Class Connector
         If _objWSSearch IsNot Nothing Then
             _objWSSearch = Nothing
         End If
+        If _objWSOperations IsNot Nothing Then
+            _objWSOperations = Nothing
+        End If
+        If _objWSVoDZ IsNot Nothing Then
+            _objWSVoDZ = Nothing
+        End If
         _internalCI = Nothing
 
     End Sub

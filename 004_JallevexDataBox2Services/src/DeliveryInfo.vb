@@ -12,6 +12,7 @@ Public Class DeliveryInfo
     Private _delivery As WSDM_Info.tDelivery
     Private _opStatus As WSDM_Info.tStatus
     Private _signature As Byte()
+    Private Shared ReadOnly _dmSerializer As New System.Xml.Serialization.XmlSerializer(GetType(WSDM_Info.tDeliveryDmDm), New System.Xml.Serialization.XmlRootAttribute("dmDm") With {.Namespace = "http://isds.czechpoint.cz/v20"})
 
 
     Public Sub New()
@@ -67,6 +68,11 @@ Public Class DeliveryInfo
         Dim d As XDocument = XDocument.Parse(xmlStr)
         Dim info As New WSDM_Info.tDelivery()
         Dim dmDelivery As XElement = d.Root.Element(ns + "dmDelivery")
+        ' The envelope dmDm is in the v20 namespace and is read as the service type is.
+        Dim nsDm As XNamespace = "http://isds.czechpoint.cz/v20"
+        If dmDelivery.Element(nsDm + "dmDm") IsNot Nothing Then
+            info.dmDm = CType(_dmSerializer.Deserialize(dmDelivery.Element(nsDm + "dmDm").CreateReader()), WSDM_Info.tDeliveryDmDm)
+        End If
         tmp = dmDelivery.Element(ns + "dmAcceptanceTime").Value
         ' An empty element leaves the time Nothing. CDate parses by the current culture's rules.
         If Not String.IsNullOrEmpty(tmp) Then
@@ -86,17 +92,17 @@ Public Class DeliveryInfo
         End If
         'Optional
         If dmDelivery.Element(ns + "dmHash") IsNot Nothing Then
-            ' Value holds the UTF-8 bytes of the element text as written, with no Base64 decoding.
+            ' Value holds the Base64-decoded element text, as the unsigned answer gives it.
             ' The algorithm attribute must be present or this throws.
             info.dmHash = New WSDM_Info.tHash() With {
-                .Value = Encoding.UTF8.GetBytes(dmDelivery.Element(ns + "dmHash").Value),
+                .Value = Convert.FromBase64String(dmDelivery.Element(ns + "dmHash").Value),
                 .algorithm = dmDelivery.Element(ns + "dmHash").Attribute("algorithm").Value
             }
         End If
 
         info.dmMessageStatus = dmDelivery.Element(ns + "dmMessageStatus").Value
-        ' The same rule applies here: the bytes of the text, not decoded.
-        info.dmQTimestamp = Encoding.UTF8.GetBytes(dmDelivery.Element(ns + "dmQTimestamp").Value)
+        ' The same rule applies here: the Base64 text, decoded.
+        info.dmQTimestamp = Convert.FromBase64String(dmDelivery.Element(ns + "dmQTimestamp").Value)
 
         Dim tmpEvents As New List(Of WSDM_Info.tEvent)
         ' Every child is taken regardless of its name, and each needs both event elements. Event

@@ -627,8 +627,12 @@ Public Class Operations
             End Try
         Finally
             ' Close runs whether or not the call succeeded, so the channel is released before the
-            ' response is examined.
-            bmCall.Close()
+            ' response is examined. A faulted channel cannot be closed and is aborted instead.
+            If bmCall.State = CommunicationState.Faulted Then
+                bmCall.Abort()
+            Else
+                bmCall.Close()
+            End If
         End Try
 
         If bm IsNot Nothing Then

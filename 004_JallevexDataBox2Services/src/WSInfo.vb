@@ -47,6 +47,7 @@ Public Class WSInfo
                 End If
             End If
 
+            _lastAuthenticationTime = DateTime.Now
             Connected = True
         End If
 

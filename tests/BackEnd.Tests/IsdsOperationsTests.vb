@@ -66,4 +66,19 @@ Public Class IsdsOperationsTests
         Xunit.Assert.True(info.AcceptanceTime.HasValue)
         Xunit.Assert.StartsWith("EV1:", info.Events.dmEvent.Last().dmEventDescr)
     End Sub
+
+    <Xunit.Fact>
+    Public Sub SignedDeliveryInfoGivesWhatTheUnsignedOneGives()
+        Dim id = _isds.Send(IsdsFixture.FoBox, IsdsFixture.PoBox, "Oznámení", "Text oznámení")
+        Dim ex As Exception = Nothing
+        Dim plain = Jallevex.DataBox2.Services.Operations.Info_GetDeliveryInfo(_isds.Connect(IsdsFixture.FoBox), id, False, ex)
+        Xunit.Assert.Null(ex)
+        Dim signed = Jallevex.DataBox2.Services.Operations.Info_GetDeliveryInfo(_isds.Connect(IsdsFixture.FoBox), id, True, ex)
+        Xunit.Assert.Null(ex)
+
+        Xunit.Assert.Equal(plain.HashValue, signed.HashValue)
+        Xunit.Assert.Equal(plain.QTimestamp, signed.QTimestamp)
+        Xunit.Assert.NotNull(plain.Dm)
+        Xunit.Assert.NotNull(signed.Dm)
+    End Sub
 End Class

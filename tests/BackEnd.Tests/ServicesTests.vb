@@ -138,4 +138,12 @@ Public Class ServicesTests
         Assert.Equal("https://ws1.mojedatovaschranka.cz/DS/dx", prod.CallWSInfo(True).Url)
     End Sub
 
+    <Fact>
+    Public Sub ClientsStayConnectedAfterConnect()
+        Dim c As New Connector(New Account With {.WSValue = "http://127.0.0.1:8081/"})
+
+        Assert.True(c.CallWSInfo(True).Connected)
+        Assert.True(c.CallWSSearch(True).Connected)
+    End Sub
+
 End Class
