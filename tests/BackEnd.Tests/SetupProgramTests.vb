@@ -66,6 +66,22 @@ Public Class SetupProgramTests
     End Sub
 
     <Fact>
+    Public Sub CheckKeepsAChosenDatabaseThatIsNotFirstInTheList()
+        Dim other = IO.Path.Combine(_db.DataFolder, "Archiv.db")
+        IO.File.Copy(IO.Path.Combine(_db.DataFolder, SqlServerFixture.JallevexDb & ".db"), other)
+        Try
+            Using f = ShowSetup()
+                FillLogin(f)
+                Assert.Contains("úspěšný", Check(f))
+                Assert.Equal("Archiv", CType(f.cboDatabase.DataSource, DataTable).Rows(0)("name"))
+                Assert.Equal(SqlServerFixture.JallevexDb, f.cboDatabase.Text)
+            End Using
+        Finally
+            IO.File.Delete(other)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OkWritesTheFileTheMainProgramReads()
         Using f = ShowSetup()
             FillLogin(f)
