@@ -131,17 +131,23 @@ Public Class frmAccountChange
         ' by the ID in txtId, not through _acct.
         DataBoxInstance.Config.StoreChanges(DataBoxInstance, _config)
 
-        Dim wsConnector = New Connector(ConfigRunningValues.GetEnabledAcctByDataBoxIds({txtId.Text.Trim()})(0))
-        Dim ex As Exception = Nothing
-        Dim timeout As DateTime = Operations.GetPasswordInfoExpirationDate(wsConnector, ex)
-        If Not ex Is Nothing Then
-            System.Windows.Forms.MessageBox.Show("Nesprávné přihlašovací údaje. " + ex.Message, "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+        ' Only enabled accounts are running accounts, so a disabled one is not found and not checked.
+        Dim accts = ConfigRunningValues.GetEnabledAcctByDataBoxIds({txtId.Text.Trim()})
+        If accts.Count < 1 Then
+            System.Windows.Forms.MessageBox.Show("Zakázaný účet nelze ověřit.", "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation)
         Else
-            ' A DateTime.MaxValue expiry is shown as a password that never expires.
-            If timeout = DateTime.MaxValue Then
-                System.Windows.Forms.MessageBox.Show("Platnost hesla neomezena.", "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+            Dim wsConnector = New Connector(accts(0))
+            Dim ex As Exception = Nothing
+            Dim timeout As DateTime = Operations.GetPasswordInfoExpirationDate(wsConnector, ex)
+            If Not ex Is Nothing Then
+                System.Windows.Forms.MessageBox.Show("Nesprávné přihlašovací údaje. " + ex.Message, "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             Else
-                System.Windows.Forms.MessageBox.Show("Platnost hesla do " + timeout.ToString(), "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+                ' A DateTime.MaxValue expiry is shown as a password that never expires.
+                If timeout = DateTime.MaxValue Then
+                    System.Windows.Forms.MessageBox.Show("Platnost hesla neomezena.", "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+                Else
+                    System.Windows.Forms.MessageBox.Show("Platnost hesla do " + timeout.ToString(), "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+                End If
             End If
         End If
 

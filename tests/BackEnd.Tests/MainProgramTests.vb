@@ -233,22 +233,35 @@ Public Class MainProgramTests
             ' made on a thread that holds the WinForms SynchronizationContext now and then posts its
             ' continuation to that thread, which is blocked waiting for it, until the 30 s timeout. The
             ' stand-in has answered by then; the check is clicked without that context.
-            Dim check = Function() WithMsgBox(Sub()
-                                                  Dim ui = Threading.SynchronizationContext.Current
-                                                  Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
-                                                  Try
-                                                      d.ButtonValid.PerformClick()
-                                                  Finally
-                                                      Threading.SynchronizationContext.SetSynchronizationContext(ui)
-                                                  End Try
-                                              End Sub)
-            Dim said = check()
+            Dim check = Function(f As Jallevex.DataBox2.MultiBox.frmAccountChange) WithMsgBox(Sub()
+                                                                                                 Dim ui = Threading.SynchronizationContext.Current
+                                                                                                 Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+                                                                                                 Try
+                                                                                                     f.ButtonValid.PerformClick()
+                                                                                                 Finally
+                                                                                                     Threading.SynchronizationContext.SetSynchronizationContext(ui)
+                                                                                                 End Try
+                                                                                             End Sub)
+            Dim said = check(d)
             Xunit.Assert.StartsWith("Platnost hesla do ", said)
             Xunit.Assert.Contains("2031", said)
             Ctl(Of Windows.Forms.TextBox)(d, "txtPwd").Text = "Spatne-heslo"
-            said = check()
+            said = check(d)
             Xunit.Assert.StartsWith("Nesprávné přihlašovací údaje.", said)
+
+            ' a new account with its disable box ticked is not checked, and leaves no account behind
+            Using n As New Jallevex.DataBox2.MultiBox.frmAccountChange
+                n.Init(False, cfg, Nothing)
+                n.Show()
+                Ctl(Of Windows.Forms.TextBox)(n, "txtId").Text = "ovm8q2z"
+                Ctl(Of Windows.Forms.TextBox)(n, "txtUser").Text = "mukm0001"
+                Ctl(Of Windows.Forms.TextBox)(n, "txtPwd").Text = "Heslo-OVM-2032"
+                Ctl(Of Windows.Forms.CheckBox)(n, "chckDisable").Checked = True
+                Xunit.Assert.Equal("Zakázaný účet nelze ověřit.", check(n))
+            End Using
         End Using
+        Jallevex.DataBox2.MultiBox.Program.DataBoxInstance.LoadConfig()
+        Xunit.Assert.DoesNotContain(Jallevex.DataBox2.MultiBox.Program.DataBoxInstance.Config.Accounts, Function(a) a.DataBoxId = "ovm8q2z")
     End Sub
 
     <Xunit.Fact>
