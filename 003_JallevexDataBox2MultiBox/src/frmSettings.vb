@@ -196,25 +196,31 @@ Public Class frmSettings
             ' Only root children named Acct are read; other elements are skipped.
             If (node.Name.LocalName <> "Acct") Then Continue For
 
-            owner = node.Attribute(XName.Get("Owner")).Value
-            data = node.Attribute(XName.Get("Data")).Value
-            db = Convert.FromBase64String(data)
-            ' Data holds Base64 of encrypted bytes. After decryption it is UTF-16 text with fields
-            ' separated by Chr(4): Owner, DataBoxId, UserName, Pwd and Disabled. For example, "A"
-            ' & Chr(4) & "x1" & Chr(4) & "u" & Chr(4) & "p" & Chr(4) & "False" splits into 5
-            ' parts.
-            db = Global.Jallevex.DataBox2.Fncs.DataDecrypt(db).ToArray
-            data = System.Text.Encoding.Unicode.GetString(db)
-            parts = Split(data, Chr(4))
+            ' A missing attribute, bad data or too few fields make the file invalid.
+            Try
+                owner = node.Attribute(XName.Get("Owner")).Value
+                data = node.Attribute(XName.Get("Data")).Value
+                db = Convert.FromBase64String(data)
+                ' Data holds Base64 of encrypted bytes. After decryption it is UTF-16 text with fields
+                ' separated by Chr(4): Owner, DataBoxId, UserName, Pwd and Disabled. For example, "A"
+                ' & Chr(4) & "x1" & Chr(4) & "u" & Chr(4) & "p" & Chr(4) & "False" splits into 5
+                ' parts.
+                db = Global.Jallevex.DataBox2.Fncs.DataDecrypt(db).ToArray
+                data = System.Text.Encoding.Unicode.GetString(db)
+                parts = Split(data, Chr(4))
 
-            newacct = New ConfigAccount
-            newacct.Owner = parts(0)
-            newacct.DataBoxId = parts(1)
-            newacct.UserName = parts(2)
-            newacct.Pwd = parts(3)
-            ' Disabled is converted from its text form, so the fifth field must read as a Boolean,
-            ' such as "True" or "False".
-            newacct.Disabled = parts(4)
+                newacct = New ConfigAccount
+                newacct.Owner = parts(0)
+                newacct.DataBoxId = parts(1)
+                newacct.UserName = parts(2)
+                newacct.Pwd = parts(3)
+                ' Disabled is converted from its text form, so the fifth field must read as a Boolean,
+                ' such as "True" or "False".
+                newacct.Disabled = parts(4)
+            Catch exx As Exception
+                MsgBox("Soubor je neplatný.", MsgBoxStyle.Exclamation, "Import")
+                Exit Sub
+            End Try
 
             newaccts.Add(newacct)
         Next
