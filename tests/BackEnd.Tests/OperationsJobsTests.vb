@@ -169,6 +169,14 @@ Public Class OperationsJobsTests
     End Sub
 
     <Fact>
+    Public Sub OutboxMessageWithAnXmlFileIsSent()
+        Dim ext = Outbox("XML", 0)
+        Sql("INSERT INTO databoxPodatelnaFiles (ExternalId, FileDescr, FileMetaType, MimeType, FileState, XmlItem) VALUES (@p0, N'data.xml', N'main', N'text/xml', 16, N'<data>1</data>')", ext)
+        Click("sendButton")
+        Assert.Equal("OD", Sql("SELECT Stav FROM databoxPodatelna WHERE ExternalId = @p0", ext))
+    End Sub
+
+    <Fact>
     Public Sub WrongIsdsPasswordStoresNothingAndIsLogged()
         SetAccounts("Spatne-heslo")
         Dim id = _f.Isds.Send(IsdsFixture.PoBox, IsdsFixture.FoBox, "Heslo", "text")

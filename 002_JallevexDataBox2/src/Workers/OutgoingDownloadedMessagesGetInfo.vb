@@ -137,6 +137,7 @@ Namespace Workers
             Private _isDownloadComplete As Boolean
             Private _downloadingState As Integer = 1
             Private _isThrdToDBStopped As Boolean
+            Private _dbEx As Exception
 
             Friend Sub New(interOp As InterOpObject, dataBoxId As String)
                 _dataBoxId = dataBoxId
@@ -181,6 +182,8 @@ Namespace Workers
                     'kompletní
 
                     SyncLock _syncObj
+                        ' Set before the wake, so the woken thread sees that nothing more comes.
+                        _isDownloadComplete = True
                         If Not _callStop AndAlso Not _closed Then
                             _are.Set()
                         End If
@@ -189,7 +192,6 @@ Namespace Workers
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text,
                                            "ISDS: Bylo staženo celkem " & countSum & " záznamů.")
 
-                    _isDownloadComplete = True
                     If countSum = 0 Then
                         _are.Set()
                     End If
@@ -217,7 +219,7 @@ Namespace Workers
 
                 Close()
 
-                _interOp.WorkerFinishedWork(Not _callStop AndAlso state <> 3, "", fEx)
+                _interOp.WorkerFinishedWork(Not _callStop AndAlso state <> 3 AndAlso _dbEx Is Nothing, "", If(fEx, _dbEx))
             End Sub
 
             Private Sub Close()
@@ -306,6 +308,8 @@ Namespace Workers
                     End If
 
                 Catch ex As Exception
+                    _dbEx = ex
+                    _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
                     Dim log As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesGetInfo")
                     log.OperationEventWrite(LoggerMsgTypeEnum.Error_, "Selhalo ověřování odeslaných zpráv.", ex)
                 Finally

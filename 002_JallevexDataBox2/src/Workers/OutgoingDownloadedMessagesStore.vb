@@ -75,6 +75,7 @@ Namespace Workers
     Private Sub ThrdWork()
 
       Dim reset As Boolean
+      Dim isStoreStarted As Boolean
 
       Try
 
@@ -126,6 +127,7 @@ Namespace Workers
         ' queue and exits. Otherwise it keeps waiting until the recipients queue calls
         ' SendComplete.
         _storeQueue.Start(_isRcptToDownload)
+        isStoreStarted = True
 
         If _isRcptToDownload Then
 
@@ -143,16 +145,20 @@ Namespace Workers
 
       Catch ex As Exception
 
+        _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
         Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesStore")
         logger.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo uložení odeslaných zpráv.", ex)
+        ' The store thread sets the event when it ends; one that never started cannot.
+        If Not isStoreStarted Then _storeQueueAREComplete.Set()
       Finally
 
         ' Always waits for the store thread, so the work is not reported finished while writes are
         ' still running.
         _storeQueueAREComplete.WaitOne()
 
-        ' The work is reported as successful only when the user did not stop it.
-        _interOp.WorkerFinishedWork(Not _callStop, "", Nothing)
+        ' The work is reported as successful only when the user did not stop it and no thread
+        ' failed.
+        _interOp.WorkerFinishedWork(Not _callStop AndAlso _interOp.State <> WorkerWorkStateEnum.StoppingByException, "", Nothing)
 
       End Try
 
@@ -512,6 +518,7 @@ Namespace Workers
           End Try
 
         Catch ex As Exception
+          _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
           Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesStore")
           logger.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo ověřování příjemců.", ex)
         Finally
@@ -570,6 +577,7 @@ Namespace Workers
               ' The returned parameters are read by position: 0 is the client id, 1 is the client
               ' address id, and 2 is the found type. This order must match the stored procedure.
               stmRes = _dbConnector.ExecuteSP("DataboxKlientCreateIfNotFoundSp", DataConnector.DataConnector.SqlParamValue.CreateParams(params), True, 60, _interOp)
+              If stmRes.Exception IsNot Nothing Then Throw stmRes.Exception
 
               Dim foundType As Byte = CType(stmRes.ReturnedParams(2).Value, Byte)
 
@@ -779,6 +787,7 @@ Namespace Workers
           End If
 
         Catch ex As Exception
+          _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
           Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesStore")
           logger.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhal zápis příjemců.", ex)
         Finally
@@ -832,6 +841,8 @@ Namespace Workers
           msgData.dmSenderRefNumber, msgData.dmToHands, result.ISIdKlient, result.ISIdKlientAdr, result.ISKlientFoundType, _idVlastnik, _idUcet}
 
         stmRes = _dbConnector.ExecuteSP("DataboxOutgoingDownloadedMessageStoreSp", DataConnector.DataConnector.SqlParamValue.CreateParams(params), True, 60, _interOp)
+        ' A failed write ends the storing, so the run is not reported as stored.
+        If stmRes.Exception IsNot Nothing Then Throw stmRes.Exception
 
       End Sub
 

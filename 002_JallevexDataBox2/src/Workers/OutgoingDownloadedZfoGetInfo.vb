@@ -100,7 +100,7 @@ Namespace Workers
                 log.OperationEventWrite(LoggerMsgTypeEnum.Error_, "Selhalo načtení dat ZFO.", exCatch)
 
             Finally
-                _interOp.WorkerFinishedWork(result Or Not _callStop, mess, ex)
+                _interOp.WorkerFinishedWork(result AndAlso Not _callStop, mess, ex)
             End Try
 
         End Sub

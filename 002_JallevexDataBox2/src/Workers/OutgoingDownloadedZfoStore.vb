@@ -93,14 +93,19 @@ Partial Public Class OutgoingDownloadedZfoStore
             If _callStop Then
                 _opMessage = "Operace přerušena uživatelem"
                 _log.OperationEventWrite(LoggerMsgTypeEnum.Info, -2, _opMessage, Nothing)
+            ElseIf _interOp.State = WorkerWorkStateEnum.StoppingByException Then
+                ' A stage failed and logged it.
+                _opMessage = "Selhalo ukládání ZFO"
             End If
         Catch ex As Exception
+            _opMessage = "Selhalo ukládání ZFO"
+            _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
             _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo ukládání ZFO", ex)
         Finally
             _log.WriteEnd(_opMessage)
-            ' Success is reported whenever the user did not stop the run, even if single messages
-            ' failed.
-            _interOp.WorkerFinishedWork(Not _callStop, "", Nothing)
+            ' Success is reported whenever the user did not stop the run and no stage failed,
+            ' even if single messages failed to download.
+            _interOp.WorkerFinishedWork(Not _callStop AndAlso _interOp.State <> WorkerWorkStateEnum.StoppingByException, "", Nothing)
             If _storeQueue IsNot Nothing Then
                 _storeQueue.OpComplete()
             End If
@@ -496,6 +501,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ukládání: Zápis " & _maxCnt & "  ZFO byl dokončen.")
                 End If
             Catch ex As Exception
+                _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
                 Dim log = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedZfoStore")
                 log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhal zápis ZFO.", ex)
             Finally
@@ -520,10 +526,13 @@ Partial Public Class OutgoingDownloadedZfoStore
             If result.StateOK Then
                 ' The connection is opened lazily on the first item that has data to store.
                 If Not _dbConnector.IsConnected Then _dbConnector.Connect(ex)
+                If ex IsNot Nothing Then Throw ex
                 ' Parameter order for the stored procedure is box id, message id, pack state as a
                 ' byte, original size, the stored bytes, then whether an archived ZFO is overwritten.
                 prms = New Object() {_dataBoxId, result.MsgId, CByte(result.PackState), result.OrgSize, result.Data, _overwriteArchive}
                 rso = _dbConnector.ExecuteSP("DataboxOutgoingDownloadedZfoStoreSp", DataConnector.DataConnector.SqlParamValue.CreateParams(prms), True, 60, _interOp)
+                ' A failed write ends the storing, so the run is not reported as stored.
+                If rso.Exception IsNot Nothing Then Throw rso.Exception
             End If
         End Sub
     End Class

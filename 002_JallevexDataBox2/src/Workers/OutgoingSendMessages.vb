@@ -74,9 +74,10 @@ Namespace Workers
             Dim tmp As Exception = Nothing
             Dim ct As Integer = 0
             Dim connector As Services.Connector = Nothing
+            Dim dbConnector As DatabaseConnector = Nothing
 
             Try
-                Dim dbConnector As New DatabaseConnector(_interOp.Core)
+                dbConnector = New DatabaseConnector(_interOp.Core)
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Připojování k databázi")
                 dbConnector.Connect(tmp)
                 If Not tmp Is Nothing Then
@@ -208,6 +209,8 @@ Namespace Workers
                 End If
 
             Catch ex As Exception
+                If Not dbConnector Is Nothing Then dbConnector.Close() : dbConnector = Nothing
+                If connector Is Nothing = False Then connector.Close() : connector = Nothing
                 FinishWithException(LoggerMsgTypeEnum.Critical, "Selhalo odeslání zpráv.", ex)
             End Try
         End Sub
@@ -223,10 +226,10 @@ Namespace Workers
 
             Dim sumFsize As Long
             If tmp Is Nothing Then
-                ' Only attachments whose Item is set count toward the size. For example, items of
-                ' 1,000, 2,000 and 500 bytes sum to 3,500, and that total is compared with the
-                ' account's limit for ordinary messages.
-                sumFsize = msgInfo.Msg.dmFiles.Where(Function(x) Not x.Item Is Nothing).Select(Function(x) CType(x.Item, Byte()).Length).Sum
+                ' Only attachments whose Item is set count toward the size, an XML one with its
+                ' UTF-8 text. For example, items of 1,000, 2,000 and 500 bytes sum to 3,500, and
+                ' that total is compared with the account's limit for ordinary messages.
+                sumFsize = msgInfo.Msg.dmFiles.Where(Function(x) Not x.Item Is Nothing).Select(Function(x) If(TypeOf x.Item Is Byte(), CType(x.Item, Byte()).Length, System.Text.Encoding.UTF8.GetByteCount(CType(x.Item, Xml.XmlElement).OuterXml))).Sum
                 ' A total at or under the limit goes as a standard message. A larger one goes as a
                 ' large-volume message only when the account has OdesilatVODZ enabled; otherwise
                 ' it fails without any call to the service.
@@ -406,9 +409,9 @@ Namespace Workers
             If Not fex Is Nothing Then _log.OperationEventWrite(type, _opMessage, fex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
             _log.WriteEnd(_opMessage)
-            ' The flag passed on is true unless the finish type is not Info and a stop was
-            ' requested. For example, a Critical finish with no stop request still passes true.
-            _interOp.WorkerFinishedWork(_opState Or Not _callStop, _opMessage, _opException)
+            ' The flag passed on is true only for an Info finish without a stop request. For
+            ' example, a Critical finish passes false.
+            _interOp.WorkerFinishedWork(_opState AndAlso Not _callStop, _opMessage, _opException)
         End Sub
 
         ''' <summary>
