@@ -177,6 +177,18 @@ Public Class OperationsJobsTests
     End Sub
 
     <Fact>
+    Public Sub SearchOfSentMessagesWithAWrongIsdsPasswordEndsWithNothingFound()
+        SetAccounts("Spatne-heslo")
+        Using frm As New Jallevex.DataBox2.MultiBox.frmOutgoingMessages
+            frm.Init(Jallevex.DataBox2.MultiBox.ProcessDownloadTypeEnum.Message)
+            frm.Show()
+            DirectCast(frm.Controls.Find("cboDatabox", True)(0), Windows.Forms.ComboBox).SelectedValue = IsdsFixture.FoBox
+            Run(Sub() DirectCast(frm.Controls.Find("btnSearch", True)(0), Windows.Forms.Button).PerformClick())
+            Assert.False(DirectCast(frm.Controls.Find("btnDownload", True)(0), Windows.Forms.Button).Enabled)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub WrongIsdsPasswordStoresNothingAndIsLogged()
         SetAccounts("Spatne-heslo")
         Dim id = _f.Isds.Send(IsdsFixture.PoBox, IsdsFixture.FoBox, "Heslo", "text")
