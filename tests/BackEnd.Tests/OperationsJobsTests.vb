@@ -189,6 +189,20 @@ Public Class OperationsJobsTests
     End Sub
 
     <Fact>
+    Public Sub ZfoWhoseMessageLeftTheDatabaseMeanwhileEndsTheRunAsFailed()
+        Dim id = _f.Isds.Send(IsdsFixture.PoBox, IsdsFixture.FoBox, "Smazaná", "text")
+        Sql("INSERT INTO databoxOutgoingMessages (DataBoxId, Id, IDRecipient, Status, DeliveryTime) VALUES (@p0, @p1, @p2, 1, @p3)", IsdsFixture.PoBox, id, IsdsFixture.FoBox, Now)
+        Using frm As New Jallevex.DataBox2.MultiBox.frmOutgoingMessages
+            frm.Init(Jallevex.DataBox2.MultiBox.ProcessDownloadTypeEnum.Zfo)
+            frm.Show()
+            Assert.True(Search(frm).Single(Function(r) r.MsgId = id).ChckDownload)
+            Sql("DELETE FROM databoxOutgoingMessages WHERE Id = @p0", id)
+            Run(Sub() DirectCast(frm.Controls.Find("btnDownload", True)(0), Windows.Forms.Button).PerformClick())
+        End Using
+        Assert.NotEqual(Of Object)(0, Sql("SELECT count(*) FROM databoxOperations WHERE OpName = N'OutgoingZfoStore' AND EndMessage = N'Selhalo ukládání ZFO'"))
+    End Sub
+
+    <Fact>
     Public Sub WrongIsdsPasswordStoresNothingAndIsLogged()
         SetAccounts("Spatne-heslo")
         Dim id = _f.Isds.Send(IsdsFixture.PoBox, IsdsFixture.FoBox, "Heslo", "text")

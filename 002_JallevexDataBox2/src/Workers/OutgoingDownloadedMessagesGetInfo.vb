@@ -309,7 +309,6 @@ Namespace Workers
 
                 Catch ex As Exception
                     _dbEx = ex
-                    _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
                     Dim log As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesGetInfo")
                     log.OperationEventWrite(LoggerMsgTypeEnum.Error_, "Selhalo ověřování odeslaných zpráv.", ex)
                 Finally

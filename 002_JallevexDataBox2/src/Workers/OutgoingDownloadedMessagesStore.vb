@@ -20,6 +20,7 @@ Namespace Workers
     Private _toDo As List(Of DataObjects.OutgoingDownloadedMessage)
     Private _progressStepsCount As Integer
     Private _callStop As Boolean
+    Private _opState As Boolean = True
 
     Private _isRcptToDownload As Boolean
     Private _recipientsQueue As RecipientsQueue
@@ -145,7 +146,7 @@ Namespace Workers
 
       Catch ex As Exception
 
-        _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
+        _opState = False
         Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesStore")
         logger.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo uložení odeslaných zpráv.", ex)
         ' The store thread sets the event when it ends; one that never started cannot.
@@ -155,10 +156,11 @@ Namespace Workers
         ' Always waits for the store thread, so the work is not reported finished while writes are
         ' still running.
         _storeQueueAREComplete.WaitOne()
+        If _storeQueue.IsFailed OrElse (_recipientsQueue IsNot Nothing AndAlso _recipientsQueue.IsFailed) Then _opState = False
 
         ' The work is reported as successful only when the user did not stop it and no thread
         ' failed.
-        _interOp.WorkerFinishedWork(Not _callStop AndAlso _interOp.State <> WorkerWorkStateEnum.StoppingByException, "", Nothing)
+        _interOp.WorkerFinishedWork(_opState AndAlso Not _callStop, "", Nothing)
 
       End Try
 
@@ -376,6 +378,8 @@ Namespace Workers
 
       Private _callStop As Boolean
 
+      Friend Property IsFailed As Boolean
+
       Friend Sub New(interOp As InterOpObject, dataBoxId As String, queueAREComplete As Threading.ManualResetEvent, storeQueue As StoreQueue)
 
         _dataBoxId = dataBoxId
@@ -518,7 +522,7 @@ Namespace Workers
           End Try
 
         Catch ex As Exception
-          _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
+          IsFailed = True
           Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesStore")
           logger.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo ověřování příjemců.", ex)
         Finally
@@ -631,6 +635,8 @@ Namespace Workers
       Private _isKlientSearch As Boolean
 
       Private _callStop As Boolean
+
+      Friend Property IsFailed As Boolean
 
       Friend Sub New(interOp As InterOpObject, dataBoxId As String,
                      queueAREComplete As Threading.ManualResetEvent, maxCnt As Integer,
@@ -787,7 +793,7 @@ Namespace Workers
           End If
 
         Catch ex As Exception
-          _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
+          IsFailed = True
           Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesStore")
           logger.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhal zápis příjemců.", ex)
         Finally

@@ -22,6 +22,7 @@ Partial Public Class OutgoingDownloadedZfoStore
     Private _zfoDownloadsARE As Threading.ManualResetEvent
     Private _log As OperationLog
     Private _opMessage As String = "OK"
+    Private _opState As Boolean = True
     Public Sub New(interOp As InterOpObject, dataBoxId As String, toDo As List(Of OutgoingDownloadedMessage), overwriteArchive As Boolean, zfoPack As Boolean)
         _interOp = interOp
         _acct = ConfigRunningValues.GetAcctByDataBoxId(dataBoxId)
@@ -93,19 +94,20 @@ Partial Public Class OutgoingDownloadedZfoStore
             If _callStop Then
                 _opMessage = "Operace přerušena uživatelem"
                 _log.OperationEventWrite(LoggerMsgTypeEnum.Info, -2, _opMessage, Nothing)
-            ElseIf _interOp.State = WorkerWorkStateEnum.StoppingByException Then
-                ' A stage failed and logged it.
+            ElseIf _storeQueue.IsFailed Then
+                ' Storage failed and logged it.
+                _opState = False
                 _opMessage = "Selhalo ukládání ZFO"
             End If
         Catch ex As Exception
+            _opState = False
             _opMessage = "Selhalo ukládání ZFO"
-            _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
             _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo ukládání ZFO", ex)
         Finally
             _log.WriteEnd(_opMessage)
-            ' Success is reported whenever the user did not stop the run and no stage failed,
-            ' even if single messages failed to download.
-            _interOp.WorkerFinishedWork(Not _callStop AndAlso _interOp.State <> WorkerWorkStateEnum.StoppingByException, "", Nothing)
+            ' Success is reported whenever the user did not stop the run and neither this thread
+            ' nor storage failed, even if single messages failed to download.
+            _interOp.WorkerFinishedWork(_opState AndAlso Not _callStop, "", Nothing)
             If _storeQueue IsNot Nothing Then
                 _storeQueue.OpComplete()
             End If
@@ -401,6 +403,7 @@ Partial Public Class OutgoingDownloadedZfoStore
         Private _maxCnt As Integer
         Private _callStop As Boolean
         Private _overwriteArchive As Boolean
+        Friend Property IsFailed As Boolean
         Friend Sub New(interOp As InterOpObject, dataBoxId As String, queueAREComplete As Threading.ManualResetEvent, maxCnt As Integer, overwriteArchive As Boolean)
             _dataBoxId = dataBoxId
             _overwriteArchive = overwriteArchive
@@ -501,7 +504,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ukládání: Zápis " & _maxCnt & "  ZFO byl dokončen.")
                 End If
             Catch ex As Exception
-                _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByException, Nothing)
+                IsFailed = True
                 Dim log = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedZfoStore")
                 log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhal zápis ZFO.", ex)
             Finally
