@@ -20,6 +20,7 @@ Namespace Workers
     Private _toDo As List(Of DataObjects.OutgoingDownloadedMessage)
     Private _progressStepsCount As Integer
     Private _callStop As Boolean
+    Private _opState As Boolean = True
 
     Private _isRcptToDownload As Boolean
     Private _recipientsQueue As RecipientsQueue
@@ -75,6 +76,7 @@ Namespace Workers
     Private Sub ThrdWork()
 
       Dim reset As Boolean
+      Dim isStoreStarted As Boolean
 
       Try
 
@@ -126,6 +128,7 @@ Namespace Workers
         ' queue and exits. Otherwise it keeps waiting until the recipients queue calls
         ' SendComplete.
         _storeQueue.Start(_isRcptToDownload)
+        isStoreStarted = True
 
         If _isRcptToDownload Then
 
@@ -143,16 +146,21 @@ Namespace Workers
 
       Catch ex As Exception
 
+        _opState = False
         Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesStore")
         logger.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo uložení odeslaných zpráv.", ex)
+        ' The store thread sets the event when it ends; one that never started cannot.
+        If Not isStoreStarted Then _storeQueueAREComplete.Set()
       Finally
 
         ' Always waits for the store thread, so the work is not reported finished while writes are
         ' still running.
         _storeQueueAREComplete.WaitOne()
+        If _storeQueue.IsFailed OrElse (_recipientsQueue IsNot Nothing AndAlso _recipientsQueue.IsFailed) Then _opState = False
 
-        ' The work is reported as successful only when the user did not stop it.
-        _interOp.WorkerFinishedWork(Not _callStop, "", Nothing)
+        ' The work is reported as successful only when the user did not stop it and no thread
+        ' failed.
+        _interOp.WorkerFinishedWork(_opState AndAlso Not _callStop, "", Nothing)
 
       End Try
 
@@ -370,6 +378,8 @@ Namespace Workers
 
       Private _callStop As Boolean
 
+      Friend Property IsFailed As Boolean
+
       Friend Sub New(interOp As InterOpObject, dataBoxId As String, queueAREComplete As Threading.ManualResetEvent, storeQueue As StoreQueue)
 
         _dataBoxId = dataBoxId
@@ -512,6 +522,7 @@ Namespace Workers
           End Try
 
         Catch ex As Exception
+          IsFailed = True
           Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesStore")
           logger.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo ověřování příjemců.", ex)
         Finally
@@ -570,6 +581,7 @@ Namespace Workers
               ' The returned parameters are read by position: 0 is the client id, 1 is the client
               ' address id, and 2 is the found type. This order must match the stored procedure.
               stmRes = _dbConnector.ExecuteSP("DataboxKlientCreateIfNotFoundSp", DataConnector.DataConnector.SqlParamValue.CreateParams(params), True, 60, _interOp)
+              If stmRes.Exception IsNot Nothing Then Throw stmRes.Exception
 
               Dim foundType As Byte = CType(stmRes.ReturnedParams(2).Value, Byte)
 
@@ -623,6 +635,8 @@ Namespace Workers
       Private _isKlientSearch As Boolean
 
       Private _callStop As Boolean
+
+      Friend Property IsFailed As Boolean
 
       Friend Sub New(interOp As InterOpObject, dataBoxId As String,
                      queueAREComplete As Threading.ManualResetEvent, maxCnt As Integer,
@@ -779,6 +793,7 @@ Namespace Workers
           End If
 
         Catch ex As Exception
+          IsFailed = True
           Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesStore")
           logger.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhal zápis příjemců.", ex)
         Finally
@@ -832,6 +847,8 @@ Namespace Workers
           msgData.dmSenderRefNumber, msgData.dmToHands, result.ISIdKlient, result.ISIdKlientAdr, result.ISKlientFoundType, _idVlastnik, _idUcet}
 
         stmRes = _dbConnector.ExecuteSP("DataboxOutgoingDownloadedMessageStoreSp", DataConnector.DataConnector.SqlParamValue.CreateParams(params), True, 60, _interOp)
+        ' A failed write ends the storing, so the run is not reported as stored.
+        If stmRes.Exception IsNot Nothing Then Throw stmRes.Exception
 
       End Sub
 
