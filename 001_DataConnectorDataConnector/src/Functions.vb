@@ -6,8 +6,8 @@ Public Class Functions
 
   Private Shared notFoundMessage As String = My.Resources.EX_MSG_NOTFOUND
   ''' <summary>
-  ''' Fixed en-US culture (LCID 1033), so Decimal literals always use '.' as the separator
-  ''' whatever the thread culture.
+  ''' Fixed en-US culture (LCID 1033), so Decimal, Single and Double literals always use '.' as
+  ''' the separator whatever the thread culture.
   ''' </summary>
   Private Shared sqlCulture As CultureInfo = CultureInfo.GetCultureInfo(1033)
 
@@ -84,7 +84,7 @@ Public Class Functions
       ElseIf TypeOf param Is Byte OrElse TypeOf param Is SByte OrElse TypeOf param Is Short OrElse TypeOf param Is UShort OrElse
              TypeOf param Is Integer OrElse TypeOf param Is UInteger OrElse TypeOf param Is Long OrElse TypeOf param Is ULong OrElse
              TypeOf param Is Single OrElse TypeOf param Is Double Then
-        str &= param.ToString()
+        str &= Convert.ToString(param, sqlCulture)
       Else
         str &= "N'" & param.ToString().Replace("'", "''") & "'"
       End If
@@ -135,7 +135,7 @@ Public Class Functions
       Else
         Dim i As Integer = CInt(sPar) - 1
         If i >= 0 AndAlso Not params Is Nothing AndAlso i <= params.Length - 1 Then
-          sPar2 = params(i).ToString
+          sPar2 = If(params(i), "")
         Else
           sPar2 = ""
         End If

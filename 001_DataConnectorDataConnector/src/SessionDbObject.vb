@@ -68,6 +68,7 @@ Friend Class SessionDbObject
                         Select Case fErr.Number
                             Case 547
                                 'FK Constraint error
+                                fexSqlState = SqlStmtStateEnum.ForeignKeyViolation
                                 fConstraintDetails = Split(fErr.Message, """")
                             Case 2627
                                 'Primary Key Violation
@@ -99,8 +100,8 @@ Friend Class SessionDbObject
     End Sub
 
     Friend Sub BulkCopy(ByVal destinationTable As String, ByVal reader As IDataReader, ByVal batchSize As Integer)
-        ' The bulk copy is not given _currentTran.
-        Dim BC As New SqlBulkCopy(_gcn) With {.DestinationTableName = destinationTable}
+        ' The bulk copy joins the session's pending transaction, if any.
+        Dim BC As New SqlBulkCopy(_gcn, SqlBulkCopyOptions.Default, _currentTran) With {.DestinationTableName = destinationTable}
         ' -1 keeps the SqlBulkCopy default BatchSize of 0, which sends every row in a single
         ' batch.
         If Not batchSize = -1 Then BC.BatchSize = batchSize
@@ -265,8 +266,8 @@ Friend Class SessionDbObject
                 DRs = Nothing
             End If
             HandleException(fEx)
-            ' Exits only when HandleException aborted the batch. An exception that is not a
-            ' SqlException leaves AbortBatch unchanged and goes on to the check below.
+            ' Exits only when HandleException aborted the batch. A SqlException that carries no
+            ' errors leaves AbortBatch unchanged and goes on to the check below.
             If Me._sessionBatchState.AbortBatch Then
                 Me._stmtResultCurrent = Nothing
                 Me._sessionBatchState = Nothing
@@ -326,13 +327,15 @@ Friend Class SessionDbObject
             DRs.Close()
             DRs = Nothing
         End Try
+        ' An error while reading fails the statement as an error of ExecuteReader does.
+        If Not fEx Is Nothing Then HandleException(fEx)
         Me._stmtResultCurrent = Nothing
         Me._sessionBatchState = Nothing
     End Sub
 
     ''' <summary>
     ''' Rolls back any transaction first, then classifies the failure by the first error's
-    ''' number. Every SqlException that carries errors aborts the batch.
+    ''' number. Every SqlException that carries errors, and every other exception, aborts the batch.
     ''' </summary>
     Private Sub HandleException(ByVal ex As Exception)
         Dim fRollBackEx As Exception = Nothing
@@ -407,6 +410,12 @@ Friend Class SessionDbObject
                         End If
                 End Select
             End If
+        Else
+            ' Not from the server, e.g. a value of a type SqlClient can't send or a closed
+            ' connection: the statement fails and a pending transaction is rolled back.
+            If Me._sessionBatchState.ExecuteInTransaction Then TranRollbackInternal(fRollBackEx)
+            Me._sessionBatchState.AbortBatch = True
+            Me._stmtResultCurrent.SetException(New SqlExecuteStmtException(ex.Message, 16, SqlStmtStateEnum.SystemError, ex))
         End If
     End Sub
 

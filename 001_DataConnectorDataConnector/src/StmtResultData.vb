@@ -49,17 +49,23 @@ Public Class StmtResultData
 #Region "Public methods"
 
     ''' <summary>
-    ''' The columns come from the metadata in order, and each row array is matched to them by
-    ''' position.
+    ''' The columns come from the metadata in order, or without metadata are ColumnsCount
+    ''' untyped columns with default names, and each row array is matched to them by position.
     ''' </summary>
     Public Function GetDataTable() As DataTable
         Dim dt As New DataTable
 
         Dim x As StmtResultColumn
-        For Each x In _metadata
-            Dim col As New DataColumn(x.Name, x.Type)
-            dt.Columns.Add(col)
-        Next
+        If _metadata Is Nothing Then
+            For i As Integer = 1 To _columnsCount
+                dt.Columns.Add(Nothing, GetType(Object))
+            Next
+        Else
+            For Each x In _metadata
+                Dim col As New DataColumn(x.Name, x.Type)
+                dt.Columns.Add(col)
+            Next
+        End If
 
         Dim values() As Object
         For Each values In _lst

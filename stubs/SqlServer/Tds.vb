@@ -409,6 +409,10 @@ Friend Class TdsConnection
                     Next
                 End If
                 session.RunBatch(CStr(params(0).Value), scope)
+                ' OUTPUT parameters come back with their final values, as for a procedure.
+                For i = 2 To params.Count - 1
+                    If params(i).IsOutput AndAlso scope.Vars.ContainsKey(params(i).Name) Then out.ReturnValue(i, params(i).Name, scope.Vars(params(i).Name).Type, scope.Vars(params(i).Name).Value)
+                Next
                 out.DoneToken(&HFE, If(out.HadError, 2, 0), &HE0, 0)
                 Return
             End If

@@ -44,4 +44,26 @@ Public Class DataConnectorRulesTests
         Assert.Equal(ExceptionTypeEnum.LogicError, ex.Type)
     End Sub
 
+    <Fact>
+    Public Sub SqlLiteralsKeepThePointUnderACommaCulture()
+        Dim saved = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("cs-CZ")
+        Try
+            Assert.Equal("1.5", Functions.GetStringFormParam(1.5R))
+            Assert.Equal("2.25", Functions.GetStringFormParam(2.25F))
+            Assert.Equal("1.5, 7", DataConnector.DataConnector.MSSQL.Db.GetStringFormParams({1.5R, 7}, Nothing))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = saved
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ResultDataWithoutMetadataGivesATable()
+        Dim data As New StmtResultData(2)
+        data.AddRow({1, "a"})
+        Dim dt = data.GetDataTable()
+        Assert.Equal(2, dt.Columns.Count)
+        Assert.Equal(Of Object)("a", dt.Rows(0)(1))
+    End Sub
+
 End Class

@@ -134,6 +134,56 @@ Public Class SqlServerStandInTests
         Xunit.Assert.Single(db.ReadSync("SELECT Id FROM Items WHERE Name = 'Raw'", False, 20))
         db.SQLRawDelete("Items", {"Name"}, {"Raw"}, True, 20)
         Xunit.Assert.Empty(db.ReadSync("SELECT Id FROM Items WHERE Name = 'Raw'", False, 20))
+
+        ' Output parameters come back through the array.
+        Dim nq As Object() = {5, 0}
+        db.SQLExecNQ("SET @p1 = @p0 + 1", nq, New Byte() {0, 1})
+        Xunit.Assert.Equal(Of Object)(6, nq(1))
+
+        ' A read that fails, or a row callback that throws, leaves the connection free for the next command.
+        Xunit.Assert.ThrowsAny(Of Data.SqlClient.SqlException)(Function() db.ReadSync("SELECT Id FROM Items; RAISERROR('Stop', 17, 1)", False, 20))
+        Xunit.Assert.Throws(Of InvalidOperationException)(Sub() db.OpenReader("SELECT Id FROM Items", New FailingRowReader).Read(Data.CommandBehavior.Default))
+        Xunit.Assert.NotEmpty(db.ReadSync("SELECT Id FROM Items", False, 20))
+
+        ' Once the connection is gone, scalars and inserts fail instead of giving 0 or nothing.
         db.CloseConnection(True, Nothing)
+        Xunit.Assert.Throws(Of DataConnector.DataConnector.DbException)(Function() db.TranGetTranCount())
+        Xunit.Assert.Throws(Of DataConnector.DataConnector.DbException)(Function() db.SQLRawInsert("Items", {"Name"}, {"Gone"}, Nothing, False, 20))
+    End Sub
+
+    Private Class FailingRowReader
+        Implements DataConnector.DataConnector.IDbReader
+        Public Sub ReaderResultComplete() Implements DataConnector.DataConnector.IDbReader.ReaderResultComplete
+        End Sub
+        Public Sub ReaderRowReaded(values() As Object, isLast As Boolean) Implements DataConnector.DataConnector.IDbReader.ReaderRowReaded
+            Throw New InvalidOperationException("row refused")
+        End Sub
+    End Class
+
+    <Xunit.Fact>
+    Public Sub StatementErrorsFromOutsideTheServerOrAfterTheRowsFailTheStatement()
+        Dim s = Session()
+        ' SqlClient can't send a UInteger value: the insert fails instead of passing as done.
+        Dim ins = s.ExecuteSimpleStmt.CommandInsert("Items", {P("Name", "Unsigned"), P("Qty", 3UI)}, True, 20)
+        Xunit.Assert.NotNull(ins.Exception)
+        Xunit.Assert.NotEqual(DataConnector.DataConnector.SqlStmtStateEnum.OK, ins.State)
+        ' A server error after the first result set fails the select.
+        Dim sel = s.ExecuteSimpleStmt.CommandSelect("SELECT Id FROM Items; RAISERROR('Stop', 17, 1)", 0, 20)
+        Xunit.Assert.NotNull(sel.Exception)
+        ' A foreign key violation carries its own state.
+        Dim prep = s.CreateBatch(False, {})
+        prep.CommandNonQuery("CREATE TABLE Parents (Id int PRIMARY KEY)", 20)
+        prep.CommandNonQuery("CREATE TABLE Kids (Id int PRIMARY KEY, ParentId int NOT NULL REFERENCES Parents (Id))", 20)
+        Xunit.Assert.Equal(DataConnector.DataConnector.SqlStmtStateEnum.OK, prep.ExecuteBatch().State)
+        prep.Close()
+        Dim kid = s.ExecuteSimpleStmt.CommandInsert("Kids", {P("Id", 1), P("ParentId", 9)}, False, 20)
+        Xunit.Assert.Equal(DataConnector.DataConnector.SqlStmtStateEnum.ForeignKeyViolation, kid.State)
+        ' A statement on a lost connection fails the batch.
+        s.SDb._gcn.Close()
+        Dim batch = s.CreateBatch(False, {})
+        batch.CommandNonQuery("DELETE FROM Items WHERE Name = 'None'", 20)
+        Xunit.Assert.NotEqual(DataConnector.DataConnector.SqlStmtStateEnum.OK, batch.ExecuteBatch().State)
+        batch.Close()
+        s.Close(True)
     End Sub
 End Class

@@ -231,14 +231,16 @@ Public Class Batch
                 If Not TryReconnect() Then
                     Exit While
                 End If
-                ' After a reconnect, i still points at the statement that aborted, so that
-                ' statement runs again. Inside a transaction the batch states are reset first.
+                ' After a reconnect the statement that aborted runs again. Inside a transaction the
+                ' batch states are reset and the batch starts again from its first statement,
+                ' since the lost transaction took the work of the earlier ones with it.
                 If _sbs.ExecuteInTransaction Then
                     _sbs.ResetStates()
                     offset = 0
                 Else
                     offset = lastStmtIndex
                 End If
+                i = offset
             End While
             ' The loop ended on an abort. The batch takes the state and exception of the last
             ' result, or SystemError when there is no result at all.
@@ -266,12 +268,20 @@ Public Class Batch
     ''' commands added after it can read the value. This overload uses result 0, row 0, column 0.
     ''' </summary>
     Public Sub SetLastResultScalarAsSBP(ByVal gpName As String)
+        If _isClosed Then
+            Throw New  _
+                SqlBatchPrepareException("EX_SQL_BATCHPREPARE_CANTADDCOMMAND_ISCLOSED")
+        End If
         Dim stmt As SessionBatchCmdBase =
           New SessionBatchCmdSetLastResultScalarAsSBP(gpName)
         _stmts.Add(stmt)
     End Sub
 
     Public Sub SetLastResultScalarAsSBP(ByVal gpName As String, ByVal resultIndex As Integer, ByVal row As Integer, ByVal column As Integer)
+        If _isClosed Then
+            Throw New  _
+                SqlBatchPrepareException("EX_SQL_BATCHPREPARE_CANTADDCOMMAND_ISCLOSED")
+        End If
         Dim stmt As SessionBatchCmdBase =
           New SessionBatchCmdSetLastResultScalarAsSBP(gpName, resultIndex, row, column)
         _stmts.Add(stmt)
@@ -307,6 +317,10 @@ Public Class Batch
                                ByVal values As ISqlParam(),
                                ByVal mode As SqlStmtParamsModeEnum,
                                ByVal timeout As Integer)
+        If _isClosed Then
+            Throw New  _
+                SqlBatchPrepareException("EX_SQL_BATCHPREPARE_CANTADDCOMMAND_ISCLOSED")
+        End If
         Dim stmt As SessionBatchCmdBase =
           New SessionBatchCmdStoredProcedure(name, values, mode, timeout)
 
@@ -317,6 +331,10 @@ Public Class Batch
                                ByVal values As ISqlParamValue(),
                                ByVal mode As SqlStmtParamsModeEnum,
                                ByVal timeout As Integer)
+        If _isClosed Then
+            Throw New  _
+                SqlBatchPrepareException("EX_SQL_BATCHPREPARE_CANTADDCOMMAND_ISCLOSED")
+        End If
         Dim stmt As SessionBatchCmdBase =
           New SessionBatchCmdStoredProcedure(name, values, mode, timeout)
 

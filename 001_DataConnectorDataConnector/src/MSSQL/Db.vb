@@ -21,6 +21,7 @@ Public Class Db
         Dim newDb As New Db()
 
         newDb._cs = _cs
+        newDb._userId = _userId
         newDb.ConnectToDB(_cs)
 
         Return newDb
@@ -137,7 +138,7 @@ Public Class Db
             Next
             str = str + "0x" + hexValue.ToString()
         Else
-            str = str + param.ToString()
+            str = str + Convert.ToString(param, sqlCulture)
         End If
 
         Return str
@@ -302,6 +303,12 @@ Public Class Db
             Throw New DbException("SE01053E_SQL_NQPARAM_EXEC_ERROR", Nothing, fEx)
         End If
 
+        If Not params Is Nothing Then
+            For i As Integer = 0 To params.Length - 1
+                If isOutput(i) = 1 Then params(i) = If(IsDBNull(ada.SelectCommand.Parameters(i).Value), Nothing, ada.SelectCommand.Parameters(i).Value)
+            Next
+        End If
+
         ada.Dispose()
         ada = Nothing
     End Function
@@ -314,7 +321,11 @@ Public Class Db
         If inTran Then qryText = "BEGIN TRAN" & vbNewLine & qryText & vbNewLine & "COMMIT" & vbNewLine
         ada = New SqlDataAdapter(qryText, gcn)
         If timeout >= 0 Then ada.SelectCommand.CommandTimeout = timeout
-        SQLExecNQ = ada.SelectCommand.ExecuteNonQuery()
+        Try
+            SQLExecNQ = ada.SelectCommand.ExecuteNonQuery()
+        Catch ex As Exception
+            fEx = ex
+        End Try
 
         If Not fEx Is Nothing Then
             Throw New DbException("SE01051E_SQL_NQ_ERROR", Nothing, fEx)
@@ -346,6 +357,8 @@ Public Class Db
 
         ada.Dispose()
         ada = Nothing
+
+        If Not fEx Is Nothing Then Throw fEx
 
         Return result
     End Function
@@ -740,6 +753,11 @@ Public Class Db
 
     Public Function WriteWarning(eventId As Short, messageId As String, params As String()) As Boolean
         Dim message As String = My.Resources.ResourceManager.GetString(messageId)
+        If Not message Is Nothing AndAlso Not params Is Nothing Then
+            For i As Integer = 0 To params.Length - 1
+                message = message.Replace("{" & i & "}", params(i))
+            Next
+        End If
         Return WriteSystemLog(ExceptionTypeEnum.Warning, eventId, message)
     End Function
 #End Region

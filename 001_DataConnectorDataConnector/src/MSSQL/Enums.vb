@@ -33,6 +33,8 @@ End Enum
 Public Enum SqlSessionBatchStatementTypeEnum As Byte
     StmtSelect = 1
     StmtInsert = 2
+    StmtUpdate = 3
+    StmtDelete = 4
     NonQuery = 14
     TableFirstFreeValue = 15
     StoredProcedure = 16
@@ -47,6 +49,7 @@ Public Enum SqlStmtStateEnum As Byte
     ConnectionError = 34
     ExecTimeout = 38
     PrimaryKeyViolation = &H40 '64
+    ForeignKeyViolation = &H41
     RoutineMetadataSPNotFound = &H5E
     RoutineMetadataSPParamsCountDiff = &H5F
     Success = OK

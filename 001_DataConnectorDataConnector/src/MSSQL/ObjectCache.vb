@@ -149,6 +149,7 @@ Public Class ObjectCache
             ex = exp
         End Try
         If Not ex Is Nothing Then
+            If Not a Is Nothing Then a.Dispose()
             Throw New DBException("SE01101E_SQL_OC_ROACI_DA", {catalog, objName}, ex)
         End If
 
@@ -192,6 +193,7 @@ Public Class ObjectCache
         End Try
 
         If Not ex Is Nothing Then
+            a.Dispose()
             Throw New DBException("SE01102E_SQL_OC_ROACI_READ_FAILED", {catalog, objName, lastType}, ex)
         End If
 

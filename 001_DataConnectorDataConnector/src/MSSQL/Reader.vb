@@ -16,32 +16,40 @@ Public Class Reader
     ''' </summary>
     Public Sub Read(behavior As CommandBehavior)
         Dim reader As SqlClient.SqlDataReader = _adapter.SelectCommand.ExecuteReader(behavior)
-        If reader.HasRows = False Then
-            reader.Close() : reader = Nothing
-            _adapter.Dispose() : _adapter = Nothing
-            _objReader.ReaderRowReaded(Nothing, True)
-        ElseIf reader.Read() = False Then
-            reader.Close() : reader = Nothing
-            _adapter.Dispose() : _adapter = Nothing
-            _objReader.ReaderRowReaded(Nothing, True)
-        Else
-            Dim objs() As Object
-            ReDim objs(0 To reader.FieldCount - 1)
-            reader.GetValues(objs)
-            Do
-                If reader.Read() = False Then
-                    reader.Close() : reader = Nothing
-                    _adapter.Dispose() : _adapter = Nothing
-                    _objReader.ReaderRowReaded(objs, True)
-                    Exit Do
-                End If
-                Dim lastObjs() As Object = objs
-                ' A new array is needed because the previous one now belongs to the callback.
+        Try
+            If reader.HasRows = False Then
+                reader.Close() : reader = Nothing
+                _adapter.Dispose() : _adapter = Nothing
+                _objReader.ReaderRowReaded(Nothing, True)
+            ElseIf reader.Read() = False Then
+                reader.Close() : reader = Nothing
+                _adapter.Dispose() : _adapter = Nothing
+                _objReader.ReaderRowReaded(Nothing, True)
+            Else
+                Dim objs() As Object
                 ReDim objs(0 To reader.FieldCount - 1)
                 reader.GetValues(objs)
-                _objReader.ReaderRowReaded(lastObjs, False)
-            Loop
-        End If
+                Do
+                    If reader.Read() = False Then
+                        reader.Close() : reader = Nothing
+                        _adapter.Dispose() : _adapter = Nothing
+                        _objReader.ReaderRowReaded(objs, True)
+                        Exit Do
+                    End If
+                    Dim lastObjs() As Object = objs
+                    ' A new array is needed because the previous one now belongs to the callback.
+                    ReDim objs(0 To reader.FieldCount - 1)
+                    reader.GetValues(objs)
+                    _objReader.ReaderRowReaded(lastObjs, False)
+                Loop
+            End If
+        Catch
+            ' A failed read or callback still releases the reader, so the connection can run
+            ' other commands.
+            If Not reader Is Nothing Then reader.Close()
+            If Not _adapter Is Nothing Then _adapter.Dispose() : _adapter = Nothing
+            Throw
+        End Try
 
         _objReader.ReaderResultComplete()
         _objReader = Nothing
@@ -60,26 +68,33 @@ Public Class Reader
         If timeout >= 0 Then a.SelectCommand.CommandTimeout = timeout
         Dim reader As SqlClient.SqlDataReader = a.SelectCommand.ExecuteReader()
         olst = New List(Of Object())
-        Do
-            If reader.HasRows = True Then
-                Dim fc As Integer = reader.VisibleFieldCount
-                Dim r() As Object
-                Do While reader.Read()
-                    ' A fresh array per row, since the list keeps a reference to each one.
-                    ReDim r(0 To fc - 1)
-                    reader.GetValues(r)
-                    olst.Add(r)
-                Loop
-            End If
-            If reader.NextResult() = False Then
-                reader.Close()
-                reader = Nothing
-                a.SelectCommand.Dispose()
-                a.Dispose()
-                a = Nothing
-                Exit Do
-            End If
-        Loop
+        Try
+            Do
+                If reader.HasRows = True Then
+                    Dim fc As Integer = reader.VisibleFieldCount
+                    Dim r() As Object
+                    Do While reader.Read()
+                        ' A fresh array per row, since the list keeps a reference to each one.
+                        ReDim r(0 To fc - 1)
+                        reader.GetValues(r)
+                        olst.Add(r)
+                    Loop
+                End If
+                If reader.NextResult() = False Then
+                    reader.Close()
+                    reader = Nothing
+                    a.SelectCommand.Dispose()
+                    a.Dispose()
+                    a = Nothing
+                    Exit Do
+                End If
+            Loop
+        Catch
+            ' A failed read still releases the reader, so the connection can run other commands.
+            If Not reader Is Nothing Then reader.Close()
+            If Not a Is Nothing Then a.SelectCommand.Dispose() : a.Dispose()
+            Throw
+        End Try
         Return olst
     End Function
 End Class

@@ -35,7 +35,7 @@ Friend Class SessionBatchCmdDeleteCommand
                    ByVal keys As SqlParam(),
                    ByVal timeout As Integer, sbs As SessionBatchState,
                    ByRef fEx As Exception)
-        MyBase.New(SqlSessionBatchStatementTypeEnum.StmtInsert, timeout)
+        MyBase.New(SqlSessionBatchStatementTypeEnum.StmtDelete, timeout)
         ' A missing or empty table name is reported through fEx. No other field is set.
         If table Is Nothing OrElse table = "" Then
             Dim args() As String = {Type.ToString(), "Table"}

@@ -23,7 +23,7 @@ Namespace Batches.Commands
         ''' params array are required. Keys are optional, and Nothing becomes an empty array.
         ''' </summary>
         Friend Sub New(ByVal table As String, ByVal [params] As SqlParam(), ByVal keys As SqlParam(), ByVal timeout As Integer, ByVal sbs As SessionBatchState, ByRef fEx As Exception)
-            MyBase.New(SqlSessionBatchStatementTypeEnum.StmtInsert, timeout)
+            MyBase.New(SqlSessionBatchStatementTypeEnum.StmtUpdate, timeout)
             If table Is Nothing OrElse table = "" Then
                 fEx = New SqlBatchPrepareException("EX_SQL_BATCHPREPRARE_PARAMCANTBENULL", New String() {Me.Type.ToString, "Table"})
             ElseIf [params] Is Nothing OrElse [params].Length < 1 Then
