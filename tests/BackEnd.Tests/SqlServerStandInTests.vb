@@ -145,6 +145,9 @@ Public Class SqlServerStandInTests
         Xunit.Assert.Throws(Of InvalidOperationException)(Sub() db.OpenReader("SELECT Id FROM Items", New FailingRowReader).Read(Data.CommandBehavior.Default))
         Xunit.Assert.NotEmpty(db.ReadSync("SELECT Id FROM Items", False, 20))
 
+        ' An insert that the database refuses fails.
+        Xunit.Assert.Throws(Of DataConnector.DataConnector.DbException)(Function() db.SQLRawInsert("Items", {"Name"}, {Nothing}, Nothing, False, 20))
+
         ' Once the connection is gone, scalars and inserts fail instead of giving 0 or nothing.
         db.CloseConnection(True, Nothing)
         Xunit.Assert.Throws(Of DataConnector.DataConnector.DbException)(Function() db.TranGetTranCount())

@@ -80,8 +80,13 @@ Public Class Db
     End Sub
 
     Private Sub gcn_InfoMessage(sender As Object, e As SqlInfoMessageEventArgs) Handles gcn.InfoMessage
-
+        ' With FireInfoMessageEventOnUserErrors, errors of severity 11 to 16 come here, not as exceptions.
+        For Each er As SqlError In e.Errors
+            If er.Class > 10 Then _infoError = er.Message
+        Next
     End Sub
+
+    Private _infoError As String
 
     Private _cs As String
     Private _spid As Integer
@@ -293,11 +298,13 @@ Public Class Db
 
         ada.SelectCommand.CommandTimeout = 0
 
+        _infoError = Nothing
         Try
             SQLExecNQ = ada.SelectCommand.ExecuteNonQuery()
         Catch ex As Exception
             fEx = ex
         End Try
+        If fEx Is Nothing AndAlso Not _infoError Is Nothing Then fEx = New Exception(_infoError)
 
         If Not fEx Is Nothing Then
             Throw New DbException("SE01053E_SQL_NQPARAM_EXEC_ERROR", Nothing, fEx)
@@ -321,11 +328,13 @@ Public Class Db
         If inTran Then qryText = "BEGIN TRAN" & vbNewLine & qryText & vbNewLine & "COMMIT" & vbNewLine
         ada = New SqlDataAdapter(qryText, gcn)
         If timeout >= 0 Then ada.SelectCommand.CommandTimeout = timeout
+        _infoError = Nothing
         Try
             SQLExecNQ = ada.SelectCommand.ExecuteNonQuery()
         Catch ex As Exception
             fEx = ex
         End Try
+        If fEx Is Nothing AndAlso Not _infoError Is Nothing Then fEx = New Exception(_infoError)
 
         If Not fEx Is Nothing Then
             Throw New DbException("SE01051E_SQL_NQ_ERROR", Nothing, fEx)
