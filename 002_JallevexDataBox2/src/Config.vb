@@ -177,7 +177,8 @@ Public Class Config
         ' StoreChanges writes.
         If Not Equals(IIf(ProxyPwd Is Nothing, "", ProxyPwd), config.ProxyPwd) Then ProxyPwd = config.ProxyPwd : _state = 2
 
-        ' Account states are 0 unchanged, 1 insert, 2 update and 3 delete.
+        ' Account states are 0 unchanged, 1 insert, 2 update and 3 delete. Like _state, they are
+        ' reset only once StoreChanges has written them.
         For Each a In _accounts
             found = False
             For Each b In config.Accounts
@@ -206,10 +207,12 @@ Public Class Config
                         a.OdesilatVODZ = b.OdesilatVODZ
                         a.AutomatickyStahovatVODZ = b.AutomatickyStahovatVODZ
                         a.LimitProObycejneZpravy = b.LimitProObycejneZpravy
-                        a.State = 2
+                        ' An insert that a failed save left pending stays an insert.
+                        If a.State <> 1 Then a.State = 2
                         result = True
                     Else
-                        a.State = 0
+                        ' An insert or update that a failed save left pending is written again.
+                        If a.State = 1 Or a.State = 2 Then result = True Else a.State = 0
                     End If
                     Exit For
                 End If

@@ -257,6 +257,17 @@ Public Class DatabaseScriptTests
         Dim cp = cfg.GetCopy()
         cp.WS = "http://127.0.0.1:2/"
         Assert.Throws(Of Data.SqlClient.SqlException)(Sub() cfg.StoreChanges(core, cp))
+        ' an account added while the database was away is still written by the next save
+        _core.LoadConfig()
+        cp = _core.Config.GetCopy()
+        cp.Accounts.Add(New ConfigAccount With {.DataBoxId = _box, .Owner = "Účetní", .Disabled = True, .Pwd = ""})
+        Assert.Throws(Of Data.SqlClient.SqlException)(Sub() _core.Config.StoreChanges(core, cp))
+        ' and when edited before that save
+        cp = _core.Config.GetCopy() : cp.Accounts.Single(Function(x) x.DataBoxId = _box).Owner = "Pokladní"
+        Assert.Throws(Of Data.SqlClient.SqlException)(Sub() _core.Config.StoreChanges(core, cp))
+        _core.Config.StoreChanges(_core, _core.Config.GetCopy())
+        Assert.Equal(1, Sql("SELECT count(*) FROM databoxAccounts WHERE DataBoxId = @p0 AND Owner = N'Pokladní'", _box))
+        Sql("DELETE FROM databoxAccounts WHERE DataBoxId = @p0", _box)
         gate.Stop() : inner.Close() : outer.Close()
     End Sub
 
