@@ -177,8 +177,8 @@ Public Class Config
         ' StoreChanges writes.
         If Not Equals(IIf(ProxyPwd Is Nothing, "", ProxyPwd), config.ProxyPwd) Then ProxyPwd = config.ProxyPwd : _state = 2
 
-        ' Account states are 0 unchanged, 1 insert, 2 update and 3 delete. Like _state, they are
-        ' reset only once StoreChanges has written them.
+        ' Account states are 0 unchanged, 1 insert, 2 update and 3 delete. Like _state, an insert
+        ' or update stays set until StoreChanges has written it.
         For Each a In _accounts
             found = False
             For Each b In config.Accounts
