@@ -61,7 +61,7 @@ Public Class frmSetup
 
     Private Function VerifyInfo() As Boolean
         Dim rs As DataConnector.DataConnector.Results.StmtCommandResult
-        Dim temp As DataConnector.DataConnector.Results.StmtCommandResult
+        Dim rsSettings As DataConnector.DataConnector.Results.StmtCommandResult
         Dim dt As DataTable
         Dim ex As Exception = Nothing
         ' Connects to master because the target database is not chosen yet. The pool name "Test"
@@ -87,9 +87,9 @@ Public Class frmSetup
                 ' The database name comes from the server, so any "]" is doubled to keep it inside
                 ' the bracketed identifier. A database counts only when exactly one user table
                 ' named databoxSettings is found.
-                temp = s.ExecuteSimpleStmt.CommandSelect("select 1 from [" & row(0).ToString.Replace("]", "]]") & "]..sysobjects where name = 'databoxSettings' and xtype = 'U'", 0, -2)
-                If temp.State = DataConnector.DataConnector.SqlStmtStateEnum.OK AndAlso
-                   temp.Results.Count = 1 AndAlso temp.Results(0).Data.Count = 1 Then
+                rsSettings = s.ExecuteSimpleStmt.CommandSelect("select 1 from [" & row(0).ToString.Replace("]", "]]") & "]..sysobjects where name = 'databoxSettings' and xtype = 'U'", 0, -2)
+                If rsSettings.State = DataConnector.DataConnector.SqlStmtStateEnum.OK AndAlso
+                   rsSettings.Results.Count = 1 AndAlso rsSettings.Results(0).Data.Count = 1 Then
                     dt.Rows.Add(row(0))
                 End If
             Next
