@@ -63,7 +63,6 @@ Public Class frmSetup
         Dim rs As DataConnector.DataConnector.Results.StmtCommandResult
         Dim rsSettings As DataConnector.DataConnector.Results.StmtCommandResult
         Dim dt As DataTable
-        Dim ex As Exception = Nothing
         ' Connects to master because the target database is not chosen yet. The pool name "Test"
         ' must match every Close call below.
         Dim pp As New DataConnector.DataConnector.ConnectionPoolParams("Test", txtServer.Text, "master", chckWinAuth.Checked, txtUser.Text, txtPwd.Text, 5, Nothing, Nothing, 0, False, 0, 0)
