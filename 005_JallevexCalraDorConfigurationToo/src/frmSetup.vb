@@ -78,7 +78,7 @@ Public Class frmSetup
 
         Dim s As DataConnector.DataConnector.Session = cr.Session
         ' Leaves out system and report server databases. Each remaining one is checked below.
-        rs = s.ExecuteSimpleStmt.CommandSelect("select name from sys.databases where name not in ('master', 'tempdb', 'model', 'msdb', 'ReportServer', 'ReportServerTempDB')", 0, -2)
+        rs = s.ExecuteSimpleStmt.CommandSelect("select name from sys.databases where name not in ('master', 'tempdb', 'model', 'msdb', 'ReportServer', 'ReportServerTempDB')", DataConnector.DataConnector.SelectStrategy.SELECTONLY, TriState.UseDefault)
         If rs.State = DataConnector.DataConnector.SqlStmtStateEnum.OK Then
             dt = New DataTable
             dt.Columns.Add("name")
@@ -86,7 +86,7 @@ Public Class frmSetup
                 ' The database name comes from the server, so any "]" is doubled to keep it inside
                 ' the bracketed identifier. A database counts only when exactly one user table
                 ' named databoxSettings is found.
-                rsSettings = s.ExecuteSimpleStmt.CommandSelect("select 1 from [" & row(0).ToString.Replace("]", "]]") & "]..sysobjects where name = 'databoxSettings' and xtype = 'U'", 0, -2)
+                rsSettings = s.ExecuteSimpleStmt.CommandSelect("select 1 from [" & row(0).ToString.Replace("]", "]]") & "]..sysobjects where name = 'databoxSettings' and xtype = 'U'", DataConnector.DataConnector.SelectStrategy.SELECTONLY, TriState.UseDefault)
                 If rsSettings.State = DataConnector.DataConnector.SqlStmtStateEnum.OK AndAlso
                    rsSettings.Results.Count = 1 AndAlso rsSettings.Results(0).Data.Count = 1 Then
                     dt.Rows.Add(row(0))
