@@ -61,9 +61,8 @@ Public Class frmSetup
 
     Private Function VerifyInfo() As Boolean
         Dim rs As DataConnector.DataConnector.Results.StmtCommandResult
-        Dim temp As DataConnector.DataConnector.Results.StmtCommandResult
+        Dim rsSettings As DataConnector.DataConnector.Results.StmtCommandResult
         Dim dt As DataTable
-        Dim ex As Exception = Nothing
         ' Connects to master because the target database is not chosen yet. The pool name "Test"
         ' must match every Close call below.
         Dim pp As New DataConnector.DataConnector.ConnectionPoolParams("Test", txtServer.Text, "master", chckWinAuth.Checked, txtUser.Text, txtPwd.Text, 5, Nothing, Nothing, 0, False, 0, 0)
@@ -79,7 +78,7 @@ Public Class frmSetup
 
         Dim s As DataConnector.DataConnector.Session = cr.Session
         ' Leaves out system and report server databases. Each remaining one is checked below.
-        rs = s.ExecuteSimpleStmt.CommandSelect("select name from sys.databases where name not in ('master', 'tempdb', 'model', 'msdb', 'ReportServer', 'ReportServerTempDB')", 0, -2)
+        rs = s.ExecuteSimpleStmt.CommandSelect("select name from sys.databases where name not in ('master', 'tempdb', 'model', 'msdb', 'ReportServer', 'ReportServerTempDB')", DataConnector.DataConnector.SelectStrategy.SELECTONLY, TriState.UseDefault)
         If rs.State = DataConnector.DataConnector.SqlStmtStateEnum.OK Then
             dt = New DataTable
             dt.Columns.Add("name")
@@ -87,9 +86,9 @@ Public Class frmSetup
                 ' The database name comes from the server, so any "]" is doubled to keep it inside
                 ' the bracketed identifier. A database counts only when exactly one user table
                 ' named databoxSettings is found.
-                temp = s.ExecuteSimpleStmt.CommandSelect("select 1 from [" & row(0).ToString.Replace("]", "]]") & "]..sysobjects where name = 'databoxSettings' and xtype = 'U'", 0, -2)
-                If temp.State = DataConnector.DataConnector.SqlStmtStateEnum.OK AndAlso
-                   temp.Results.Count = 1 AndAlso temp.Results(0).Data.Count = 1 Then
+                rsSettings = s.ExecuteSimpleStmt.CommandSelect("select 1 from [" & row(0).ToString.Replace("]", "]]") & "]..sysobjects where name = 'databoxSettings' and xtype = 'U'", DataConnector.DataConnector.SelectStrategy.SELECTONLY, TriState.UseDefault)
+                If rsSettings.State = DataConnector.DataConnector.SqlStmtStateEnum.OK AndAlso
+                   rsSettings.Results.Count = 1 AndAlso rsSettings.Results(0).Data.Count = 1 Then
                     dt.Rows.Add(row(0))
                 End If
             Next
