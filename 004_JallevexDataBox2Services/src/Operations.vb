@@ -25,9 +25,9 @@ Public Class Operations
         ' Offsets are 1-based: the first page starts at record 1, not 0.
         Dim offset As Integer = 1
         Dim again As Boolean = False
-        Dim stop2 As Boolean = Nothing
-        Dim iAll As Integer = Nothing
-        Dim stop1 As Exception = Nothing
+        Dim isStopCommand As Boolean = Nothing
+        Dim countSum As Integer = Nothing
+        Dim failure As Exception = Nothing
         Dim lsi As New tListOfSentInput
         ' The page size of 1000 must stay in step with the offset step of 1000 below and with the
         ' "more than 999" test that decides whether to fetch another page.
@@ -45,7 +45,7 @@ Public Class Operations
             Try
                 Dim v As tListOfMessOutput = ci.CallWSInfo(False).GetListOfSentMessages(lsi)
                 If v.dmStatus.dmStatusCode <> "0000" Then
-                    stop1 = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
+                    failure = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
                     Exit Do
                 End If
 
@@ -58,10 +58,10 @@ Public Class Operations
                 ' gathered into the returned list.
                 If doPartial IsNot Nothing Then
                     If v IsNot Nothing AndAlso v.dmRecords IsNot Nothing AndAlso v.dmRecords.dmRecord IsNot Nothing Then
-                        ' iAll is the running total across all pages so far, not the size of this
+                        ' countSum is the running total across all pages so far, not the size of this
                         ' page.
-                        iAll += v.dmRecords.dmRecord.Length
-                        doPartial.PartDownloaded(ci.DataBoxId, v, iAll, stop2)
+                        countSum += v.dmRecords.dmRecord.Length
+                        doPartial.PartDownloaded(ci.DataBoxId, v, countSum, isStopCommand)
                     End If
                 Else
                     If v.dmRecords.dmRecord IsNot Nothing Then
@@ -71,30 +71,30 @@ Public Class Operations
             Catch ex As Exception
                 ' Errors are not rethrown. They end the loop, and the exception reaches the caller
                 ' only through DownloadComplete when a doPartial handler is given.
-                stop1 = ex
+                failure = ex
             End Try
 
-            If stop1 IsNot Nothing Then Exit Do
-            ' stop2 is read after PartDownloaded has returned. When it is True, no further pages
+            If failure IsNot Nothing Then Exit Do
+            ' isStopCommand is read after PartDownloaded has returned. When it is True, no further pages
             ' are requested.
-            If stop2 Then Exit Do
+            If isStopCommand Then Exit Do
 
             offset += 1000
         Loop While again
 
         ' The handler is always told how paging ended, including after an error. The completion
-        ' codes are: 2 means stopped through stop2, 3 means an error (passed in stop1), and 1
-        ' means every page was read. stop2 wins if both are set.
+        ' codes are: 2 means stopped through isStopCommand, 3 means an error (passed in failure), and 1
+        ' means every page was read. isStopCommand wins if both are set.
         If doPartial IsNot Nothing Then
-            Dim inum As Integer = Nothing
-            If stop2 Then
-                inum = 2
-            ElseIf stop1 IsNot Nothing Then
-                inum = 3
+            Dim state As Integer = Nothing
+            If isStopCommand Then
+                state = 2
+            ElseIf failure IsNot Nothing Then
+                state = 3
             Else
-                inum = 1
+                state = 1
             End If
-            doPartial.DownloadComplete(ci.DataBoxId, iAll, inum, stop1)
+            doPartial.DownloadComplete(ci.DataBoxId, countSum, state, failure)
         End If
 
         Return res
@@ -120,9 +120,9 @@ Public Class Operations
 
         Dim offset As Integer = 1
         Dim again As Boolean = False
-        Dim stop2 As Boolean = Nothing
-        Dim iAll As Integer = Nothing
-        Dim stop1 As Exception = Nothing
+        Dim isStopCommand As Boolean = Nothing
+        Dim countSum As Integer = Nothing
+        Dim failure As Exception = Nothing
         Dim lsi As New tListOfFReceivedInput
         lsi.dmLimit = (1000).ToString
         If doPartial Is Nothing Then
@@ -140,7 +140,7 @@ Public Class Operations
                 Dim v As tListOfMessOutput = ci.CallWSInfo(False).GetListOfReceivedMessages(lsi)
 
                 If v.dmStatus.dmStatusCode <> "0000" Then
-                    stop1 = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
+                    failure = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
                     Exit Do
                 End If
 
@@ -149,8 +149,8 @@ Public Class Operations
                 again = v IsNot Nothing AndAlso v.dmRecords IsNot Nothing AndAlso v.dmRecords.dmRecord IsNot Nothing AndAlso v.dmRecords.dmRecord.Length > 999
                 If doPartial IsNot Nothing Then
                     If v IsNot Nothing AndAlso v.dmRecords IsNot Nothing AndAlso v.dmRecords.dmRecord IsNot Nothing Then
-                        iAll += v.dmRecords.dmRecord.Length
-                        doPartial.PartDownloaded(ci.DataBoxId, v, iAll, stop2)
+                        countSum += v.dmRecords.dmRecord.Length
+                        doPartial.PartDownloaded(ci.DataBoxId, v, countSum, isStopCommand)
                     End If
                 Else
                     If v.dmRecords.dmRecord IsNot Nothing Then
@@ -158,26 +158,26 @@ Public Class Operations
                     End If
                 End If
             Catch ex As Exception
-                stop1 = ex
+                failure = ex
             End Try
-            If stop1 IsNot Nothing Then Exit Do
-            If stop2 Then Exit Do
+            If failure IsNot Nothing Then Exit Do
+            If isStopCommand Then Exit Do
 
             offset += 1000
         Loop While again
 
-        ' Completion codes match Info_GetListOfSentMessages: 2 means stopped through stop2, 3
-        ' means an error in stop1, and 1 means finished.
+        ' Completion codes match Info_GetListOfSentMessages: 2 means stopped through isStopCommand, 3
+        ' means an error, passed in failure, and 1 means finished.
         If doPartial IsNot Nothing Then
-            Dim inum As Integer = Nothing
-            If stop2 Then
-                inum = 2
-            ElseIf stop1 IsNot Nothing Then
-                inum = 3
+            Dim state As Integer = Nothing
+            If isStopCommand Then
+                state = 2
+            ElseIf failure IsNot Nothing Then
+                state = 3
             Else
-                inum = 1
+                state = 1
             End If
-            doPartial.DownloadComplete(ci.DataBoxId, iAll, inum, stop1)
+            doPartial.DownloadComplete(ci.DataBoxId, countSum, state, failure)
         End If
 
         Return res
