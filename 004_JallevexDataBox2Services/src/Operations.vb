@@ -597,50 +597,50 @@ Public Class Operations
             httpBinding.Security.Mode = BasicHttpSecurityMode.TransportCredentialOnly
         End If
 
-        Dim wsua As New System.ServiceModel.EndpointAddress(uri)
-        Dim i As IWSConnect = Nothing
+        Dim endpoint As New System.ServiceModel.EndpointAddress(uri)
+        Dim connectInfo As IWSConnect = Nothing
         Dim co As ISDSAccount.tGetPasswInfoOutput = Nothing
-        Dim bm As ISDSAccount.GetPasswordInfoResponse = Nothing
-        Dim bmCall As New ISDSAccount.DataBoxAccessPortTypeClient(httpBinding, wsua)
+        Dim response As ISDSAccount.GetPasswordInfoResponse = Nothing
+        Dim client As New ISDSAccount.DataBoxAccessPortTypeClient(httpBinding, endpoint)
 
-        Dim input1 = New ISDSAccount.tDummyInput With {.dbDummy = String.Empty}
-        Dim request = New ISDSAccount.GetPasswordInfoRequest With {.GetPasswordInfo = input1}
+        Dim dummyInput = New ISDSAccount.tDummyInput With {.dbDummy = String.Empty}
+        Dim request = New ISDSAccount.GetPasswordInfoRequest With {.GetPasswordInfo = dummyInput}
 
-        i = ci.InternalCI
-        bmCall.ClientCredentials.UserName.Password = i.Credentials.Password
-        bmCall.ClientCredentials.UserName.UserName = i.Credentials.UserName
+        connectInfo = ci.InternalCI
+        client.ClientCredentials.UserName.Password = connectInfo.Credentials.Password
+        client.ClientCredentials.UserName.UserName = connectInfo.Credentials.UserName
         ' The client certificate is attached only when the connection has one. Name and password
         ' are always sent.
-        If i.Certificate IsNot Nothing Then
-            bmCall.ClientCredentials.ClientCertificate.Certificate = i.Certificate
+        If connectInfo.Certificate IsNot Nothing Then
+            client.ClientCredentials.ClientCertificate.Certificate = connectInfo.Certificate
         End If
 
         Try
 
             Try
-                bmCall.Open()
+                client.Open()
                 System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
                 System.Net.ServicePointManager.Expect100Continue = False
-                bm = bmCall.GetPasswordInfo(request)
+                response = client.GetPasswordInfo(request)
             Catch ex As Exception
                 fEx = ex
             End Try
         Finally
             ' Close runs whether or not the call succeeded, so the channel is released before the
             ' response is examined. A faulted channel cannot be closed and is aborted instead.
-            If bmCall.State = CommunicationState.Faulted Then
-                bmCall.Abort()
+            If client.State = CommunicationState.Faulted Then
+                client.Abort()
             Else
-                bmCall.Close()
+                client.Close()
             End If
         End Try
 
-        If bm IsNot Nothing Then
-            If bm.GetPasswordInfoResponse1 IsNot Nothing Then
-                If bm.GetPasswordInfoResponse1.dbStatus IsNot Nothing Then
-                    If bm.GetPasswordInfoResponse1.dbStatus.dbStatusCode = "0000" Then
-                        If bm.GetPasswordInfoResponse1.pswExpDate.HasValue Then
-                            Return bm.GetPasswordInfoResponse1.pswExpDate
+        If response IsNot Nothing Then
+            If response.GetPasswordInfoResponse1 IsNot Nothing Then
+                If response.GetPasswordInfoResponse1.dbStatus IsNot Nothing Then
+                    If response.GetPasswordInfoResponse1.dbStatus.dbStatusCode = "0000" Then
+                        If response.GetPasswordInfoResponse1.pswExpDate.HasValue Then
+                            Return response.GetPasswordInfoResponse1.pswExpDate
                         End If
                     End If
                 End If
