@@ -420,7 +420,7 @@ Public Class Operations
     Public Shared Function Operations_VODZ_CreateBigMessage(ci As Connector, input As WSDM_Operations.tMessageCreateInput,
                                                             ByRef fEx As Exception) As String
         Try
-            Dim tmpenvelope As New Jallevex.DataBox2.Services.ISDSServices.WSDM_VoDZ.tBigMessEnvelope With
+            Dim envelope As New Jallevex.DataBox2.Services.ISDSServices.WSDM_VoDZ.tBigMessEnvelope With
                 {.dbIDRecipient = input.dmEnvelope.dbIDRecipient,
                 .dmAllowSubstDelivery = input.dmEnvelope.dmAllowSubstDelivery,
                 .dmAnnotation = input.dmEnvelope.dmAnnotation,
@@ -448,7 +448,7 @@ Public Class Operations
             ' The own-ID publishing element is added only when the caller supplied one, and always
             ' with IdLevel "0".
             If input.dmEnvelope.dmPublishOwnID IsNot Nothing Then
-                tmpenvelope.dmPublishOwnID = New ISDSServices.WSDM_VoDZ.tBigMessEnvelopeDmPublishOwnID With
+                envelope.dmPublishOwnID = New ISDSServices.WSDM_VoDZ.tBigMessEnvelopeDmPublishOwnID With
                 {.Value = input.dmEnvelope.dmPublishOwnID.Value, .IdLevel = "0"}
             End If
 
@@ -478,12 +478,12 @@ Public Class Operations
             Dim attachmentsFiles = VoDZ_CreateAttachments(uploadFiles, uploadedFiles)
 
             ' call the bigMessageCreate method
-            Dim bmCall = VoDZ_CreateBigMessage(ci, fEx, attachmentsFiles, tmpenvelope, ci.DataBoxOperationsVODZUri)
+            Dim bmOutput = VoDZ_CreateBigMessage(ci, fEx, attachmentsFiles, envelope, ci.DataBoxOperationsVODZUri)
             ' VoDZ_CreateBigMessage returns a result only for status "0000". Otherwise fEx already
             ' holds the cause, and a fallback error is created only when it does not.
-            If bmCall IsNot Nothing Then
-                If bmCall.dmStatus.dmStatusCode <> "0000" Then fEx = New ISDSException(bmCall.dmStatus.dmStatusCode, bmCall.dmStatus.dmStatusMessage)
-                Return bmCall.dmID
+            If bmOutput IsNot Nothing Then
+                If bmOutput.dmStatus.dmStatusCode <> "0000" Then fEx = New ISDSException(bmOutput.dmStatus.dmStatusCode, bmOutput.dmStatus.dmStatusMessage)
+                Return bmOutput.dmID
             Else
                 If fEx Is Nothing Then
                     fEx = New ISDSException("9999", "Result is null")
