@@ -792,27 +792,27 @@ Public Class Operations
             Dim attachments = New List(Of WSDM_VoDZ.DownloadAttachmentResponse)
             ' Attachments are numbered from 0. For example, attsNum "3" requests attachments 0, 1
             ' and 2, and "0" requests none, which leaves an empty file array.
-            Dim riA As Integer = Integer.Parse(big.dmReturnedMessage.attsNum) - 1
-            For j As Integer = 0 To riA
-                Dim attC = VoDZ_DownloadAttachment(connector, fEx, dmID, j, connector.DataBoxOperationsVODZUri)
+            Dim lastAttachment As Integer = Integer.Parse(big.dmReturnedMessage.attsNum) - 1
+            For j As Integer = 0 To lastAttachment
+                Dim attachment = VoDZ_DownloadAttachment(connector, fEx, dmID, j, connector.DataBoxOperationsVODZUri)
                 If fEx IsNot Nothing Then
                     Return Nothing
                 End If
                 ' A missing attachment response would be skipped rather than treated as an error,
                 ' but VoDZ_DownloadAttachment sets fEx whenever it returns Nothing for a missing
                 ' response.
-                If attC IsNot Nothing Then attachments.Add(attC)
+                If attachment IsNot Nothing Then attachments.Add(attachment)
             Next
 
             Dim dmf = New List(Of WSDM_Operations.tFilesArrayDmFile)
             For Each att As WSDM_VoDZ.DownloadAttachmentResponse In attachments
                 ' Conversion matches FillAttachmentsIntoMessageFromBigMessage. An unknown meta
                 ' type text throws out of this method instead of being reported through fEx.
-                Dim tmpatt = New WSDM_Operations.tFilesArrayDmFile With {.dmFileDescr = att.dmFile.dmFileDescr,
-                                                                         .dmFileMetaType = [Enum].Parse(GetType(Jallevex.DataBox2.Services.ISDSServices.WSDM_Operations.tFilesArrayDmFileDmFileMetaType), att.dmFile.dmFileMetaType),
-                                                                         .dmMimeType = att.dmFile.dmMimeType,
-                                                                         .Item = att.dmFile.dmEncodedContent}
-                dmf.Add(tmpatt)
+                Dim file = New WSDM_Operations.tFilesArrayDmFile With {.dmFileDescr = att.dmFile.dmFileDescr,
+                                                                       .dmFileMetaType = [Enum].Parse(GetType(Jallevex.DataBox2.Services.ISDSServices.WSDM_Operations.tFilesArrayDmFileDmFileMetaType), att.dmFile.dmFileMetaType),
+                                                                       .dmMimeType = att.dmFile.dmMimeType,
+                                                                       .Item = att.dmFile.dmEncodedContent}
+                dmf.Add(file)
             Next
             inputMessage.ReturnedMessage.dmDm.dmFiles = dmf.ToArray()
         End If
