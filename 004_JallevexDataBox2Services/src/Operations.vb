@@ -367,7 +367,6 @@ Public Class Operations
         Dim mdi As New WSDM_Operations.tIDMessInput
         Dim mdo As WSDM_Operations.tMessDownOutput
         Dim res As WSDM_Operations.tReturnedMessage = Nothing
-        Dim arr As Byte() = Nothing
 
         mdi.dmID = msgId
 
@@ -391,7 +390,6 @@ Public Class Operations
     Shared Function Operations_CreateMessage(ci As Connector, input As WSDM_Operations.tMessageCreateInput, ByRef fEx As Exception) As String
         Dim mdo As WSDM_Operations.tMessageCreateOutput
         Dim res As String = Nothing
-        Dim arr As Byte() = Nothing
 
         Try
             System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
@@ -599,7 +597,6 @@ Public Class Operations
 
         Dim endpoint As New System.ServiceModel.EndpointAddress(uri)
         Dim connectInfo As IWSConnect = Nothing
-        Dim co As ISDSAccount.tGetPasswInfoOutput = Nothing
         Dim response As ISDSAccount.GetPasswordInfoResponse = Nothing
         Dim client As New ISDSAccount.DataBoxAccessPortTypeClient(httpBinding, endpoint)
 
