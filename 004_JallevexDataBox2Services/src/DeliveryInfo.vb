@@ -62,7 +62,7 @@ Public Class DeliveryInfo
         ' dmMessageStatus, dmQTimestamp and dmEvents must exist, or .Value throws
         ' NullReferenceException.
         cms.Decode(encodedDelivery)
-        Dim tmp As String
+        Dim timeText As String
         Dim xmlStr As String = Encoding.UTF8.GetString(cms.ContentInfo.Content)
         Dim ns As XNamespace = "http://isds.czechpoint.cz/v20/delivery"
         Dim d As XDocument = XDocument.Parse(xmlStr)
@@ -73,14 +73,14 @@ Public Class DeliveryInfo
         If dmDelivery.Element(nsDm + "dmDm") IsNot Nothing Then
             info.dmDm = CType(_dmSerializer.Deserialize(dmDelivery.Element(nsDm + "dmDm").CreateReader()), WSDM_Info.tDeliveryDmDm)
         End If
-        tmp = dmDelivery.Element(ns + "dmAcceptanceTime").Value
+        timeText = dmDelivery.Element(ns + "dmAcceptanceTime").Value
         ' An empty element leaves the time Nothing. CDate parses by the current culture's rules.
-        If Not String.IsNullOrEmpty(tmp) Then
-            info.dmAcceptanceTime = CDate(tmp)
+        If Not String.IsNullOrEmpty(timeText) Then
+            info.dmAcceptanceTime = CDate(timeText)
         End If
-        tmp = dmDelivery.Element(ns + "dmDeliveryTime").Value
-        If Not String.IsNullOrEmpty(tmp) Then
-            info.dmDeliveryTime = CDate(tmp)
+        timeText = dmDelivery.Element(ns + "dmDeliveryTime").Value
+        If Not String.IsNullOrEmpty(timeText) Then
+            info.dmDeliveryTime = CDate(timeText)
         End If
         If info.dmDeliveryTime.HasValue = True Then
             ' Only the millisecond part is removed, so 10:15:30.457 becomes 10:15:30.000. Ticks
@@ -104,7 +104,7 @@ Public Class DeliveryInfo
         ' The same rule applies here: the Base64 text, decoded.
         info.dmQTimestamp = Convert.FromBase64String(dmDelivery.Element(ns + "dmQTimestamp").Value)
 
-        Dim tmpEvents As New List(Of WSDM_Info.tEvent)
+        Dim eventList As New List(Of WSDM_Info.tEvent)
         ' Every child is taken regardless of its name, and each needs both event elements. Event
         ' times keep their milliseconds. An empty dmEvents gives an empty array.
         For Each xel As XElement In dmDelivery.Element(ns + "dmEvents").Elements()
@@ -112,10 +112,10 @@ Public Class DeliveryInfo
                 .dmEventTime = CDate(xel.Element(ns + "dmEventTime").Value),
                 .dmEventDescr = xel.Element(ns + "dmEventDescr").Value
             }
-            tmpEvents.Add(evt)
+            eventList.Add(evt)
         Next
         info.dmEvents = New WSDM_Info.tEventsArray() With {
-            .dmEvent = tmpEvents.ToArray()
+            .dmEvent = eventList.ToArray()
         }
         Return info
     End Function
