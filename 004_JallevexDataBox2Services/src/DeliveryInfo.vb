@@ -3,7 +3,7 @@ Imports System.Text
 Imports System.Xml.Linq
 Imports Jallevex.DataBox2.Services.ISDSServices
 
-#Region "Inforace"
+#Region "Informace"
 '
 ' objekt obsahující informace o stavu zprávy 
 '
