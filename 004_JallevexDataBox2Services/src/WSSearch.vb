@@ -31,11 +31,11 @@ Public Class WSSearch
         If Connected = False Then
             AllowAutoRedirect = True
             UserAgent = connectInfo.UserAgent
-            Credentials = CType(connectInfo.Credentials, ICredentials)
+            Credentials = connectInfo.Credentials
             Timeout = connectInfo.WSTimeout
             PreAuthenticate = True
             If Not connectInfo.Proxy Is Nothing Then
-                Proxy = CType(connectInfo.Proxy, IWebProxy)
+                Proxy = connectInfo.Proxy
             End If
             If Not connectInfo.Certificate Is Nothing Then
                 ' Reconnecting after that lapse must not add the same certificate twice.

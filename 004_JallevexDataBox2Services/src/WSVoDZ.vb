@@ -24,11 +24,11 @@ Public Class WSVoDZ
         If Connected = False Then
             AllowAutoRedirect = True
             UserAgent = connectInfo.UserAgent
-            Credentials = CType(connectInfo.Credentials, ICredentials)
+            Credentials = connectInfo.Credentials
             Timeout = connectInfo.WSTimeout
             PreAuthenticate = True
             If Not connectInfo.Proxy Is Nothing Then
-                Proxy = CType(connectInfo.Proxy, IWebProxy)
+                Proxy = connectInfo.Proxy
             End If
             If Not connectInfo.Certificate Is Nothing Then
                 If Not ClientCertificates.Contains(connectInfo.Certificate) Then
