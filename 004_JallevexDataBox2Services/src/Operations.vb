@@ -194,14 +194,14 @@ Public Class Operations
         ' so callers must check fEx instead of the list.
         Dim res As New List(Of tStateChangesRecord)
 
-        Dim i As New tGetStateChangesInput
+        Dim input As New tGetStateChangesInput
         ' Unlike the list methods, the bounds are sent exactly as given, without widening to whole
         ' days.
-        i.dmFromTime = fromDate
-        i.dmToTime = toDate
+        input.dmFromTime = fromDate
+        input.dmToTime = toDate
         fEx = Nothing
         Try
-            Dim v As tGetStateChangesOutput = ci.CallWSInfo(False).GetMessageStateChanges(i)
+            Dim v As tGetStateChangesOutput = ci.CallWSInfo(False).GetMessageStateChanges(input)
             If v.dmStatus.dmStatusCode <> "0000" Then
                 fEx = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
             Else
