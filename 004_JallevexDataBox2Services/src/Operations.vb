@@ -25,9 +25,9 @@ Public Class Operations
         ' Offsets are 1-based: the first page starts at record 1, not 0.
         Dim offset As Integer = 1
         Dim again As Boolean = False
-        Dim stop2 As Boolean = Nothing
-        Dim iAll As Integer = Nothing
-        Dim stop1 As Exception = Nothing
+        Dim isStopCommand As Boolean = Nothing
+        Dim countSum As Integer = Nothing
+        Dim failure As Exception = Nothing
         Dim lsi As New tListOfSentInput
         ' The page size of 1000 must stay in step with the offset step of 1000 below and with the
         ' "more than 999" test that decides whether to fetch another page.
@@ -45,7 +45,7 @@ Public Class Operations
             Try
                 Dim v As tListOfMessOutput = ci.CallWSInfo(False).GetListOfSentMessages(lsi)
                 If v.dmStatus.dmStatusCode <> "0000" Then
-                    stop1 = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
+                    failure = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
                     Exit Do
                 End If
 
@@ -58,10 +58,10 @@ Public Class Operations
                 ' gathered into the returned list.
                 If doPartial IsNot Nothing Then
                     If v IsNot Nothing AndAlso v.dmRecords IsNot Nothing AndAlso v.dmRecords.dmRecord IsNot Nothing Then
-                        ' iAll is the running total across all pages so far, not the size of this
+                        ' countSum is the running total across all pages so far, not the size of this
                         ' page.
-                        iAll += v.dmRecords.dmRecord.Length
-                        doPartial.PartDownloaded(ci.DataBoxId, v, iAll, stop2)
+                        countSum += v.dmRecords.dmRecord.Length
+                        doPartial.PartDownloaded(ci.DataBoxId, v, countSum, isStopCommand)
                     End If
                 Else
                     If v.dmRecords.dmRecord IsNot Nothing Then
@@ -71,30 +71,30 @@ Public Class Operations
             Catch ex As Exception
                 ' Errors are not rethrown. They end the loop, and the exception reaches the caller
                 ' only through DownloadComplete when a doPartial handler is given.
-                stop1 = ex
+                failure = ex
             End Try
 
-            If stop1 IsNot Nothing Then Exit Do
-            ' stop2 is read after PartDownloaded has returned. When it is True, no further pages
+            If failure IsNot Nothing Then Exit Do
+            ' isStopCommand is read after PartDownloaded has returned. When it is True, no further pages
             ' are requested.
-            If stop2 Then Exit Do
+            If isStopCommand Then Exit Do
 
             offset += 1000
         Loop While again
 
         ' The handler is always told how paging ended, including after an error. The completion
-        ' codes are: 2 means stopped through stop2, 3 means an error (passed in stop1), and 1
-        ' means every page was read. stop2 wins if both are set.
+        ' codes are: 2 means stopped through isStopCommand, 3 means an error (passed in failure), and 1
+        ' means every page was read. isStopCommand wins if both are set.
         If doPartial IsNot Nothing Then
-            Dim inum As Integer = Nothing
-            If stop2 Then
-                inum = 2
-            ElseIf stop1 IsNot Nothing Then
-                inum = 3
+            Dim state As Integer = Nothing
+            If isStopCommand Then
+                state = 2
+            ElseIf failure IsNot Nothing Then
+                state = 3
             Else
-                inum = 1
+                state = 1
             End If
-            doPartial.DownloadComplete(ci.DataBoxId, iAll, inum, stop1)
+            doPartial.DownloadComplete(ci.DataBoxId, countSum, state, failure)
         End If
 
         Return res
@@ -120,9 +120,9 @@ Public Class Operations
 
         Dim offset As Integer = 1
         Dim again As Boolean = False
-        Dim stop2 As Boolean = Nothing
-        Dim iAll As Integer = Nothing
-        Dim stop1 As Exception = Nothing
+        Dim isStopCommand As Boolean = Nothing
+        Dim countSum As Integer = Nothing
+        Dim failure As Exception = Nothing
         Dim lsi As New tListOfFReceivedInput
         lsi.dmLimit = (1000).ToString
         If doPartial Is Nothing Then
@@ -140,7 +140,7 @@ Public Class Operations
                 Dim v As tListOfMessOutput = ci.CallWSInfo(False).GetListOfReceivedMessages(lsi)
 
                 If v.dmStatus.dmStatusCode <> "0000" Then
-                    stop1 = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
+                    failure = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
                     Exit Do
                 End If
 
@@ -149,8 +149,8 @@ Public Class Operations
                 again = v IsNot Nothing AndAlso v.dmRecords IsNot Nothing AndAlso v.dmRecords.dmRecord IsNot Nothing AndAlso v.dmRecords.dmRecord.Length > 999
                 If doPartial IsNot Nothing Then
                     If v IsNot Nothing AndAlso v.dmRecords IsNot Nothing AndAlso v.dmRecords.dmRecord IsNot Nothing Then
-                        iAll += v.dmRecords.dmRecord.Length
-                        doPartial.PartDownloaded(ci.DataBoxId, v, iAll, stop2)
+                        countSum += v.dmRecords.dmRecord.Length
+                        doPartial.PartDownloaded(ci.DataBoxId, v, countSum, isStopCommand)
                     End If
                 Else
                     If v.dmRecords.dmRecord IsNot Nothing Then
@@ -158,26 +158,26 @@ Public Class Operations
                     End If
                 End If
             Catch ex As Exception
-                stop1 = ex
+                failure = ex
             End Try
-            If stop1 IsNot Nothing Then Exit Do
-            If stop2 Then Exit Do
+            If failure IsNot Nothing Then Exit Do
+            If isStopCommand Then Exit Do
 
             offset += 1000
         Loop While again
 
-        ' Completion codes match Info_GetListOfSentMessages: 2 means stopped through stop2, 3
-        ' means an error in stop1, and 1 means finished.
+        ' Completion codes match Info_GetListOfSentMessages: 2 means stopped through isStopCommand, 3
+        ' means an error, passed in failure, and 1 means finished.
         If doPartial IsNot Nothing Then
-            Dim inum As Integer = Nothing
-            If stop2 Then
-                inum = 2
-            ElseIf stop1 IsNot Nothing Then
-                inum = 3
+            Dim state As Integer = Nothing
+            If isStopCommand Then
+                state = 2
+            ElseIf failure IsNot Nothing Then
+                state = 3
             Else
-                inum = 1
+                state = 1
             End If
-            doPartial.DownloadComplete(ci.DataBoxId, iAll, inum, stop1)
+            doPartial.DownloadComplete(ci.DataBoxId, countSum, state, failure)
         End If
 
         Return res
@@ -194,14 +194,14 @@ Public Class Operations
         ' so callers must check fEx instead of the list.
         Dim res As New List(Of tStateChangesRecord)
 
-        Dim i As New tGetStateChangesInput
+        Dim input As New tGetStateChangesInput
         ' Unlike the list methods, the bounds are sent exactly as given, without widening to whole
         ' days.
-        i.dmFromTime = fromDate
-        i.dmToTime = toDate
+        input.dmFromTime = fromDate
+        input.dmToTime = toDate
         fEx = Nothing
         Try
-            Dim v As tGetStateChangesOutput = ci.CallWSInfo(False).GetMessageStateChanges(i)
+            Dim v As tGetStateChangesOutput = ci.CallWSInfo(False).GetMessageStateChanges(input)
             If v.dmStatus.dmStatusCode <> "0000" Then
                 fEx = New ISDSException(v.dmStatus.dmStatusCode, v.dmStatus.dmStatusMessage)
             Else
@@ -367,7 +367,6 @@ Public Class Operations
         Dim mdi As New WSDM_Operations.tIDMessInput
         Dim mdo As WSDM_Operations.tMessDownOutput
         Dim res As WSDM_Operations.tReturnedMessage = Nothing
-        Dim arr As Byte() = Nothing
 
         mdi.dmID = msgId
 
@@ -391,7 +390,6 @@ Public Class Operations
     Shared Function Operations_CreateMessage(ci As Connector, input As WSDM_Operations.tMessageCreateInput, ByRef fEx As Exception) As String
         Dim mdo As WSDM_Operations.tMessageCreateOutput
         Dim res As String = Nothing
-        Dim arr As Byte() = Nothing
 
         Try
             System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
@@ -420,7 +418,7 @@ Public Class Operations
     Public Shared Function Operations_VODZ_CreateBigMessage(ci As Connector, input As WSDM_Operations.tMessageCreateInput,
                                                             ByRef fEx As Exception) As String
         Try
-            Dim tmpenvelope As New Jallevex.DataBox2.Services.ISDSServices.WSDM_VoDZ.tBigMessEnvelope With
+            Dim envelope As New Jallevex.DataBox2.Services.ISDSServices.WSDM_VoDZ.tBigMessEnvelope With
                 {.dbIDRecipient = input.dmEnvelope.dbIDRecipient,
                 .dmAllowSubstDelivery = input.dmEnvelope.dmAllowSubstDelivery,
                 .dmAnnotation = input.dmEnvelope.dmAnnotation,
@@ -448,7 +446,7 @@ Public Class Operations
             ' The own-ID publishing element is added only when the caller supplied one, and always
             ' with IdLevel "0".
             If input.dmEnvelope.dmPublishOwnID IsNot Nothing Then
-                tmpenvelope.dmPublishOwnID = New ISDSServices.WSDM_VoDZ.tBigMessEnvelopeDmPublishOwnID With
+                envelope.dmPublishOwnID = New ISDSServices.WSDM_VoDZ.tBigMessEnvelopeDmPublishOwnID With
                 {.Value = input.dmEnvelope.dmPublishOwnID.Value, .IdLevel = "0"}
             End If
 
@@ -478,12 +476,12 @@ Public Class Operations
             Dim attachmentsFiles = VoDZ_CreateAttachments(uploadFiles, uploadedFiles)
 
             ' call the bigMessageCreate method
-            Dim bmCall = VoDZ_CreateBigMessage(ci, fEx, attachmentsFiles, tmpenvelope, ci.DataBoxOperationsVODZUri)
+            Dim bmOutput = VoDZ_CreateBigMessage(ci, fEx, attachmentsFiles, envelope, ci.DataBoxOperationsVODZUri)
             ' VoDZ_CreateBigMessage returns a result only for status "0000". Otherwise fEx already
             ' holds the cause, and a fallback error is created only when it does not.
-            If bmCall IsNot Nothing Then
-                If bmCall.dmStatus.dmStatusCode <> "0000" Then fEx = New ISDSException(bmCall.dmStatus.dmStatusCode, bmCall.dmStatus.dmStatusMessage)
-                Return bmCall.dmID
+            If bmOutput IsNot Nothing Then
+                If bmOutput.dmStatus.dmStatusCode <> "0000" Then fEx = New ISDSException(bmOutput.dmStatus.dmStatusCode, bmOutput.dmStatus.dmStatusMessage)
+                Return bmOutput.dmID
             Else
                 If fEx Is Nothing Then
                     fEx = New ISDSException("9999", "Result is null")
@@ -597,50 +595,49 @@ Public Class Operations
             httpBinding.Security.Mode = BasicHttpSecurityMode.TransportCredentialOnly
         End If
 
-        Dim wsua As New System.ServiceModel.EndpointAddress(uri)
-        Dim i As IWSConnect = Nothing
-        Dim co As ISDSAccount.tGetPasswInfoOutput = Nothing
-        Dim bm As ISDSAccount.GetPasswordInfoResponse = Nothing
-        Dim bmCall As New ISDSAccount.DataBoxAccessPortTypeClient(httpBinding, wsua)
+        Dim endpoint As New System.ServiceModel.EndpointAddress(uri)
+        Dim connectInfo As IWSConnect = Nothing
+        Dim response As ISDSAccount.GetPasswordInfoResponse = Nothing
+        Dim client As New ISDSAccount.DataBoxAccessPortTypeClient(httpBinding, endpoint)
 
-        Dim input1 = New ISDSAccount.tDummyInput With {.dbDummy = String.Empty}
-        Dim request = New ISDSAccount.GetPasswordInfoRequest With {.GetPasswordInfo = input1}
+        Dim dummyInput = New ISDSAccount.tDummyInput With {.dbDummy = String.Empty}
+        Dim request = New ISDSAccount.GetPasswordInfoRequest With {.GetPasswordInfo = dummyInput}
 
-        i = ci.InternalCI
-        bmCall.ClientCredentials.UserName.Password = i.Credentials.Password
-        bmCall.ClientCredentials.UserName.UserName = i.Credentials.UserName
+        connectInfo = ci.InternalCI
+        client.ClientCredentials.UserName.Password = connectInfo.Credentials.Password
+        client.ClientCredentials.UserName.UserName = connectInfo.Credentials.UserName
         ' The client certificate is attached only when the connection has one. Name and password
         ' are always sent.
-        If i.Certificate IsNot Nothing Then
-            bmCall.ClientCredentials.ClientCertificate.Certificate = i.Certificate
+        If connectInfo.Certificate IsNot Nothing Then
+            client.ClientCredentials.ClientCertificate.Certificate = connectInfo.Certificate
         End If
 
         Try
 
             Try
-                bmCall.Open()
+                client.Open()
                 System.Net.ServicePointManager.SecurityProtocol = Net.SecurityProtocolType.Tls12
                 System.Net.ServicePointManager.Expect100Continue = False
-                bm = bmCall.GetPasswordInfo(request)
+                response = client.GetPasswordInfo(request)
             Catch ex As Exception
                 fEx = ex
             End Try
         Finally
             ' Close runs whether or not the call succeeded, so the channel is released before the
             ' response is examined. A faulted channel cannot be closed and is aborted instead.
-            If bmCall.State = CommunicationState.Faulted Then
-                bmCall.Abort()
+            If client.State = CommunicationState.Faulted Then
+                client.Abort()
             Else
-                bmCall.Close()
+                client.Close()
             End If
         End Try
 
-        If bm IsNot Nothing Then
-            If bm.GetPasswordInfoResponse1 IsNot Nothing Then
-                If bm.GetPasswordInfoResponse1.dbStatus IsNot Nothing Then
-                    If bm.GetPasswordInfoResponse1.dbStatus.dbStatusCode = "0000" Then
-                        If bm.GetPasswordInfoResponse1.pswExpDate.HasValue Then
-                            Return bm.GetPasswordInfoResponse1.pswExpDate
+        If response IsNot Nothing Then
+            If response.GetPasswordInfoResponse1 IsNot Nothing Then
+                If response.GetPasswordInfoResponse1.dbStatus IsNot Nothing Then
+                    If response.GetPasswordInfoResponse1.dbStatus.dbStatusCode = "0000" Then
+                        If response.GetPasswordInfoResponse1.pswExpDate.HasValue Then
+                            Return response.GetPasswordInfoResponse1.pswExpDate
                         End If
                     End If
                 End If
@@ -792,27 +789,27 @@ Public Class Operations
             Dim attachments = New List(Of WSDM_VoDZ.DownloadAttachmentResponse)
             ' Attachments are numbered from 0. For example, attsNum "3" requests attachments 0, 1
             ' and 2, and "0" requests none, which leaves an empty file array.
-            Dim riA As Integer = Integer.Parse(big.dmReturnedMessage.attsNum) - 1
-            For j As Integer = 0 To riA
-                Dim attC = VoDZ_DownloadAttachment(connector, fEx, dmID, j, connector.DataBoxOperationsVODZUri)
+            Dim lastAttachment As Integer = Integer.Parse(big.dmReturnedMessage.attsNum) - 1
+            For j As Integer = 0 To lastAttachment
+                Dim attachment = VoDZ_DownloadAttachment(connector, fEx, dmID, j, connector.DataBoxOperationsVODZUri)
                 If fEx IsNot Nothing Then
                     Return Nothing
                 End If
                 ' A missing attachment response would be skipped rather than treated as an error,
                 ' but VoDZ_DownloadAttachment sets fEx whenever it returns Nothing for a missing
                 ' response.
-                If attC IsNot Nothing Then attachments.Add(attC)
+                If attachment IsNot Nothing Then attachments.Add(attachment)
             Next
 
             Dim dmf = New List(Of WSDM_Operations.tFilesArrayDmFile)
             For Each att As WSDM_VoDZ.DownloadAttachmentResponse In attachments
                 ' Conversion matches FillAttachmentsIntoMessageFromBigMessage. An unknown meta
                 ' type text throws out of this method instead of being reported through fEx.
-                Dim tmpatt = New WSDM_Operations.tFilesArrayDmFile With {.dmFileDescr = att.dmFile.dmFileDescr,
-                                                                         .dmFileMetaType = [Enum].Parse(GetType(Jallevex.DataBox2.Services.ISDSServices.WSDM_Operations.tFilesArrayDmFileDmFileMetaType), att.dmFile.dmFileMetaType),
-                                                                         .dmMimeType = att.dmFile.dmMimeType,
-                                                                         .Item = att.dmFile.dmEncodedContent}
-                dmf.Add(tmpatt)
+                Dim file = New WSDM_Operations.tFilesArrayDmFile With {.dmFileDescr = att.dmFile.dmFileDescr,
+                                                                       .dmFileMetaType = [Enum].Parse(GetType(Jallevex.DataBox2.Services.ISDSServices.WSDM_Operations.tFilesArrayDmFileDmFileMetaType), att.dmFile.dmFileMetaType),
+                                                                       .dmMimeType = att.dmFile.dmMimeType,
+                                                                       .Item = att.dmFile.dmEncodedContent}
+                dmf.Add(file)
             Next
             inputMessage.ReturnedMessage.dmDm.dmFiles = dmf.ToArray()
         End If
