@@ -11,7 +11,7 @@ Public Class ConnectionPool
     Private _defaultConnectionBuilder As SessionConnectionBuilder
     Private _sessionDict As New Dictionary(Of Guid, Session)
     Private _metadataRoutinesSP As Dictionary(Of String, MetadataRoutineStoredProcedure)
-    Private _medatadaRoutinesFN As Dictionary(Of String, MetadataRoutineFunction)
+    Private _metadataRoutinesFN As Dictionary(Of String, MetadataRoutineFunction)
     Private _defaultSessionParams As SessionParameters
 
     Public Event SetAsDefault As EventHandler
@@ -128,13 +128,13 @@ Public Class ConnectionPool
     Friend Function GetMetadataFunction(ByVal name As String) As MetadataRoutineFunction
         Dim routine As MetadataRoutineFunction = Nothing
         ' Keys are lower-case, so the lookup ignores case. An unknown name returns Nothing.
-        _medatadaRoutinesFN.TryGetValue(name.ToLower(), routine)
+        _metadataRoutinesFN.TryGetValue(name.ToLower(), routine)
         Return routine
     End Function
 
     Public Sub LoadMetadata()
         CreatePoolConnectIfNot()
-        MetadataRoutineManager.RoutinesLoader(_poolParams, _poolConnect, _metadataRoutinesSP, _medatadaRoutinesFN)
+        MetadataRoutineManager.RoutinesLoader(_poolParams, _poolConnect, _metadataRoutinesSP, _metadataRoutinesFN)
     End Sub
 
     ''' <summary>
