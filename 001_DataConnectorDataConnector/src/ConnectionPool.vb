@@ -86,7 +86,7 @@ Public Class ConnectionPool
         Else
             '- create session
             session = New Session(Me, sessDB)
-            Dim ccer As New ConnectResult() With {
+            Dim result As New ConnectResult() With {
                 .Session = session,
                 .State = SqlConnectStateEnum.Ok
             }
@@ -95,7 +95,7 @@ Public Class ConnectionPool
             AddHandler session.SessionClosed, AddressOf EventSessionClosed
             _sessionDict.Add(session.SessionGId, session)
 
-            Return ccer
+            Return result
         End If
     End Function
 
