@@ -119,8 +119,8 @@ Public Class ConnectionPool
     Private Sub EventSessionClosed(ByVal sender As Object, ByVal e As EventArgs)
         With DirectCast(sender, Session)
             RemoveHandler .SessionClosed, AddressOf EventSessionClosed
-            If _sessionDict.ContainsKey(DirectCast(sender, Session).SessionGId) Then
-                _sessionDict.Remove(DirectCast(sender, Session).SessionGId)
+            If _sessionDict.ContainsKey(.SessionGId) Then
+                _sessionDict.Remove(.SessionGId)
             End If
         End With
     End Sub

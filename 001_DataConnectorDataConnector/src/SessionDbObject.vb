@@ -400,12 +400,12 @@ Friend Class SessionDbObject
                         Else
                             Dim fParams(0) As String
                             ' The error number becomes the single message parameter.
-                            fParams(0) = CStr(DirectCast(ex, SqlException).Number)
+                            fParams(0) = CStr(SqlEx.Number)
                             Me._stmtResultCurrent.SetException(
                                             New SqlExecuteStmtException(
                                                 "EX_SQL_EXCEPTION_UNHANDLED",
                                                 fParams,
-                                                DirectCast(ex, SqlException).Class,
+                                                SqlEx.Class,
                                                 SqlStmtStateEnum.SystemError, ex))
                         End If
                 End Select

@@ -90,7 +90,7 @@ Namespace Batches
             Get
                 ' A null name gives Nothing, just like an unknown name.
                 If name Is Nothing Then Return Nothing
-                Dim propertyName As String = name.ToString.Trim.ToLower
+                Dim propertyName As String = name.Trim.ToLower
                 Return If(_properties.ContainsKey(propertyName), _properties(propertyName), Nothing)
             End Get
         End Property

@@ -135,7 +135,7 @@ Public Class Db
             Dim hexValue As New StringBuilder(byteArr.Length * 2)
 
             For Each b As Byte In byteArr
-                If b < CByte(16) Then
+                If b < 16 Then
                     hexValue.Append("0" + Hex(b))
                 Else
                     hexValue.Append(Hex(b))
