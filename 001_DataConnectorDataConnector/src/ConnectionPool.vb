@@ -20,8 +20,7 @@ Public Class ConnectionPool
         _poolParams = poolParams
 
         '- connection builder for common use
-        Dim sessionConnBuilder As SessionConnectionBuilder
-        sessionConnBuilder = New SessionConnectionBuilder() With {
+        _defaultConnectionBuilder = New SessionConnectionBuilder() With {
             .Server = _poolParams.SQLServer,
             .Db = _poolParams.SQLDbName,
             .WinAuth = CBool(_poolParams.SQLWinAuth),
@@ -33,8 +32,6 @@ Public Class ConnectionPool
 
         '- default parameters for new session
         _defaultSessionParams = New SessionParameters()
-
-        _defaultConnectionBuilder = sessionConnBuilder
     End Sub
 
     Public Sub Close()
@@ -147,8 +144,7 @@ Public Class ConnectionPool
         If _metadataRoutinesSP.TryGetValue(spName.ToLower(), item) Then
             Return item
         Else
-            Dim excpt As New SqlExecuteStmtException("EX_SQL_SP_ROUTINENOTFOUND", {spName}, 16, SqlStmtStateEnum.SpNameNotFound, Nothing)
-            stmtResult.SetException(excpt)
+            stmtResult.SetException(New SqlExecuteStmtException("EX_SQL_SP_ROUTINENOTFOUND", {spName}, 16, SqlStmtStateEnum.SpNameNotFound, Nothing))
             Return Nothing
         End If
     End Function
