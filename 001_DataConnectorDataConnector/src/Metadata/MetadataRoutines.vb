@@ -146,14 +146,14 @@ Namespace Metadata
           ' max.
           Dim maxLen As Nullable(Of Integer) = If(IsDBNull(row(6)), Nothing, row(6))
 
-          ' Despite the names, column 7 is NUMERIC_PRECISION and column 8 is NUMERIC_SCALE. They
-          ' go to the precision and scale arguments in that order.
-          Dim precChar As Nullable(Of Byte) = If(IsDBNull(row(7)), Nothing, row(7))
+          ' Column 7 is NUMERIC_PRECISION and column 8 is NUMERIC_SCALE. They go to the precision
+          ' and scale arguments in that order.
+          Dim precision As Nullable(Of Byte) = If(IsDBNull(row(7)), Nothing, row(7))
 
-          Dim precNum As Nullable(Of Integer) = If(IsDBNull(row(8)), Nothing, row(8))
-          Dim precision As Nullable(Of Byte) = If(precNum.HasValue, CType(precNum, Byte), Nothing)
+          Dim scaleValue As Nullable(Of Integer) = If(IsDBNull(row(8)), Nothing, row(8))
+          Dim scale As Nullable(Of Byte) = If(scaleValue.HasValue, CType(scaleValue, Byte), Nothing)
 
-          routine.AddParam(New MetadataRoutineParam(paramName, CType(row(3), Short), CType(IIf(paramMode = "IN", MetadataParamModeTypeEnum.IN, IIf(paramMode = "INOUT", MetadataParamModeTypeEnum.INOUT, IIf(paramMode = "OUT", MetadataParamModeTypeEnum.OUT, MetadataParamModeTypeEnum.UNKNOWN))), MetadataParamModeTypeEnum), row(5).ToString, maxLen, precChar, precision, isInfoParam))
+          routine.AddParam(New MetadataRoutineParam(paramName, CType(row(3), Short), CType(IIf(paramMode = "IN", MetadataParamModeTypeEnum.IN, IIf(paramMode = "INOUT", MetadataParamModeTypeEnum.INOUT, IIf(paramMode = "OUT", MetadataParamModeTypeEnum.OUT, MetadataParamModeTypeEnum.UNKNOWN))), MetadataParamModeTypeEnum), row(5).ToString, maxLen, precision, scale, isInfoParam))
         End If
 
       Next
