@@ -418,22 +418,22 @@ Public MustInherit Class SessionStmt
                         param = mdParam.GetParam(DBNull.Value)
                     End If
 
-                    Dim txp As ISqlParam
+                    Dim retParam As ISqlParam
 
                     Select Case mode
                         Case SqlStmtParamsModeEnum.ReturnAllParams
                             ' New SqlParam objects carry the metadata name, so the caller's
                             ' array is never updated. Output values come back only through
                             ' ReturnedParams.
-                            txp = New SqlParam(param.ParameterName, x.Value)
-                            dctProcParams.Add(param, txp)
-                            paramsRet.Add(txp)
+                            retParam = New SqlParam(param.ParameterName, x.Value)
+                            dctProcParams.Add(param, retParam)
+                            paramsRet.Add(retParam)
 
                         Case SqlStmtParamsModeEnum.ReturnOnlyRWParams
                             If param.Direction = ParameterDirection.InputOutput Then
-                                txp = New SqlParam(param.ParameterName, x.Value)
-                                dctProcParams.Add(param, txp)
-                                paramsRet.Add(txp)
+                                retParam = New SqlParam(param.ParameterName, x.Value)
+                                dctProcParams.Add(param, retParam)
+                                paramsRet.Add(retParam)
                             End If
                     End Select
 
@@ -454,7 +454,7 @@ Public MustInherit Class SessionStmt
 
                 Dim kvp As KeyValuePair(Of SqlParameter, ISqlParam)
                 For Each kvp In dctProcParams
-                    ' txp is a SqlParam, whose setter turns DBNull into Nothing, so a NULL
+                    ' retParam is a SqlParam, whose setter turns DBNull into Nothing, so a NULL
                     ' output arrives as Nothing.
                     kvp.Value.Value = kvp.Key.Value
                 Next
