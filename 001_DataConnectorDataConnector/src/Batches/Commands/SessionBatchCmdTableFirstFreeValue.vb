@@ -13,7 +13,7 @@ Namespace Batches.Commands
         Private _defaultValue As Integer
         Private _useTablockX As Boolean
         Private _sbProp As BatchProperty
-        Private _keyMaskProperty As BatchProperty()
+        Private _keysMaskProperty As BatchProperty()
         Private _kmpExists As Boolean
 
         ''' <summary>
@@ -44,9 +44,9 @@ Namespace Batches.Commands
                     If _keys IsNot Nothing AndAlso _keys.Length > 0 Then
                         Dim i As Integer = 0
                         Dim sqlParam As SqlParam
-                        ' _keyMaskProperty runs parallel to _keys. Slot i holds the batch property
+                        ' _keysMaskProperty runs parallel to _keys. Slot i holds the batch property
                         ' bound to key i, or Nothing for a key with a fixed value.
-                        If _keys.Length > 0 Then ReDim _keyMaskProperty(_keys.Length - 1)
+                        If _keys.Length > 0 Then ReDim _keysMaskProperty(_keys.Length - 1)
                         For Each sqlParam In _keys
                             If TypeOf sqlParam Is ISqlParamSBP Then
                                 Dim sbp As BatchProperty = sbs(DirectCast(sqlParam, ISqlParamSBP).PropertyName)
@@ -57,7 +57,7 @@ Namespace Batches.Commands
                                     Return
                                 Else
                                     DirectCast(sqlParam, ISqlParamSBP).Property = sbp
-                                    _keyMaskProperty(i) = sbp
+                                    _keysMaskProperty(i) = sbp
                                     _kmpExists = True
                                 End If
                             End If
@@ -71,9 +71,9 @@ Namespace Batches.Commands
         Friend Overrides Sub Exec(ByVal sbc As BatchHelper, ByVal sbs As SessionBatchState)
             '- update params
             If _kmpExists Then
-                For i As Integer = 0 To _keyMaskProperty.Length - 1
-                    If _keyMaskProperty(i) IsNot Nothing Then
-                        _keys(i).Value = _keyMaskProperty(i).Value
+                For i As Integer = 0 To _keysMaskProperty.Length - 1
+                    If _keysMaskProperty(i) IsNot Nothing Then
+                        _keys(i).Value = _keysMaskProperty(i).Value
                     End If
                 Next
             End If
