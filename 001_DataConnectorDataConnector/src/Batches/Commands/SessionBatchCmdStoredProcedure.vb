@@ -16,7 +16,7 @@ Namespace Batches.Commands
         ''' 1 means the paramValues constructor was used and 2 the params constructor. Exec picks
         ''' the ExecuteStoredProcedure overload from this.
         ''' </summary>
-        Private _type As Byte = 0
+        Private _paramsType As Byte = 0
 
         Friend Sub New(ByVal name As String, ByVal [params] As ISqlParam(), mode As SqlStmtParamsModeEnum, timeout As Integer)
             MyBase.New(SqlSessionBatchStatementTypeEnum.StoredProcedure, timeout)
@@ -25,7 +25,7 @@ Namespace Batches.Commands
             _mode = mode
             _timeout = timeout
             '- params type
-            _type = 2
+            _paramsType = 2
         End Sub
 
         Friend Sub New(ByVal name As String, ByVal paramValues As ISqlParamValue(), mode As SqlStmtParamsModeEnum, timeout As Integer)
@@ -35,12 +35,12 @@ Namespace Batches.Commands
             _mode = mode
             _timeout = timeout
             '- paramValue type
-            _type = 1
+            _paramsType = 1
         End Sub
 
         Friend Overrides Sub Exec(ByVal sbc As BatchHelper, ByVal sbs As SessionBatchState)
             Dim result As StmtStoredProcedureResult
-            If _type = 1 Then
+            If _paramsType = 1 Then
                 result = sbc.ExecuteStoredProcedure(_name, _paramValues, _mode, _timeout, sbs)
             Else
                 result = sbc.ExecuteStoredProcedure(_name, _params, _mode, _timeout, sbs)
