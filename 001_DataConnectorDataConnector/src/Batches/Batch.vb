@@ -114,7 +114,7 @@ Public Class Batch
 
         ' The constructor reports bad input through fEx instead of throwing. The command is added
         ' only when fEx is still Nothing.
-        Dim ste As SessionBatchCmdBase =
+        Dim stmt As SessionBatchCmdBase =
             New SessionBatchCmdInsertCommand(table, params, timeout, _sbs, fEx)
         If fEx IsNot Nothing Then
             ' The command constructors shown only report SqlBatchPrepareException, so this cast
@@ -122,7 +122,7 @@ Public Class Batch
             _sbs.BatchPrepareException = CType(fEx, SqlBatchPrepareException)
             Throw fEx
         Else
-            _stmts.Add(ste)
+            _stmts.Add(stmt)
         End If
     End Sub
 
@@ -138,14 +138,14 @@ Public Class Batch
                 SqlBatchPrepareException("EX_SQL_BATCHPREPARE_CANTADDCOMMAND_PREVIOUSERROR")
         End If
 
-        Dim ste As SessionBatchCmdBase =
+        Dim stmt As SessionBatchCmdBase =
             New SessionBatchCmdNonQuery(command, timeout,
                                         _sbs, fEx)
         If fEx IsNot Nothing Then
             _sbs.BatchPrepareException = CType(fEx, SqlBatchPrepareException)
             Throw fEx
         Else
-            _stmts.Add(ste)
+            _stmts.Add(stmt)
         End If
     End Sub
 
@@ -163,13 +163,13 @@ Public Class Batch
                 SqlBatchPrepareException("EX_SQL_BATCHPREPARE_CANTADDCOMMAND_PREVIOUSERROR")
         End If
 
-        Dim ste As SessionBatchCmdBase =
+        Dim stmt As SessionBatchCmdBase =
             New SessionBatchCmdUpdateCommand(table, params, keys, timeout, _sbs, fEx)
         If fEx IsNot Nothing Then
             _sbs.BatchPrepareException = CType(fEx, SqlBatchPrepareException)
             Throw fEx
         Else
-            _stmts.Add(ste)
+            _stmts.Add(stmt)
         End If
     End Sub
 
@@ -362,13 +362,13 @@ Public Class Batch
                 SqlBatchPrepareException("EX_SQL_BATCHPREPARE_CANTADDCOMMAND_PREVIOUSERROR")
         End If
 
-        Dim ste As SessionBatchCmdBase =
+        Dim stmt As SessionBatchCmdBase =
             New SessionBatchCmdTableFirstFreeValue(name, column, defaultValue, keys, toPropertyName, useTablockX, timeout, _sbs, fEx)
         If fEx IsNot Nothing Then
             _sbs.BatchPrepareException = CType(fEx, SqlBatchPrepareException)
             Throw fEx
         Else
-            _stmts.Add(ste)
+            _stmts.Add(stmt)
         End If
     End Sub
 
