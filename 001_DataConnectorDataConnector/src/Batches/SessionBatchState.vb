@@ -51,12 +51,12 @@ Namespace Batches
         ''' are not touched.
         ''' </summary>
         Friend Sub ResetStates()
-            _sbsException = Nothing
+            _stateException = Nothing
             _state = SqlStmtStateEnum.Pending
             _lastResult = Nothing
             _stmtResults.Clear()
             _abortBatch = False
-            _connectionOpenState = ConnectionState.Open
+            _connectionState = ConnectionState.Open
             _transactionState = If(Not _executeInTransaction, SqlTransactionHandlingEnum.NoTransaction, SqlTransactionHandlingEnum.TransactionWillBegin)
             If _properties IsNot Nothing AndAlso _properties.Count > 0 Then
                 For Each item In _properties
@@ -137,13 +137,13 @@ Namespace Batches
         ''' <summary>
         ''' Starts as Open, and ResetStates sets it back to Open.
         ''' </summary>
-        Private _connectionOpenState As ConnectionState = ConnectionState.Open
+        Private _connectionState As ConnectionState = ConnectionState.Open
         Friend Property ConnectionState As ConnectionState
             Get
-                Return _connectionOpenState
+                Return _connectionState
             End Get
             Set(ByVal value As ConnectionState)
-                _connectionOpenState = value
+                _connectionState = value
             End Set
         End Property
 
@@ -168,13 +168,13 @@ Namespace Batches
             End Set
         End Property
 
-        Private _sbsException As Exception
+        Private _stateException As Exception
         Public Property StateException As Exception
             Get
-                Return _sbsException
+                Return _stateException
             End Get
             Set(ByVal value As Exception)
-                _sbsException = value
+                _stateException = value
             End Set
         End Property
 
