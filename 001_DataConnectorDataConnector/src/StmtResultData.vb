@@ -7,7 +7,7 @@ Public Class StmtResultData
 
 #Region "Declarations"
 
-    Private _lst As List(Of Object())
+    Private _rows As List(Of Object())
     Private _metadata As List(Of StmtResultColumn)
     Private _columnsCount As Integer
 
@@ -16,8 +16,8 @@ Public Class StmtResultData
 #Region "Ctors"
 
     Friend Sub New(ByVal columns As Integer)
-        _lst = New List(Of Object())
-        _lst = New List(Of Object())
+        _rows = New List(Of Object())
+        _rows = New List(Of Object())
         _columnsCount = columns
     End Sub
 
@@ -41,7 +41,7 @@ Public Class StmtResultData
 #Region "Friend methods"
 
     Friend Sub AddRow(ByVal values() As Object)
-        _lst.Add(values)
+        _rows.Add(values)
     End Sub
 
 #End Region
@@ -55,20 +55,20 @@ Public Class StmtResultData
     Public Function GetDataTable() As DataTable
         Dim dt As New DataTable
 
-        Dim x As StmtResultColumn
+        Dim column As StmtResultColumn
         If _metadata Is Nothing Then
             For i As Integer = 1 To _columnsCount
                 dt.Columns.Add(Nothing, GetType(Object))
             Next
         Else
-            For Each x In _metadata
-                Dim col As New DataColumn(x.Name, x.Type)
+            For Each column In _metadata
+                Dim col As New DataColumn(column.Name, column.Type)
                 dt.Columns.Add(col)
             Next
         End If
 
         Dim values() As Object
-        For Each values In _lst
+        For Each values In _rows
             dt.Rows.Add(values)
         Next
 
@@ -84,7 +84,7 @@ Public Class StmtResultData
     ''' </summary>
     Public ReadOnly Property Data() As List(Of Object())
         Get
-            Return _lst
+            Return _rows
         End Get
     End Property
 
