@@ -17,7 +17,6 @@ Public Class StmtResultData
 
     Friend Sub New(ByVal columns As Integer)
         _rows = New List(Of Object())
-        _rows = New List(Of Object())
         _columnsCount = columns
     End Sub
 
