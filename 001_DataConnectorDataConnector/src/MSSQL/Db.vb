@@ -406,12 +406,10 @@ Public Class Db
 
         ada = New SqlDataAdapter(qryText, gcn)
         If Not params Is Nothing AndAlso params.Length > 0 Then
-            If Not params Is Nothing AndAlso params.Length > 0 Then
-                For i As Integer = 0 To params.Length - 1
-                    Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
-                    ada.SelectCommand.Parameters.Add(p)
-                Next
-            End If
+            For i As Integer = 0 To params.Length - 1
+                Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
+                ada.SelectCommand.Parameters.Add(p)
+            Next
         End If
 
         ada.SelectCommand.CommandTimeout = 0
@@ -439,12 +437,10 @@ Public Class Db
         Dim ada As New SqlDataAdapter(qryText, gcn)
 
         If Not params Is Nothing AndAlso params.Length > 0 Then
-            If Not params Is Nothing AndAlso params.Length > 0 Then
-                For i As Integer = 0 To params.Length - 1
-                    Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
-                    ada.SelectCommand.Parameters.Add(p)
-                Next
-            End If
+            For i As Integer = 0 To params.Length - 1
+                Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
+                ada.SelectCommand.Parameters.Add(p)
+            Next
         End If
 
         ada.SelectCommand.CommandTimeout = 0
@@ -459,12 +455,10 @@ Public Class Db
         Dim ada As New SqlDataAdapter(qryText, gcn)
 
         If Not params Is Nothing AndAlso params.Length > 0 Then
-            If Not params Is Nothing AndAlso params.Length > 0 Then
-                For i As Integer = 0 To params.Length - 1
-                    Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
-                    ada.SelectCommand.Parameters.Add(p)
-                Next
-            End If
+            For i As Integer = 0 To params.Length - 1
+                Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
+                ada.SelectCommand.Parameters.Add(p)
+            Next
         End If
 
         ada.SelectCommand.CommandTimeout = 0
