@@ -22,7 +22,7 @@ Friend Class BatchHelper
 
 #End Region
 
-#Region "Approp"
+#Region "Statements"
 
     Friend Function CommandDelete(ByVal table As String,
                                   ByVal keys As SqlParam(),

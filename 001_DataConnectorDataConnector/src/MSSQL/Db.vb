@@ -765,7 +765,7 @@ Public Class Db
     End Function
 #End Region
 
-#Region "鉴权"
+#Region "User"
     Private _userId As Int16
 #End Region
 
