@@ -491,8 +491,8 @@ Friend Class SessionDbObject
 
 
     Private Function InternalExecuteScalar(ByVal text As String, ByRef fEx As Exception) As Object
-        ' -2 applies the session CommandTimeout.
-        Dim fCmdScalar As SqlCommand = CreateCommandText(text, -2)
+        ' UseDefault (-2) applies the session CommandTimeout.
+        Dim fCmdScalar As SqlCommand = CreateCommandText(text, TriState.UseDefault)
         Dim fReturnVal As Object = InternalExecuteReaderScalar(fCmdScalar, CommandBehavior.Default, fEx)
         If Not fCmdScalar Is Nothing Then fCmdScalar.Dispose()
         Return fReturnVal
