@@ -89,10 +89,10 @@ Public Class ObjectCache
         Dim prep As SQLSPPrepares = New SQLSPPrepares
         Dim ex As Exception = Nothing
         Dim paramcount As Integer = obj.ColInfo.Count
-        Dim hdcount As Integer = If(params Is Nothing, 0, params.Length)
+        Dim givenCount As Integer = If(params Is Nothing, 0, params.Length)
         ' A Nothing array counts as zero values, so it is accepted only for a procedure without
         ' parameters.
-        If paramcount <> hdcount Then Throw New DBException("SE01182L_SQL_OC_SP_COUNT_DIFF", {spName, CStr(paramcount), CStr(hdcount)})
+        If paramcount <> givenCount Then Throw New DBException("SE01182L_SQL_OC_SP_COUNT_DIFF", {spName, CStr(paramcount), CStr(givenCount)})
         ' Gives paramcount + 1 slots. Slot 0 is the return value and parameter i goes to slot 1 +
         ' i. For example, 3 parameters use slots 0 to 3.
         ReDim prep.Params(0 To paramcount)
@@ -134,7 +134,7 @@ Public Class ObjectCache
         ' positions equal to parameter positions. Only the name is a query parameter; the catalog
         ' is pasted into the text.
         Dim stQryCI As String = "select sc.name, sc.xtype, sc.xusertype, sc.colorder, sc.prec, sc.scale, sc.iscomputed, sc.isoutparam, sc.isnullable, sc.status from " + catalog + "[syscolumns] sc join " + catalog + "[sysobjects] so on so.id = sc.id where so.name = @name order by colorder"
-        Dim a As SqlClient.SqlDataAdapter = Nothing
+        Dim ada As SqlClient.SqlDataAdapter = Nothing
         Dim rdr As SqlClient.SqlDataReader = Nothing
         Dim lst As List(Of SQLColumnInfo) = New List(Of SQLColumnInfo)
         Dim ex As Exception = Nothing
@@ -142,14 +142,14 @@ Public Class ObjectCache
         existOutputParam = False
 
         Try
-            a = New SqlClient.SqlDataAdapter(stQryCI, gcn)
-            a.SelectCommand.Parameters.AddWithValue("@name", If(objName, ""))
-            rdr = a.SelectCommand.ExecuteReader(CommandBehavior.SingleResult)
+            ada = New SqlClient.SqlDataAdapter(stQryCI, gcn)
+            ada.SelectCommand.Parameters.AddWithValue("@name", If(objName, ""))
+            rdr = ada.SelectCommand.ExecuteReader(CommandBehavior.SingleResult)
         Catch exp As Exception
             ex = exp
         End Try
         If Not ex Is Nothing Then
-            If Not a Is Nothing Then a.Dispose()
+            If Not ada Is Nothing Then ada.Dispose()
             Throw New DBException("SE01101E_SQL_OC_ROACI_DA", {catalog, objName}, ex)
         End If
 
@@ -161,10 +161,10 @@ Public Class ObjectCache
                 ci.XType = rdr.GetByte(1)
                 ci.XUserType = rdr.GetInt16(2)
                 ci.Order = rdr.GetInt16(3)
-                Dim avl As Object = rdr.GetValue(4)
-                If Not IsDBNull(avl) Then ci.Prec = CShort(avl)
-                avl = rdr.GetValue(5)
-                If Not IsDBNull(avl) Then ci.Scale = CInt(avl)
+                Dim value As Object = rdr.GetValue(4)
+                If Not IsDBNull(value) Then ci.Prec = CShort(value)
+                value = rdr.GetValue(5)
+                If Not IsDBNull(value) Then ci.Scale = CInt(value)
                 ci.IsComputed = (rdr.GetInt32(6) <> 0)
                 ci.IsOutParam = (rdr.GetInt32(7) <> 0)
                 ci.IsNullable = (rdr.GetInt32(8) <> 0)
@@ -193,12 +193,12 @@ Public Class ObjectCache
         End Try
 
         If Not ex Is Nothing Then
-            a.Dispose()
+            ada.Dispose()
             Throw New DBException("SE01102E_SQL_OC_ROACI_READ_FAILED", {catalog, objName, lastType}, ex)
         End If
 
-        a.Dispose()
-        a = Nothing
+        ada.Dispose()
+        ada = Nothing
         Return lst
     End Function
 
@@ -209,15 +209,15 @@ Public Class ObjectCache
     ''' </summary>
     Private Shared Function ReadObjectInfo(catalog As String, objName As String, gcn As SqlClient.SqlConnection) As SQLObjectInfo
         Dim stQryCI As String = "select so.name, so.xtype from " + catalog + "[sysobjects] so where so.name = @name"
-        Dim a As SqlClient.SqlDataAdapter = Nothing
+        Dim ada As SqlClient.SqlDataAdapter = Nothing
         Dim rdr As SqlClient.SqlDataReader = Nothing
         Dim rv As SQLObjectInfo = Nothing
         Dim ex As Exception = Nothing
 
         Try
-            a = New SqlClient.SqlDataAdapter(stQryCI, gcn)
-            a.SelectCommand.Parameters.AddWithValue("@name", If(objName, ""))
-            rdr = a.SelectCommand.ExecuteReader(CommandBehavior.SingleResult)
+            ada = New SqlClient.SqlDataAdapter(stQryCI, gcn)
+            ada.SelectCommand.Parameters.AddWithValue("@name", If(objName, ""))
+            rdr = ada.SelectCommand.ExecuteReader(CommandBehavior.SingleResult)
         Catch exp As Exception
             ex = exp
         End Try
@@ -240,8 +240,8 @@ Public Class ObjectCache
             rdr.Close()
         End Try
 
-        a.Dispose()
-        a = Nothing
+        ada.Dispose()
+        ada = Nothing
 
         If Not ex Is Nothing Then
             Throw New DBException("SE01112E_SQL_OC_ROI_READ_FAILED", {catalog, objName}, ex)
