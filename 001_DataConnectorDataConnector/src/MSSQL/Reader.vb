@@ -64,9 +64,9 @@ Public Class Reader
                                     db As Db,
                                     timeout As Integer) As List(Of Object())
         Dim olst As List(Of Object()) = Nothing
-        Dim a As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter(query, db.Connection)
-        If timeout >= 0 Then a.SelectCommand.CommandTimeout = timeout
-        Dim reader As SqlClient.SqlDataReader = a.SelectCommand.ExecuteReader()
+        Dim ada As SqlClient.SqlDataAdapter = New SqlClient.SqlDataAdapter(query, db.Connection)
+        If timeout >= 0 Then ada.SelectCommand.CommandTimeout = timeout
+        Dim reader As SqlClient.SqlDataReader = ada.SelectCommand.ExecuteReader()
         olst = New List(Of Object())
         Try
             Do
@@ -83,16 +83,16 @@ Public Class Reader
                 If reader.NextResult() = False Then
                     reader.Close()
                     reader = Nothing
-                    a.SelectCommand.Dispose()
-                    a.Dispose()
-                    a = Nothing
+                    ada.SelectCommand.Dispose()
+                    ada.Dispose()
+                    ada = Nothing
                     Exit Do
                 End If
             Loop
         Catch
             ' A failed read still releases the reader, so the connection can run other commands.
             If Not reader Is Nothing Then reader.Close()
-            If Not a Is Nothing Then a.SelectCommand.Dispose() : a.Dispose()
+            If Not ada Is Nothing Then ada.SelectCommand.Dispose() : ada.Dispose()
             Throw
         End Try
         Return olst
