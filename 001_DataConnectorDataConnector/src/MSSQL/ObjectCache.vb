@@ -40,7 +40,7 @@ Public Class ObjectCache
     End Class
 
     Public Shared Function GetObjectInfo(objName As String, gcn As SqlClient.SqlConnection) As SQLObjectInfo
-        If objName Is Nothing Then Throw New DBException("SE01151L_SQL_OC_OI_NAME_NULL")
+        If objName Is Nothing Then Throw New DbException("SE01151L_SQL_OC_OI_NAME_NULL")
         objName = objName.Trim().ToLower()
         Dim catalog As String
         Dim name As String
@@ -72,7 +72,7 @@ Public Class ObjectCache
             ex = exp
         End Try
         If Not ex Is Nothing Then
-            Throw New DBException("SE01152E_SQL_OC_OI_PREPARE_FAILED", {objName}, ex)
+            Throw New DbException("SE01152E_SQL_OC_OI_PREPARE_FAILED", {objName}, ex)
         End If
         ' Only reached when both reads succeeded, so failed lookups are not cached. Add throws if
         ' another caller cached the same name in the meantime.
@@ -85,14 +85,14 @@ Public Class ObjectCache
     ''' </summary>
     Public Shared Function GetStoredProcedurePrepares(spName As String, gcn As SqlClient.SqlConnection, params() As Object) As Object
         Dim obj As SQLObjectInfo = GetObjectInfo(spName, gcn)
-        If obj.XType <> "P" Then Throw New DBException("SE01181L_SQL_OC_SP_INVALIDTYPE", {spName})
+        If obj.XType <> "P" Then Throw New DbException("SE01181L_SQL_OC_SP_INVALIDTYPE", {spName})
         Dim prep As SQLSPPrepares = New SQLSPPrepares
         Dim ex As Exception = Nothing
         Dim paramcount As Integer = obj.ColInfo.Count
         Dim givenCount As Integer = If(params Is Nothing, 0, params.Length)
         ' A Nothing array counts as zero values, so it is accepted only for a procedure without
         ' parameters.
-        If paramcount <> givenCount Then Throw New DBException("SE01182L_SQL_OC_SP_COUNT_DIFF", {spName, CStr(paramcount), CStr(givenCount)})
+        If paramcount <> givenCount Then Throw New DbException("SE01182L_SQL_OC_SP_COUNT_DIFF", {spName, CStr(paramcount), CStr(givenCount)})
         ' Gives paramcount + 1 slots. Slot 0 is the return value and parameter i goes to slot 1 +
         ' i. For example, 3 parameters use slots 0 to 3.
         ReDim prep.Params(0 To paramcount)
@@ -122,7 +122,7 @@ Public Class ObjectCache
             ex = exp
         End Try
         If Not ex Is Nothing Then
-            Throw New DBException("SE01184E_SQL_OC_SP_PREPARE_FAILED", {spName}, ex)
+            Throw New DbException("SE01184E_SQL_OC_SP_PREPARE_FAILED", {spName}, ex)
         End If
         prep.SPName = obj.Name
         prep.ExistOutputParam = obj.ExistOutputParam
@@ -150,7 +150,7 @@ Public Class ObjectCache
         End Try
         If Not ex Is Nothing Then
             If Not ada Is Nothing Then ada.Dispose()
-            Throw New DBException("SE01101E_SQL_OC_ROACI_DA", {catalog, objName}, ex)
+            Throw New DbException("SE01101E_SQL_OC_ROACI_DA", {catalog, objName}, ex)
         End If
 
         Try
@@ -194,7 +194,7 @@ Public Class ObjectCache
 
         If Not ex Is Nothing Then
             ada.Dispose()
-            Throw New DBException("SE01102E_SQL_OC_ROACI_READ_FAILED", {catalog, objName, lastType}, ex)
+            Throw New DbException("SE01102E_SQL_OC_ROACI_READ_FAILED", {catalog, objName, lastType}, ex)
         End If
 
         ada.Dispose()
@@ -222,12 +222,12 @@ Public Class ObjectCache
             ex = exp
         End Try
         If Not ex Is Nothing Then
-            Throw New DBException("SE01110E_SQL_OC_ROI_DA", {catalog, objName}, ex)
+            Throw New DbException("SE01110E_SQL_OC_ROI_DA", {catalog, objName}, ex)
         End If
 
         Try
             While rdr.Read()
-                If Not rv Is Nothing Then Throw New DBException("SE01114L_SQL_OC_ROI_MULTIRESULT", {catalog, objName})
+                If Not rv Is Nothing Then Throw New DbException("SE01114L_SQL_OC_ROI_MULTIRESULT", {catalog, objName})
                 rv = New SQLObjectInfo
                 rv.Name = rdr.GetString(0)
                 ' xtype is fixed-width and space-padded, so trimming lets "P " compare equal to
@@ -244,10 +244,10 @@ Public Class ObjectCache
         ada = Nothing
 
         If Not ex Is Nothing Then
-            Throw New DBException("SE01112E_SQL_OC_ROI_READ_FAILED", {catalog, objName}, ex)
+            Throw New DbException("SE01112E_SQL_OC_ROI_READ_FAILED", {catalog, objName}, ex)
         End If
         If Not rv Is Nothing Then Return rv
-        Throw New DBException("SE01113E_SQL_OC_ROI_INFO_NULL", {catalog, objName})
+        Throw New DbException("SE01113E_SQL_OC_ROI_INFO_NULL", {catalog, objName})
     End Function
 
 End Class
