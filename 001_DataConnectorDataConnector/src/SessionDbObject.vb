@@ -501,7 +501,7 @@ Friend Class SessionDbObject
     Private Sub ResetConnection()
     End Sub
 
-    Friend Sub TranBeginInternal(ByRef fex As Exception)
+    Friend Sub TranBeginInternal(ByRef fEx As Exception)
         _currentTran = _gcn.BeginTransaction()
         If Not _sessionBatchState Is Nothing Then
             ' Only a batch waiting to begin moves to Pending; any other state is left as is.
@@ -511,12 +511,12 @@ Friend Class SessionDbObject
         End If
     End Sub
 
-    Friend Sub TranCommitInternal(ByRef fex As Exception)
+    Friend Sub TranCommitInternal(ByRef fEx As Exception)
         If Not _currentTran Is Nothing Then
             Try
                 _currentTran.Commit()
             Catch ex As Exception
-                fex = ex
+                fEx = ex
             Finally
                 ' The transaction is disposed and cleared even if Commit throws, so later
                 ' commands run without it.
