@@ -128,19 +128,19 @@ Public Class Functions
       Dim n As Integer = msg.IndexOf(">", s)
       If n = -1 Then Exit Do
 
-      Dim sPar As String = msg.Substring(s + 2, n - s - 2)
-      Dim sPar2 As String
-      If Not IsNumeric(sPar) Then
-        sPar2 = ""
+      Dim sParNo As String = msg.Substring(s + 2, n - s - 2)
+      Dim sParValue As String
+      If Not IsNumeric(sParNo) Then
+        sParValue = ""
       Else
-        Dim i As Integer = CInt(sPar) - 1
+        Dim i As Integer = CInt(sParNo) - 1
         If i >= 0 AndAlso Not params Is Nothing AndAlso i <= params.Length - 1 Then
-          sPar2 = If(params(i), "")
+          sParValue = If(params(i), "")
         Else
-          sPar2 = ""
+          sParValue = ""
         End If
       End If
-      msg = msg.Replace(msg.Substring(s, n - s + 1), sPar2)
+      msg = msg.Replace(msg.Substring(s, n - s + 1), sParValue)
 
       s = msg.IndexOf("<%", s)
     Loop
