@@ -39,9 +39,9 @@ Public Class ConnectionPoolCollection
         ' The keys are copied because Close removes entries while the loop runs.
         Dim pList As List(Of String) = New List(Of String)(_dict.Keys)
 
-        Dim value As String
-        For Each value In pList
-            Close(value)
+        Dim name As String
+        For Each name In pList
+            Close(name)
         Next
     End Sub
 
