@@ -502,8 +502,8 @@ Public Class Db
 
         Try
             SQLExecNQ(sql, inTran, timeout)
-        Catch myfe As DbException
-            fEx = myfe
+        Catch dbEx As DbException
+            fEx = dbEx
         Catch ex As Exception
         End Try
 
@@ -511,7 +511,7 @@ Public Class Db
 
         If reloadCols Is Nothing OrElse reloadCols.Length <= 0 Then Return Nothing
         Dim dt As New DataTable                     'reload data
-        Dim tr(0 To reloadCols.Length - 1) As Object
+        Dim reloadValues(0 To reloadCols.Length - 1) As Object
         Dim rowId As String = Nothing
 
         sql = ""
@@ -538,10 +538,10 @@ Public Class Db
         Dim row = dt.Rows(0)
 
         For i As Integer = 0 To reloadCols.Length - 1
-            tr(i) = row(i)
+            reloadValues(i) = row(i)
         Next
 
-        Return tr
+        Return reloadValues
     End Function
 
     Public Function SQLRawUpdate(tableName As String, updatePairs As UpdatePair(), keyPairs As UpdatePair(),
