@@ -52,11 +52,11 @@ Friend Class SessionDbObject
                         Me._sessionBatchState.AbortBatch = True
                         Me._stmtResultCurrent.SetException(fException)
                     Else
-                        'raise severity <= 10 non setta errore
+                        'raise with severity <= 10 sets no error
                     End If
 
                 ElseIf fErr.Number < 50000 Then
-                    'Messaggio di SQL Server
+                    'SQL Server's own message
                     fEvent = New StmtEvent(fErr)
                     ' Severity 10 and below only adds the event, leaving the statement state
                     ' untouched.
@@ -165,7 +165,7 @@ Friend Class SessionDbObject
             fConnection.FireInfoMessageEventOnUserErrors = True
 
         Else
-            'ricavo del processId sulla connessione fallita: exit
+            'reading the process id failed on this connection: exit
             Try
                 _gcn.Close()
                 ' A connection that cannot return its spid is closed and its pool cleared
@@ -211,7 +211,7 @@ Friend Class SessionDbObject
         If timeout >= 0 Then
             cmd.CommandTimeout = timeout
         ElseIf timeout = -2 Then
-            'Valore {Default} indicato come timeout --> Si usa il valore di default ereditato dalla sessione
+            '{Default} given as timeout --> the default taken over from the session is used
             cmd.CommandTimeout = Me._params.CommandTimeout
         End If
         cmd.CommandType = CommandType.Text
@@ -235,7 +235,7 @@ Friend Class SessionDbObject
         End Try
 
         If fEx Is Nothing Then
-            'ho il valore dei risultati
+            'the results are there
             stmtResult.State = SqlStmtStateEnum.OK
         Else
             HandleException(fEx)

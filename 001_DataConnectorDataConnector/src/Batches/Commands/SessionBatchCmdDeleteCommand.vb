@@ -16,7 +16,7 @@ Friend Class SessionBatchCmdDeleteCommand
     Private _column As String
 
     ''' <summary>
-    ''' Поля с условием для отбора
+    ''' Keys that select the rows to delete
     ''' </summary>
     Private _keys() As SqlParam
 
