@@ -193,7 +193,7 @@ Friend Class SessionDbObject
         End If
 
         cmd.CommandType = CommandType.StoredProcedure
-        ' Added so the procedure's return code can be read after execution.
+        ' Holds the procedure's return code after execution.
         Dim fPrmRetVal As New SqlParameter With {
             .ParameterName = "RETURN_VALUE",
             .Direction = ParameterDirection.ReturnValue

@@ -117,8 +117,7 @@ Public Class Batch
         Dim stmt As SessionBatchCmdBase =
             New SessionBatchCmdInsertCommand(table, params, timeout, _sbs, fEx)
         If fEx IsNot Nothing Then
-            ' The command constructors shown only report SqlBatchPrepareException, so this cast
-            ' holds for them.
+            ' The command constructors only report SqlBatchPrepareException, so this cast holds.
             _sbs.BatchPrepareException = CType(fEx, SqlBatchPrepareException)
             Throw fEx
         Else
