@@ -310,11 +310,11 @@ Friend Class SessionDbObject
 
                     If DRs.HasRows Then
                         Do While DRs.Read
-                            ' A new array per row, so each row passed to AddDataToAR is a
+                            ' A new array per row, so each row passed to AddDataToActiveResult is a
                             ' separate array.
                             Dim fVals() As Object = New Object(DRs.FieldCount - 1) {}
                             DRs.GetValues(fVals)
-                            stmtResult.AddDataToAR(fVals)
+                            stmtResult.AddDataToActiveResult(fVals)
                         Loop
                     End If
                 End If

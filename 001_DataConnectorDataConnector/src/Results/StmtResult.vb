@@ -39,7 +39,7 @@ Namespace Results
             _results.Add(_activeResult)
         End Sub
 
-        Friend Sub AddDataToAR(ByVal values() As Object)
+        Friend Sub AddDataToActiveResult(ByVal values() As Object)
             _activeResult.AddRow(values)
         End Sub
 
