@@ -208,14 +208,14 @@ Public Class ObjectCache
     ''' MULTIRESULT, which the Catch wraps in READ_FAILED.
     ''' </summary>
     Private Shared Function ReadObjectInfo(catalog As String, objName As String, gcn As SqlClient.SqlConnection) As SQLObjectInfo
-        Dim stQryCI As String = "select so.name, so.xtype from " + catalog + "[sysobjects] so where so.name = @name"
+        Dim stQryOI As String = "select so.name, so.xtype from " + catalog + "[sysobjects] so where so.name = @name"
         Dim ada As SqlClient.SqlDataAdapter = Nothing
         Dim rdr As SqlClient.SqlDataReader = Nothing
         Dim rv As SQLObjectInfo = Nothing
         Dim ex As Exception = Nothing
 
         Try
-            ada = New SqlClient.SqlDataAdapter(stQryCI, gcn)
+            ada = New SqlClient.SqlDataAdapter(stQryOI, gcn)
             ada.SelectCommand.Parameters.AddWithValue("@name", If(objName, ""))
             rdr = ada.SelectCommand.ExecuteReader(CommandBehavior.SingleResult)
         Catch exp As Exception
