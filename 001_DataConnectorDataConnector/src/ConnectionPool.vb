@@ -11,7 +11,7 @@ Public Class ConnectionPool
     Private _defaultConnectionBuilder As SessionConnectionBuilder
     Private _sessionDict As New Dictionary(Of Guid, Session)
     Private _metadataRoutinesSP As Dictionary(Of String, MetadataRoutineStoredProcedure)
-    Private _medatadaRoutinesFN As Dictionary(Of String, MetadataRoutineFunction)
+    Private _metadataRoutinesFN As Dictionary(Of String, MetadataRoutineFunction)
     Private _defaultSessionParams As SessionParameters
 
     Public Event SetAsDefault As EventHandler
@@ -20,8 +20,7 @@ Public Class ConnectionPool
         _poolParams = poolParams
 
         '- connection builder for common use
-        Dim sessionConnBuilder As SessionConnectionBuilder
-        sessionConnBuilder = New SessionConnectionBuilder() With {
+        _defaultConnectionBuilder = New SessionConnectionBuilder() With {
             .Server = _poolParams.SQLServer,
             .Db = _poolParams.SQLDbName,
             .WinAuth = CBool(_poolParams.SQLWinAuth),
@@ -33,8 +32,6 @@ Public Class ConnectionPool
 
         '- default parameters for new session
         _defaultSessionParams = New SessionParameters()
-
-        _defaultConnectionBuilder = sessionConnBuilder
     End Sub
 
     Public Sub Close()
@@ -86,7 +83,7 @@ Public Class ConnectionPool
         Else
             '- create session
             session = New Session(Me, sessDB)
-            Dim ccer As New ConnectResult() With {
+            Dim result As New ConnectResult() With {
                 .Session = session,
                 .State = SqlConnectStateEnum.Ok
             }
@@ -95,7 +92,7 @@ Public Class ConnectionPool
             AddHandler session.SessionClosed, AddressOf EventSessionClosed
             _sessionDict.Add(session.SessionGId, session)
 
-            Return ccer
+            Return result
         End If
     End Function
 
@@ -119,8 +116,8 @@ Public Class ConnectionPool
     Private Sub EventSessionClosed(ByVal sender As Object, ByVal e As EventArgs)
         With DirectCast(sender, Session)
             RemoveHandler .SessionClosed, AddressOf EventSessionClosed
-            If _sessionDict.ContainsKey(DirectCast(sender, Session).SessionGId) Then
-                _sessionDict.Remove(DirectCast(sender, Session).SessionGId)
+            If _sessionDict.ContainsKey(.SessionGId) Then
+                _sessionDict.Remove(.SessionGId)
             End If
         End With
     End Sub
@@ -128,13 +125,13 @@ Public Class ConnectionPool
     Friend Function GetMetadataFunction(ByVal name As String) As MetadataRoutineFunction
         Dim routine As MetadataRoutineFunction = Nothing
         ' Keys are lower-case, so the lookup ignores case. An unknown name returns Nothing.
-        _medatadaRoutinesFN.TryGetValue(name.ToLower(), routine)
+        _metadataRoutinesFN.TryGetValue(name.ToLower(), routine)
         Return routine
     End Function
 
     Public Sub LoadMetadata()
         CreatePoolConnectIfNot()
-        MetadataRoutineManager.RoutinesLoader(_poolParams, _poolConnect, _metadataRoutinesSP, _medatadaRoutinesFN)
+        MetadataRoutineManager.RoutinesLoader(_poolParams, _poolConnect, _metadataRoutinesSP, _metadataRoutinesFN)
     End Sub
 
     ''' <summary>
@@ -147,8 +144,7 @@ Public Class ConnectionPool
         If _metadataRoutinesSP.TryGetValue(spName.ToLower(), item) Then
             Return item
         Else
-            Dim excpt As New SqlExecuteStmtException("EX_SQL_SP_ROUTINENOTFOUND", {spName}, 16, SqlStmtStateEnum.SpNameNotFound, Nothing)
-            stmtResult.SetException(excpt)
+            stmtResult.SetException(New SqlExecuteStmtException("EX_SQL_SP_ROUTINENOTFOUND", {spName}, 16, SqlStmtStateEnum.SpNameNotFound, Nothing))
             Return Nothing
         End If
     End Function

@@ -52,11 +52,11 @@ Friend Class SessionDbObject
                         Me._sessionBatchState.AbortBatch = True
                         Me._stmtResultCurrent.SetException(fException)
                     Else
-                        'raise severity <= 10 non setta errore
+                        'raise with severity <= 10 sets no error
                     End If
 
                 ElseIf fErr.Number < 50000 Then
-                    'Messaggio di SQL Server
+                    'SQL Server's own message
                     fEvent = New StmtEvent(fErr)
                     ' Severity 10 and below only adds the event, leaving the statement state
                     ' untouched.
@@ -165,7 +165,7 @@ Friend Class SessionDbObject
             fConnection.FireInfoMessageEventOnUserErrors = True
 
         Else
-            'ricavo del processId sulla connessione fallita: exit
+            'reading the process id failed on this connection: exit
             Try
                 _gcn.Close()
                 ' A connection that cannot return its spid is closed and its pool cleared
@@ -193,7 +193,7 @@ Friend Class SessionDbObject
         End If
 
         cmd.CommandType = CommandType.StoredProcedure
-        ' Added so the procedure's return code can be read after execution.
+        ' Holds the procedure's return code after execution.
         Dim fPrmRetVal As New SqlParameter With {
             .ParameterName = "RETURN_VALUE",
             .Direction = ParameterDirection.ReturnValue
@@ -211,7 +211,7 @@ Friend Class SessionDbObject
         If timeout >= 0 Then
             cmd.CommandTimeout = timeout
         ElseIf timeout = -2 Then
-            'Valore {Default} indicato come timeout --> Si usa il valore di default ereditato dalla sessione
+            '{Default} given as timeout --> the default taken over from the session is used
             cmd.CommandTimeout = Me._params.CommandTimeout
         End If
         cmd.CommandType = CommandType.Text
@@ -235,7 +235,7 @@ Friend Class SessionDbObject
         End Try
 
         If fEx Is Nothing Then
-            'ho il valore dei risultati
+            'the results are there
             stmtResult.State = SqlStmtStateEnum.OK
         Else
             HandleException(fEx)
@@ -310,11 +310,11 @@ Friend Class SessionDbObject
 
                     If DRs.HasRows Then
                         Do While DRs.Read
-                            ' A new array per row, so each row passed to AddDataToAR is a
+                            ' A new array per row, so each row passed to AddDataToActiveResult is a
                             ' separate array.
                             Dim fVals() As Object = New Object(DRs.FieldCount - 1) {}
                             DRs.GetValues(fVals)
-                            stmtResult.AddDataToAR(fVals)
+                            stmtResult.AddDataToActiveResult(fVals)
                         Loop
                     End If
                 End If
@@ -400,12 +400,12 @@ Friend Class SessionDbObject
                         Else
                             Dim fParams(0) As String
                             ' The error number becomes the single message parameter.
-                            fParams(0) = CStr(DirectCast(ex, SqlException).Number)
+                            fParams(0) = CStr(SqlEx.Number)
                             Me._stmtResultCurrent.SetException(
                                             New SqlExecuteStmtException(
                                                 "EX_SQL_EXCEPTION_UNHANDLED",
                                                 fParams,
-                                                DirectCast(ex, SqlException).Class,
+                                                SqlEx.Class,
                                                 SqlStmtStateEnum.SystemError, ex))
                         End If
                 End Select
@@ -491,8 +491,8 @@ Friend Class SessionDbObject
 
 
     Private Function InternalExecuteScalar(ByVal text As String, ByRef fEx As Exception) As Object
-        ' -2 applies the session CommandTimeout.
-        Dim fCmdScalar As SqlCommand = CreateCommandText(text, -2)
+        ' UseDefault (-2) applies the session CommandTimeout.
+        Dim fCmdScalar As SqlCommand = CreateCommandText(text, TriState.UseDefault)
         Dim fReturnVal As Object = InternalExecuteReaderScalar(fCmdScalar, CommandBehavior.Default, fEx)
         If Not fCmdScalar Is Nothing Then fCmdScalar.Dispose()
         Return fReturnVal
@@ -501,7 +501,7 @@ Friend Class SessionDbObject
     Private Sub ResetConnection()
     End Sub
 
-    Friend Sub TranBeginInternal(ByRef fex As Exception)
+    Friend Sub TranBeginInternal(ByRef fEx As Exception)
         _currentTran = _gcn.BeginTransaction()
         If Not _sessionBatchState Is Nothing Then
             ' Only a batch waiting to begin moves to Pending; any other state is left as is.
@@ -511,12 +511,12 @@ Friend Class SessionDbObject
         End If
     End Sub
 
-    Friend Sub TranCommitInternal(ByRef fex As Exception)
+    Friend Sub TranCommitInternal(ByRef fEx As Exception)
         If Not _currentTran Is Nothing Then
             Try
                 _currentTran.Commit()
             Catch ex As Exception
-                fex = ex
+                fEx = ex
             Finally
                 ' The transaction is disposed and cleared even if Commit throws, so later
                 ' commands run without it.

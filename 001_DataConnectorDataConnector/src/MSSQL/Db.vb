@@ -135,7 +135,7 @@ Public Class Db
             Dim hexValue As New StringBuilder(byteArr.Length * 2)
 
             For Each b As Byte In byteArr
-                If b < CByte(16) Then
+                If b < 16 Then
                     hexValue.Append("0" + Hex(b))
                 Else
                     hexValue.Append(Hex(b))
@@ -406,12 +406,10 @@ Public Class Db
 
         ada = New SqlDataAdapter(qryText, gcn)
         If Not params Is Nothing AndAlso params.Length > 0 Then
-            If Not params Is Nothing AndAlso params.Length > 0 Then
-                For i As Integer = 0 To params.Length - 1
-                    Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
-                    ada.SelectCommand.Parameters.Add(p)
-                Next
-            End If
+            For i As Integer = 0 To params.Length - 1
+                Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
+                ada.SelectCommand.Parameters.Add(p)
+            Next
         End If
 
         ada.SelectCommand.CommandTimeout = 0
@@ -439,12 +437,10 @@ Public Class Db
         Dim ada As New SqlDataAdapter(qryText, gcn)
 
         If Not params Is Nothing AndAlso params.Length > 0 Then
-            If Not params Is Nothing AndAlso params.Length > 0 Then
-                For i As Integer = 0 To params.Length - 1
-                    Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
-                    ada.SelectCommand.Parameters.Add(p)
-                Next
-            End If
+            For i As Integer = 0 To params.Length - 1
+                Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
+                ada.SelectCommand.Parameters.Add(p)
+            Next
         End If
 
         ada.SelectCommand.CommandTimeout = 0
@@ -459,12 +455,10 @@ Public Class Db
         Dim ada As New SqlDataAdapter(qryText, gcn)
 
         If Not params Is Nothing AndAlso params.Length > 0 Then
-            If Not params Is Nothing AndAlso params.Length > 0 Then
-                For i As Integer = 0 To params.Length - 1
-                    Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
-                    ada.SelectCommand.Parameters.Add(p)
-                Next
-            End If
+            For i As Integer = 0 To params.Length - 1
+                Dim p As SqlParameter = If(params(i) Is Nothing, New SqlParameter("@p" & CStr(i), DBNull.Value), New SqlParameter("@p" & CStr(i), params(i)))
+                ada.SelectCommand.Parameters.Add(p)
+            Next
         End If
 
         ada.SelectCommand.CommandTimeout = 0
@@ -508,8 +502,8 @@ Public Class Db
 
         Try
             SQLExecNQ(sql, inTran, timeout)
-        Catch myfe As DbException
-            fEx = myfe
+        Catch dbEx As DbException
+            fEx = dbEx
         Catch ex As Exception
         End Try
 
@@ -517,7 +511,7 @@ Public Class Db
 
         If reloadCols Is Nothing OrElse reloadCols.Length <= 0 Then Return Nothing
         Dim dt As New DataTable                     'reload data
-        Dim tr(0 To reloadCols.Length - 1) As Object
+        Dim reloadValues(0 To reloadCols.Length - 1) As Object
         Dim rowId As String = Nothing
 
         sql = ""
@@ -544,10 +538,10 @@ Public Class Db
         Dim row = dt.Rows(0)
 
         For i As Integer = 0 To reloadCols.Length - 1
-            tr(i) = row(i)
+            reloadValues(i) = row(i)
         Next
 
-        Return tr
+        Return reloadValues
     End Function
 
     Public Function SQLRawUpdate(tableName As String, updatePairs As UpdatePair(), keyPairs As UpdatePair(),
@@ -771,7 +765,7 @@ Public Class Db
     End Function
 #End Region
 
-#Region "鉴权"
+#Region "User"
     Private _userId As Int16
 #End Region
 
