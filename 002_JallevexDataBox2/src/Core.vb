@@ -1,58 +1,58 @@
 Public Class Core
 
-       Private _config As Config
-       Private _configDB As ConfigDB
+    Private _config As Config
+    Private _configDB As ConfigDB
 
-       Public Sub New(ByVal storageType As StorageTypeEnum, ByVal server As String, ByVal db As String,
-                      ByVal winAuth As Boolean, ByVal user As String, ByVal pwd As String)
-           _configDB = New ConfigDB
-           _configDB.StorageType = storageType
-           _configDB.Server = server
-           _configDB.DB = db
-           _configDB.WinAuth = winAuth
-           _configDB.User = user
-           _configDB.Pwd = pwd
+    Public Sub New(ByVal storageType As StorageTypeEnum, ByVal server As String, ByVal db As String,
+                   ByVal winAuth As Boolean, ByVal user As String, ByVal pwd As String)
+        _configDB = New ConfigDB
+        _configDB.StorageType = storageType
+        _configDB.Server = server
+        _configDB.DB = db
+        _configDB.WinAuth = winAuth
+        _configDB.User = user
+        _configDB.Pwd = pwd
 
-       End Sub
-       Public Sub New(ByVal configDb As ConfigDB)
-           _configDB = configDb
-       End Sub
+    End Sub
+    Public Sub New(ByVal configDb As ConfigDB)
+        _configDB = configDb
+    End Sub
 
-       Public ReadOnly Property Config() As Config
-           Get
-               Return _config
-           End Get
-       End Property
+    Public ReadOnly Property Config() As Config
+        Get
+            Return _config
+        End Get
+    End Property
 
-       Friend ReadOnly Property ConfigDB() As ConfigDB
-           Get
-               Return _configDB
-           End Get
-       End Property
+    Friend ReadOnly Property ConfigDB() As ConfigDB
+        Get
+            Return _configDB
+        End Get
+    End Property
 
-       Public Sub LoadConfig()
-           Dim ex As Exception = Nothing
-           Dim dbConnector As New DatabaseConnector(Me)
-           dbConnector.Connect(ex)
-           Try
-               If ex Is Nothing Then _config = Config.LoadSettings(dbConnector)
-           Catch exLoad As Exception
-               ex = exLoad
-           End Try
-           If ex IsNot Nothing Then
-               Try
-                   If (dbConnector IsNot Nothing) Then
-                       dbConnector.Close()
-                       dbConnector = Nothing
-                   End If
-               Catch ex2 As Exception
+    Public Sub LoadConfig()
+        Dim ex As Exception = Nothing
+        Dim dbConnector As New DatabaseConnector(Me)
+        dbConnector.Connect(ex)
+        Try
+            If ex Is Nothing Then _config = Config.LoadSettings(dbConnector)
+        Catch exLoad As Exception
+            ex = exLoad
+        End Try
+        If ex IsNot Nothing Then
+            Try
+                If (dbConnector IsNot Nothing) Then
+                    dbConnector.Close()
+                    dbConnector = Nothing
+                End If
+            Catch ex2 As Exception
 
-               End Try
-               Throw ex
-           End If
-       End Sub
+            End Try
+            Throw ex
+        End If
+    End Sub
 
-   End Class
+End Class
 
 Public Class Fncs
     Private Shared tdesKey() As Byte = New Byte() {&H1, &H2, &H3, &H4, &H5, &H6, &H7, &H8, &H9, &HA, &HB, &HC, &HD, &HE, &HF, &H10, &H11, &H12, &H13, &H14, &H15, &H16, &H17, &H18}
