@@ -1,4 +1,3 @@
-Imports Jallevex.Databox.FormEnums
 Imports DataConnector.DataConnector
 ''' <summary>
 ''' Settings of the mailbox client together with its accounts. Loaded once, edited through

@@ -1,4 +1,3 @@
-Imports Jallevex.DataBox2.Enums
 Imports System.Runtime.CompilerServices
 Imports System.Data.SqlClient
 
