@@ -161,7 +161,7 @@ Public Class DatabaseConnector
 
         Dim msg As String = "Procedura " & sb.ToString & " provedla neplatnou operaci."
         Dim operation As OperationLog = OperationLog.CreateLog(interOp.Core, "DatabaseConnector.ExecuteSP")
-        operation.OperationEventWrite(LoggerMsgTypeEnum.Err_Neuspech, msg, ex)
+        operation.OperationEventWrite(LoggerMsgTypeEnum.Error, msg, ex)
 
         Return msg
 

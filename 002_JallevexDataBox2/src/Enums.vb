@@ -38,15 +38,6 @@ Public Enum LoggerMsgTypeEnum As Byte
     Warning = 30
     [Error] = 40
     Critical = 50
-    Information = Info
-    LogInfo = Info
-    LogWarning = Warning
-    Error_ = [Error]
-    Err_Neuspech = [Error]
-    LogError = [Error]
-    Exception = Critical
-    LogCriticalError = Critical
-    OperationError = Critical
 End Enum
 
 Public Enum LoggerMsgIdEnum

@@ -166,13 +166,13 @@ Namespace Workers
 
           If _callStop Then
             _opMessage = "Operace přerušena uživatelem"
-            _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, -2, _opMessage, Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, -2, _opMessage, Nothing)
           End If
 
         Catch ex As Exception
           _opMessage = "Selhalo zpracování doručenek odchozích zpráv."
           _opException = ex
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, _opMessage, ex)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
         End Try
       Finally
         _log.WriteEnd(_opMessage)
@@ -224,20 +224,20 @@ Namespace Workers
             If result.Count = 0 Then
               _opMessage = $"Nebyla nalezen žádný záznam v seznamu odeslaných zpráv ve schránce {_acct.Owner}"
               _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
-              _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, _opMessage, Nothing)
+              _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, Nothing)
               _nothingToDo = True
               _thrdDownloadARE.Set()
               Return
             Else
               Dim msg = $"Bylo staženo {result.Count} záznamů seznamu odeslaných zpráv ze schránky {_acct.Owner}"
-              _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, msg, Nothing)
+              _log.OperationEventWrite(LoggerMsgTypeEnum.Info, msg, Nothing)
               _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, msg)
             End If
           Else
             _opException = ex
             _opState = False
             _opMessage = "Stažení seznamu odeslaných zpráv skončilo chybou ISDS."
-            _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, ex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
           End If
         End If
@@ -250,7 +250,7 @@ Namespace Workers
           Return
         End If
 
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, $"Bude ověřeno {result.Count} záznamů odeslaných zpráv oproti databázi.", Nothing)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, $"Bude ověřeno {result.Count} záznamů odeslaných zpráv oproti databázi.", Nothing)
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Přihlašování k databázi.")
         _dbConnectorVerify = New DatabaseConnector(_interOp.Core)
         _dbConnectorVerify.Connect(ex)
@@ -258,7 +258,7 @@ Namespace Workers
           _opException = ex
           _opMessage = "Selhalo připojení k databázi"
           _opState = False
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, _opMessage, ex)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
           _nothingToDo = True
           _thrdDownloadARE.Set()
@@ -316,19 +316,19 @@ Namespace Workers
         If verified.Count = 0 Then
           _opMessage = "Není zapotřebí stahovat doručenky. Doručenky za zadané období jsou aktuální."
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, _opMessage, Nothing)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, Nothing)
           _nothingToDo = True
         Else
           ' _infoByIdSpCount and verified.Count grow together in ThrdDownloadExecuteResult.
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Bude staženo {_infoByIdSpCount} doručenek.")
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, $"Bude staženo {verified.Count} doručenek.", Nothing)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Info, $"Bude staženo {verified.Count} doručenek.", Nothing)
           _dlvrToDownload = verified
         End If
       Catch fex As Exception
         _opException = fex
         _opMessage = "Selhalo stahování doručenek odchozích zpráv."
         _opState = False
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, _opMessage, fex)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, fex)
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
         _nothingToDo = True
       Finally
@@ -438,7 +438,7 @@ Namespace Workers
           ' A failed download adds both progress steps at once because nothing will be stored for
           ' it, so the bar still reaches Count*2.
           If ex IsNot Nothing Then
-            _log.OperationEventWrite(LoggerMsgTypeEnum.LogError, $"Doručenka {row.dmID}", ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Doručenka {row.dmID}", ex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
           Else
@@ -455,7 +455,7 @@ Namespace Workers
         ' Called after a normal end or a user stop, so the store thread can leave its wait.
         ThrdStoreResultComplete()
         If Not _callStop Then _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Bylo staženo {i} doručenek.")
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, $"Bylo staženo {i} doručenek.", Nothing)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, $"Bylo staženo {i} doručenek.", Nothing)
 
         If cl IsNot Nothing Then cl.Close()
       Catch fex As Exception
@@ -473,7 +473,7 @@ Namespace Workers
         _callStopInternal = True
         ThrdStoreResultComplete()
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo stahování doručenek odchozích zpráv.")
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, "Selhalo stahování doručenek odchozích zpráv.", fex)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo stahování doručenek odchozích zpráv.", fex)
       Finally
         _thrdDownloadDeliveryARE.Set()
       End Try
@@ -521,7 +521,7 @@ Namespace Workers
           ' The failure is recorded in the shared operation state, so ThrdWork reports it.
           _callStopInternal = True
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání doručenek bylo přerušeno z důvodu selhání připojení k databázi.")
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, "Selhalo připojení k databázi.", ex)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi.", ex)
           _thrdStoreDeliveryARE.Set()
           Return
         End If
@@ -583,12 +583,12 @@ Namespace Workers
           End If
         End If
 
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, "Bylo uloženo " & _affectedRows & " doručenek.", Nothing)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bylo uloženo " & _affectedRows & " doručenek.", Nothing)
         ' Store failures do not stop the loop; they are counted and reported here as a warning.
         If _errStoreCnt > 0 Then
           _opMessage = _errStoreCnt & " doručenek nebylo uloženo z důvodu chyby."
           If Not _callStop Then _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, _opMessage)
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogWarning, _opMessage, Nothing)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Warning, _opMessage, Nothing)
         End If
 
       Catch fex As Exception
@@ -597,7 +597,7 @@ Namespace Workers
         _opState = False
         _callStopInternal = True
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo ukládání doručenek odchozích zpráv.")
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, "Selhalo ukládání doručenek odchozích zpráv.", fex)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo ukládání doručenek odchozích zpráv.", fex)
       Finally
         If _thrdStoreDeliveryARE IsNot Nothing Then
           Try

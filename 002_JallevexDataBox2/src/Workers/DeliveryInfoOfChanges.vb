@@ -174,7 +174,7 @@ Partial Public Class DeliveryInfoOfChanges
         Catch ex As Exception
             Me._opMessage = "Selhalo zpracování změnových doručenek odchozích zpráv."
             Me._opException = ex
-            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, Me._opMessage, ex)
+            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, Me._opMessage, ex)
         Finally
             Me._log.WriteEnd(Me._opMessage)
             Me._interOp.WorkerFinishedWork(Me._opState AndAlso Not Me._callStop, Me._opMessage, Me._opException)
@@ -257,7 +257,7 @@ Partial Public Class DeliveryInfoOfChanges
                 Me._opException = ex
                 Me._opMessage = "Selhalo připojení k databázi"
                 Me._opState = False
-                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, Me._opMessage, ex)
+                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, Me._opMessage, ex)
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, Me._opMessage)
                 Me._nothingToDo = True
                 Me._thrdDownloadARE.Set()
@@ -338,7 +338,7 @@ Partial Public Class DeliveryInfoOfChanges
             Me._opException = ex
             Me._opMessage = "Selhalo stahování změnových doručenek odchozíh zpráv."
             Me._opState = False
-            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, Me._opMessage, ex)
+            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, Me._opMessage, ex)
             Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, Me._opMessage)
             Me._nothingToDo = True
         Finally
@@ -473,7 +473,7 @@ Partial Public Class DeliveryInfoOfChanges
             ' wait forever.
             Me._callStopInternal = True
             Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, Me._opMessage)
-            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, Me._opMessage, ex)
+            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, Me._opMessage, ex)
             Me._thrdStoreDeliveryQueueARE.Set()
         Finally
             Me._thrdDownloadDeliveryARE.Set()
@@ -513,7 +513,7 @@ Partial Public Class DeliveryInfoOfChanges
                 Me._opState = False
                 Me._callStopInternal = True
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání doručenek bylo přerušeno z důvodu selhání připojení k databázi.")
-                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, "Selhalo připojení k databázi.", ex)
+                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi.", ex)
                 Me._thrdStoreDeliveryARE.Set()
                 Exit Sub
             End If
@@ -591,7 +591,7 @@ Partial Public Class DeliveryInfoOfChanges
             Me._opState = False
             Me._callStopInternal = True
             Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo ukládání změnových doručenek odchozíh zpráv.")
-            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, "Selhalo ukládání změnových doručenek odchozíh zpráv.", ex)
+            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo ukládání změnových doručenek odchozíh zpráv.", ex)
         Finally
             If Me._thrdStoreDeliveryARE IsNot Nothing Then
                 Try

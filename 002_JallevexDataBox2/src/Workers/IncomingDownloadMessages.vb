@@ -161,10 +161,10 @@ Partial Public Class IncomingDownloadMessages
                         _recipientsQueueARE.Close()
                         _recipientsQueueARE = Nothing
                     End If
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Odesilatelé byli staženi (" & CStr(_unknownSenders.Count) & ")", Nothing)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Odesilatelé byli staženi (" & CStr(_unknownSenders.Count) & ")", Nothing)
                 Else
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarSetMaxValue, CStr(_dlvrToDownload.Count * 2))
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Odesilatelé jsou aktuální.", Nothing)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Odesilatelé jsou aktuální.", Nothing)
                 End If
                 ' The queue and its event must exist before either thread starts. The store thread
                 ' starts first so it is already waiting when the first message is enqueued.
@@ -201,12 +201,12 @@ Partial Public Class IncomingDownloadMessages
             _log.RowsAffected = _affectedRows
             If _callStop Then
                 _opMessage = "Operace přerušena uživatelem"
-                _log.OperationEventWrite(LoggerMsgTypeEnum.Information, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
             End If
         Catch ex As Exception
             _opMessage = "Selhalo zpracování příchozích zpráv."
             _opException = ex
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
         Finally
             _log.WriteEnd(_opMessage)
             _interOp.WorkerFinishedWork(_opState AndAlso Not _callStop, _opMessage, _opException)
@@ -244,13 +244,13 @@ Partial Public Class IncomingDownloadMessages
                     If _partialResult.Result.Count = 0 Then
                         _opMessage = "Nebyla nalezena žádná příchozí zpráva ve schránce " & _acct.Owner
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
-                        _log.OperationEventWrite(LoggerMsgTypeEnum.Information, _opMessage, Nothing)
+                        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, Nothing)
                         _nothingToDo = True
                         _thrdDownloadARE.Set()
                         Return
                     Else
                         Dim msg As String = "Bylo staženo " & CStr(_partialResult.Result.Count) & " hlaviček příchozích zpráv ze schránky " & _acct.Owner
-                        _log.OperationEventWrite(LoggerMsgTypeEnum.Information, msg, Nothing)
+                        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, msg, Nothing)
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, msg)
                     End If
                 Else
@@ -258,7 +258,7 @@ Partial Public Class IncomingDownloadMessages
                     _opException = fEx
                     _opState = False
                     _opMessage = "Stažení příchozích zpráv skončilo chybou ISDS."
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Information, _opMessage, fEx)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, fEx)
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
                 End If
 
@@ -272,7 +272,7 @@ Partial Public Class IncomingDownloadMessages
             End If
 
             'verify ids vs db
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Ověřování " & CStr(_partialResult.Result.Count) & " hlaviček příchozích zpráv v databázi.", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Ověřování " & CStr(_partialResult.Result.Count) & " hlaviček příchozích zpráv v databázi.", Nothing)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Přihlašování k databázi.")
             _dbConnectorVerify = New DatabaseConnector(_interOp.Core)
             _dbConnectorVerify.Connect(fEx)
@@ -280,7 +280,7 @@ Partial Public Class IncomingDownloadMessages
                 _opException = fEx
                 _opMessage = "Selhalo připojení k databázi"
                 _opState = False
-                _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, fEx)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, fEx)
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
                 _nothingToDo = True
                 _thrdDownloadARE.Set()
@@ -339,17 +339,17 @@ Partial Public Class IncomingDownloadMessages
             If _dlvrToDownload.Count = 0 Then
                 _opMessage = "Není zapotřebí stahovat příchozí zprávy. Příchozí zprávy jsou aktuální."
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
-                _log.OperationEventWrite(LoggerMsgTypeEnum.Information, _opMessage, Nothing)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, Nothing)
                 _nothingToDo = True
             Else
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Bude staženo " & CStr(_dlvrToDownload.Count) & " příchozích zpráv.")
-                _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Bude staženo " & CStr(_dlvrToDownload.Count) & " příchozích zpráv.", Nothing)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bude staženo " & CStr(_dlvrToDownload.Count) & " příchozích zpráv.", Nothing)
             End If
         Catch ex As Exception
             _opException = ex
             _opMessage = "Selhalo stahování příchozích zpráv."
             _opState = False
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
             _nothingToDo = True
         Finally
@@ -451,7 +451,7 @@ Partial Public Class IncomingDownloadMessages
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Připojování k ISDS")
             cn = New Services.Connector(_acct)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Dohledávání odesilatelů (" & CStr(total) & ")")
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Dohledávání odesilatelů (" & CStr(total) & ")", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Dohledávání odesilatelů (" & CStr(total) & ")", Nothing)
             If Not _callStop Then
                 For Each rec As RecipientInfo In _unknownSenders.Values
                     Try
@@ -496,7 +496,7 @@ Partial Public Class IncomingDownloadMessages
                 Next
             End If
 
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Bylo dohledáno " & CStr(total) & " odesilatelů", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bylo dohledáno " & CStr(total) & " odesilatelů", Nothing)
 
             If Not _callStop Then
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Bylo prohledáno " & CStr(total) & " odesilatelů.")
@@ -513,7 +513,7 @@ Partial Public Class IncomingDownloadMessages
             _opState = False
             _callStopInternal = True
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, _opMessage)
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
         Finally
             ' Completion is always reported, even after a failure or stop, so ThrdToDB can leave
             ' its loop and set the event that ThrdWork waits on.
@@ -587,14 +587,14 @@ Partial Public Class IncomingDownloadMessages
             If Not _callStop Then
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Bylo staženo " & CStr(counter) & " příchozích zpráv.")
             End If
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Bylo staženo " & CStr(counter) & " příchozích zpráv.", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bylo staženo " & CStr(counter) & " příchozích zpráv.", Nothing)
             If conn IsNot Nothing Then conn.Close()
         Catch ex As Exception
             If conn IsNot Nothing Then conn.Close()
             _opException = ex
             _opMessage = "Selhalo stahování příchozí zprávy."
             _opState = False
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
             _nothingToDo = True
             ' The store thread may wait on its queue; completion lets it store what is queued and
@@ -642,7 +642,7 @@ Partial Public Class IncomingDownloadMessages
                 _opState = False
                 _callStopInternal = True
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání příchozích zpráv bylo přerušeno z důvodu selhání připojení k databázi.")
-                _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, "Selhalo připojení k databázi.", fEx)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi.", fEx)
                 _thrdStoreDeliveryARE.Set()
                 Return
             End If
@@ -704,7 +704,7 @@ Partial Public Class IncomingDownloadMessages
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání příchozích zpráv bylo úspěšně dokončeno (" & CStr(_affectedRows) & " záznamů).")
                 End If
             End If
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Bylo uloženo " & CStr(_affectedRows) & " příchozích zpráv.", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bylo uloženo " & CStr(_affectedRows) & " příchozích zpráv.", Nothing)
             If _errStoreCnt > 0 Then
                 _opMessage = CStr(_errStoreCnt) & " příchozích zpráv nebylo uloženo z důvodu chyby."
                 If Not _callStop Then
@@ -718,7 +718,7 @@ Partial Public Class IncomingDownloadMessages
             _opState = False
             _callStopInternal = True
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, _opMessage)
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
         Finally
             If _thrdStoreDeliveryARE IsNot Nothing Then
                 Try
@@ -1172,7 +1172,7 @@ Partial Public Class IncomingDownloadMessages
                 End If
             Catch ex As Exception
                 Dim lg As OperationLog = OperationLog.CreateLog(_interOp.Core, "IncommingDownloadMessages")
-                lg.OperationEventWrite(LoggerMsgTypeEnum.OperationError, "Selhalo zpracování odesílatelů.", ex)
+                lg.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo zpracování odesílatelů.", ex)
             Finally
                 Try
                     If _dbConnector IsNot Nothing Then _dbConnector.Close()

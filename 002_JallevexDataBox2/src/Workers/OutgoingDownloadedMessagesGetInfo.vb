@@ -73,7 +73,7 @@ Namespace Workers
 
             Catch ex As Exception
                 log = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesGetInfo")
-                log.OperationEventWrite(LoggerMsgTypeEnum.Error_, "Selhalo stažení seznamu odeslaných zpráv z ISDS.", ex)
+                log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo stažení seznamu odeslaných zpráv z ISDS.", ex)
             Finally
                 Try
                     ' uzavření konulace
@@ -310,7 +310,7 @@ Namespace Workers
                 Catch ex As Exception
                     _dbEx = ex
                     Dim log As OperationLog = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedMessagesGetInfo")
-                    log.OperationEventWrite(LoggerMsgTypeEnum.Error_, "Selhalo ověřování odeslaných zpráv.", ex)
+                    log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo ověřování odeslaných zpráv.", ex)
                 Finally
                     Try
                         ' uzavření pripojení do databáze

@@ -73,7 +73,7 @@ Namespace Workers
                     result = False
                     mess = "Selhalo přihlášení k databázi"
                     ex = exCore
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error_, mess, exCore)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, mess, exCore)
                     _log.WriteEnd(mess)
                     Return
                 End If
@@ -97,7 +97,7 @@ Namespace Workers
                 mess = exCore.Message
                 ex = exCore
                 log = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedZfoGetInfo")
-                log.OperationEventWrite(LoggerMsgTypeEnum.Error_, "Selhalo načtení dat ZFO.", exCatch)
+                log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo načtení dat ZFO.", exCatch)
 
             Finally
                 _interOp.WorkerFinishedWork(result AndAlso Not _callStop, mess, ex)
