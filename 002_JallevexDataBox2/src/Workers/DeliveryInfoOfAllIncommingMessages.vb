@@ -170,7 +170,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
 
             If _callStop Then
                 _opMessage = "Operace přerušena uživatelem"
-                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, -2, _opMessage, Nothing)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
             End If
 
         Catch sex As Exception

@@ -166,7 +166,7 @@ Namespace Workers
 
           If _callStop Then
             _opMessage = "Operace přerušena uživatelem"
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, -2, _opMessage, Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
           End If
 
         Catch ex As Exception

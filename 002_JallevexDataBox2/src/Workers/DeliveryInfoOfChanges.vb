@@ -169,7 +169,7 @@ Partial Public Class DeliveryInfoOfChanges
             Me._log.RowsAffected = Me._affectedRows
             If Me._callStop Then
                 Me._opMessage = "Operace přerušena uživatelem"
-                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, -2, Me._opMessage, Nothing)
+                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, Me._opMessage, Nothing)
             End If
         Catch ex As Exception
             Me._opMessage = "Selhalo zpracování změnových doručenek odchozích zpráv."

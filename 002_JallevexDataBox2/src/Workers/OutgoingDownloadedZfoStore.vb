@@ -93,7 +93,7 @@ Partial Public Class OutgoingDownloadedZfoStore
             _log.RowsAffected = _toDo.Count
             If _callStop Then
                 _opMessage = "Operace přerušena uživatelem"
-                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, -2, _opMessage, Nothing)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
             ElseIf _storeQueue.IsFailed Then
                 ' Storage failed and logged it.
                 _opState = False
