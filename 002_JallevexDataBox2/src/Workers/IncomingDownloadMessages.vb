@@ -897,7 +897,7 @@ Partial Public Class IncomingDownloadMessages
                                       New DataConnector.DataConnector.SqlParam("UseAcceptanceTime", _acct.IncomingMessageUseAcceptanceTime),
                                       New DataConnector.DataConnector.SqlParam("IdVlastnik", _acct.Owner),
                                       New DataConnector.DataConnector.SqlParam("IdUcet", _acct.Owner)},
-                                      CType(1, DataConnector.DataConnector.SqlStmtParamsModeEnum), 60)
+                                      DataConnector.DataConnector.SqlStmtParamsModeEnum.ReturnOnlyRWParams, 60)
             End With
             ' The success and failure counts are changed only by the store thread; ThrdWork reads
             ' _affectedRows after waiting for it.
