@@ -1197,17 +1197,17 @@ Partial Public Class IncomingDownloadMessages
                 Case RecipientInfo.DownloadStateEnum.Exception
                     ' Lookup failures are marked with found type 10 and not-found senders with 11;
                     ' neither reaches the database here.
-                    result.GetResult(10)
+                    result.GetResult(DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.RecipientOnISNoDbMatch)
                     result.Close()
                 Case RecipientInfo.DownloadStateEnum.NotFound
-                    result.GetResult(11)
+                    result.GetResult(DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.RecipientNotOnISMatch)
                     result.Close()
                 Case RecipientInfo.DownloadStateEnum.Ok
                     Dim typ As Byte
                     ' A box type containing "FO" is passed as type 2, and every other value as
                     ' type 1.
-                    If result.DbType.Contains("FO") Then typ = 2 Else typ = 1
-                    If typ = 1 Or typ = 2 Then
+                    If result.DbType.Contains("FO") Then typ = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.OneMatch Else typ = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.UnsupportedIsdsDbType
+                    If typ = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.UnsupportedIsdsDbType Or typ = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.OneMatch Then
                         If _dbConnector.IsConnected = False Then _dbConnector.Connect(fex)
                         param = {result.SenderId, typ, result.IC, result.Person_FirstName, result.Person_LastName, result.Birth_Date,
                                      result.Sender, result.SenderAddress, result.DbType, Nothing, Nothing, Nothing, Nothing}
@@ -1219,14 +1219,14 @@ Partial Public Class IncomingDownloadMessages
                         Dim stat As Byte = CByte(sp.ReturnedParams(2).Value)
                         Dim klid As Integer = CInt(sp.ReturnedParams(0).Value)
                         Dim adrid As Integer = CInt(sp.ReturnedParams(1).Value)
-                        If stat <> 4 Then
+                        If stat <> DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.RecipientNotOnISNoDbMatch Then
                             result.GetResult(klid, adrid, stat)
                         Else
                             result.GetResult(stat)
                         End If
                         result.Close()
                     Else
-                        result.GetResult(13)
+                        result.GetResult(DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.NoSupportedIsdsDbType)
                         result.Close()
                     End If
                     ' Only found senders add their second progress step.
