@@ -99,7 +99,7 @@ Public Class OperationLog
                                                                         New DataConnector.DataConnector.SqlParam("StartTime", _startTime),
                                                                         New DataConnector.DataConnector.SqlParam("StartParams", startParams)
                                                                        }, False, -2)
-            If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.Success Then
+            If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 _logException = res.Exception : Return False
             End If
 
@@ -131,7 +131,7 @@ Public Class OperationLog
                                                                        New DataConnector.DataConnector.SqlParam() {
                                                                         New DataConnector.DataConnector.SqlParam("Id", _logId)
                                                                        }, False, -2)
-            If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.Success Then
+            If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 _logException = res.Exception
             Else
                 ok = True
@@ -163,7 +163,7 @@ Public Class OperationLog
                                                 New DataConnector.DataConnector.SqlParam("Msg", [msg]),
                                                 New DataConnector.DataConnector.SqlParam("Ex", ex)
                                                 }, False, -2)
-                If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.Success Then
+                If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                     _logException = res.Exception : Return False
                 End If
 

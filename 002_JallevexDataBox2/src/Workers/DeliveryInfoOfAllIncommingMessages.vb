@@ -389,10 +389,10 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                                                          SqlParamValue.CreateParams(databoxId, tmpSerialized), False, 60, _interOp)
 
         'Ověření funkce uložené procedury a logování chyby
-        If tmpResult.State <> SqlStmtStateEnum.Finished OrElse tmpResult.Events.Count > 0 Then
+        If tmpResult.State <> SqlStmtStateEnum.OK OrElse tmpResult.Events.Count > 0 Then
             _log.OperationEventWrite("SP:DataboxDeliveryInfoByIdsSpIncommingMessages", tmpResult)
             'Hodnoty jsou 0 nebo chyba - je nutné vrátit chybu
-            If tmpResult.State <> SqlStmtStateEnum.Finished Then
+            If tmpResult.State <> SqlStmtStateEnum.OK Then
                 fex = tmpResult.Exception
                 Exit Sub
             End If
@@ -639,9 +639,9 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                                            SqlParamValue.CreateParams(dbParams), True, 60, _interOp)
 
         'Vypsání událostí
-        If tmpResult.State <> SqlStmtStateEnum.Finished OrElse tmpResult.Events.Count > 0 Then
+        If tmpResult.State <> SqlStmtStateEnum.OK OrElse tmpResult.Events.Count > 0 Then
             _log.OperationEventWrite("SP:DataboxDeliveryInfoStoreSpIncommingMessage", tmpResult)
-            If tmpResult.State <> SqlStmtStateEnum.Finished Then
+            If tmpResult.State <> SqlStmtStateEnum.OK Then
                 fEx = tmpResult.Exception
                 ' Failed stores are counted here and reported as a warning when the store thread
                 ' ends.

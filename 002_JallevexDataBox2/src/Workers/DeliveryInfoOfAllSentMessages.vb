@@ -368,11 +368,11 @@ Namespace Workers
 
       Dim spResult = _dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSp", DC.SqlParamValue.CreateParams(databoxId, serializedString), False, 60, _interOp)
 
-      ' A result with events but the stDone state is only logged and processing goes on; any other
+      ' A result with events but the OK state is only logged and processing goes on; any other
       ' state ends the batch with its exception.
-      If spResult.State <> DC.SqlStmtStateEnum.stDone OrElse spResult.Events.Count > 0 Then
+      If spResult.State <> DC.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
         _log.OperationEventWrite($"SP:DataboxDeliveryInfoByIdsSp {databoxId}, {serializedString}", spResult)
-        If spResult.State <> DC.SqlStmtStateEnum.stDone Then
+        If spResult.State <> DC.SqlStmtStateEnum.OK Then
           fex = spResult.Exception
           Return
         End If
@@ -633,9 +633,9 @@ Namespace Workers
 
       Dim spResult = dbConnector.ExecuteSP("DataboxDeliveryInfoStoreSp", DC.SqlParamValue.CreateParams(params), True, 60, _interOp)
 
-      If spResult.State <> DC.SqlStmtStateEnum.stDone OrElse spResult.Events.Count > 0 Then
+      If spResult.State <> DC.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
         _log.OperationEventWrite("SP:DataboxDeliveryInfoStoreSp", spResult)
-        If spResult.State <> DC.SqlStmtStateEnum.stDone Then
+        If spResult.State <> DC.SqlStmtStateEnum.OK Then
           fEx = spResult.Exception
           ' Only the store thread changes _errStoreCnt and _affectedRows.
           _errStoreCnt += 1

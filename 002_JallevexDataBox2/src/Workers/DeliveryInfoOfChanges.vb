@@ -369,11 +369,11 @@ Partial Public Class DeliveryInfoOfChanges
         Dim in_Serialized_data As String = GetSerializedStringFromRecords(records)
         Dim result2Info As VerifiedItemInfo
         Dim spResult As DataConnector.DataConnector.Results.StmtStoredProcedureResult = Me._dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSp", DataConnector.DataConnector.SqlParamValue.CreateParams(databoxId, in_Serialized_data), False, 60, Me._interOp)
-        ' Events are logged even when the procedure completes. Only a state other than Complete
+        ' Events are logged even when the procedure completes. Only a state other than OK
         ' fails the batch.
-        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.Complete OrElse spResult.Events.Count > 0 Then
+        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
             Me._log.OperationEventWrite("SP:DataboxDeliveryInfoByIdsSp", spResult)
-            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.Complete Then
+            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 fex = spResult.Exception
                 Exit Sub
             End If
@@ -619,9 +619,9 @@ Partial Public Class DeliveryInfoOfChanges
                                          result.DeliveryInfo.HashAlgorithm, result.DeliveryInfo.HashValue,
                                          result.DeliveryInfo.QTimestamp, result.DeliveryInfo.MessageStatus, result.DeliveryInfo.Signature,
                                          serializedEvents), True, 60, Me._interOp)
-        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.Complete OrElse spResult.Events.Count > 0 Then
+        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
             Me._log.OperationEventWrite("SP:DataboxDeliveryInfoStoreSp", spResult)
-            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.Complete Then
+            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 fEx = spResult.Exception
                 ' This method is called only from the store thread, so these counters are updated
                 ' by one thread only.

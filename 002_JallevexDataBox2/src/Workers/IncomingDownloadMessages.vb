@@ -375,11 +375,11 @@ Partial Public Class IncomingDownloadMessages
         Dim r1 As DataConnector.DataConnector.Results.StmtStoredProcedureResult = _dbConnectorVerify.ExecuteSP("DataboxIncomingMessagesInfoByIdsSp",
                                 DataConnector.DataConnector.SqlParamValue.CreateParams(
                                     databoxId, s), False, 60, _interOp)
-        ' Events are logged even when the procedure executed. Only a state other than Executed
+        ' Events are logged even when the procedure executed. Only a state other than OK
         ' stops the verification, which it does through fex.
-        If r1.State <> DataConnector.DataConnector.SqlStmtStateEnum.Executed OrElse r1.Events.Count > 0 Then
+        If r1.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse r1.Events.Count > 0 Then
             _log.OperationEventWrite("SP:DataboxIncomingMessagesInfoByIdsSp", r1)
-            If r1.State <> DataConnector.DataConnector.SqlStmtStateEnum.Executed Then
+            If r1.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 fex = r1.Exception
                 Return
             End If
@@ -903,7 +903,7 @@ Partial Public Class IncomingDownloadMessages
             ' _affectedRows after waiting for it.
             resb = batch.ExecuteBatch
             batch.Close()
-            If resb.State = DataConnector.DataConnector.SqlStmtStateEnum.Executed Then
+            If resb.State = DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 _affectedRows += 1
             Else
                 fEx = resb.StateException

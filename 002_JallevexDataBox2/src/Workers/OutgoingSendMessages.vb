@@ -88,7 +88,7 @@ Namespace Workers
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Seznam zpráv pro odeslání")
                 Dim result As Results.StmtStoredProcedureResult
                 result = dbConnector.ExecuteSP("DataboxSendMessagesPrepareSp", SqlParamValue.CreateParams(_acct.Owner, _interOp.Log.LogId), False, 0, _interOp)
-                If result.State <> SqlStmtStateEnum.Dataset Then
+                If result.State <> SqlStmtStateEnum.OK Then
                     FinishWithException(LoggerMsgTypeEnum.Critical, "Selhalo volání SP: DataboxSendMessagesPrepareSp", result.Exception)
                     ' The database connection is closed on each early exit before leaving the
                     ' thread.
@@ -127,7 +127,7 @@ Namespace Workers
                         ' and then the files, plus the message id as the first returned parameter.
                         result = dbConnector.ExecuteSP("DataboxSendMessagesStoreExecuteSp", SqlParamValue.CreateParams(_acct.DataBoxId, row(0), Nothing), True, 60, _interOp)
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
-                        If result.State <> SqlStmtStateEnum.Dataset Then
+                        If result.State <> SqlStmtStateEnum.OK Then
                             If result.State = SqlStmtStateEnum.SqlError Then
                                 Dim resultUpdate As Results.StmtStoredProcedureResult
                                 ' An SQL error marks the queue row with state "EC" and the error
@@ -394,7 +394,7 @@ Namespace Workers
             result = dbConnector.ExecuteSP("DataboxSendMessagesFinalizeSp", SqlParamValue.CreateParams(prms), True, 60, _interOp)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
             ' A failed finalize is only logged, and the progress step was already added.
-            If result.State <> SqlStmtStateEnum.Dataset Then
+            If result.State <> SqlStmtStateEnum.OK Then
                 _log.OperationEventWrite($"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} se nepodařila finalizovat.", result)
             End If
         End Sub
