@@ -105,7 +105,7 @@ Public Class DatabaseConnector
     Public Function ExecuteSP(spName As String, params() As SqlParam, inTran As Boolean, timeout As Integer) As Results.StmtStoredProcedureResult
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
-                Return _ss.ExecuteSimpleStmt.ExecuteStoredProcedure(spName, params, SqlStmtParamsModeEnum.namedParams, inTran, timeout)
+                Return _ss.ExecuteSimpleStmt.ExecuteStoredProcedure(spName, params, SqlStmtParamsModeEnum.ReturnOnlyRWParams, inTran, timeout)
         End Select
 
         Throw New NotImplementedException
@@ -121,7 +121,7 @@ Public Class DatabaseConnector
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
                 Try
-                    r = _ss.ExecuteSimpleStmt.ExecuteStoredProcedure(spName, params, SqlStmtParamsModeEnum.namedParams, inTran, timeout)
+                    r = _ss.ExecuteSimpleStmt.ExecuteStoredProcedure(spName, params, SqlStmtParamsModeEnum.ReturnOnlyRWParams, inTran, timeout)
                 Catch ex As Exception
                     Dim msg As String = WriteException(spName, params, interOp, ex)
                     Throw New InvalidOperationException(msg, ex)
