@@ -374,7 +374,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
 
     Private Sub ThrdDownloadExecuteResult(databoxId As String, records As List(Of VerifiedItemInfo), result As List(Of VerifiedItemInfo), ByRef fex As Exception)
         fex = Nothing
-        Dim tmpSerialized As String = GetSerializedStringFromRecords(records)
+        Dim serializedString As String = GetSerializedStringFromRecords(records)
         Dim dicRec As New Dictionary(Of String, VerifiedItemInfo)(records.Count)
 
         For Each itm As VerifiedItemInfo In records
@@ -386,7 +386,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
         Dim tmpResult As StmtStoredProcedureResult
         'Kontrola, jaké doručenky ve schránce nejsou staženy
         tmpResult = _dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSpIncommingMessages", _
-                                                         SqlParamValue.CreateParams(databoxId, tmpSerialized), False, 60, _interOp)
+                                                         SqlParamValue.CreateParams(databoxId, serializedString), False, 60, _interOp)
 
         'Ověření funkce uložené procedury a logování chyby
         If tmpResult.State <> SqlStmtStateEnum.OK OrElse tmpResult.Events.Count > 0 Then

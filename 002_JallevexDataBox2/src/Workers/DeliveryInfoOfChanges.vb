@@ -366,9 +366,9 @@ Partial Public Class DeliveryInfoOfChanges
         For Each item In records
             recordsDict.Add(item.dmID, item)
         Next
-        Dim in_Serialized_data As String = GetSerializedStringFromRecords(records)
+        Dim serializedString As String = GetSerializedStringFromRecords(records)
         Dim result2Info As VerifiedItemInfo
-        Dim spResult As DataConnector.DataConnector.Results.StmtStoredProcedureResult = Me._dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSp", DataConnector.DataConnector.SqlParamValue.CreateParams(databoxId, in_Serialized_data), False, 60, Me._interOp)
+        Dim spResult As DataConnector.DataConnector.Results.StmtStoredProcedureResult = Me._dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSp", DataConnector.DataConnector.SqlParamValue.CreateParams(databoxId, serializedString), False, 60, Me._interOp)
         ' Events are logged even when the procedure completes. Only a state other than OK
         ' fails the batch.
         If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then

@@ -371,10 +371,10 @@ Partial Public Class IncomingDownloadMessages
     Private Sub ThrdDownloadExecuteResult(databoxId As String, ByRef records As Dictionary(Of String, VerifiedItemInfo), onlyNotDownloaded As Boolean, result As Dictionary(Of String, VerifiedItemInfo), ByRef fex As Exception)
         Dim l As New List(Of String)
         fex = Nothing
-        Dim s As String = GetSerializedStringFromRecords(records.Values.ToArray)
+        Dim serializedString As String = GetSerializedStringFromRecords(records.Values.ToArray)
         Dim r1 As DataConnector.DataConnector.Results.StmtStoredProcedureResult = _dbConnectorVerify.ExecuteSP("DataboxIncomingMessagesInfoByIdsSp",
                                 DataConnector.DataConnector.SqlParamValue.CreateParams(
-                                    databoxId, s), False, 60, _interOp)
+                                    databoxId, serializedString), False, 60, _interOp)
         ' Events are logged even when the procedure executed. Only a state other than OK
         ' stops the verification, which it does through fex.
         If r1.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse r1.Events.Count > 0 Then
