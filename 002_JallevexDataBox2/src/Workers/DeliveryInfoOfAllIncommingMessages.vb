@@ -383,23 +383,23 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
             dicRec.Add(itm.dmID, itm)
         Next itm
 
-        Dim tmpResult As StmtStoredProcedureResult
+        Dim spResult As StmtStoredProcedureResult
         'Kontrola, jaké doručenky ve schránce nejsou staženy
-        tmpResult = _dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSpIncommingMessages", _
+        spResult = _dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSpIncommingMessages", _
                                                          SqlParamValue.CreateParams(databoxId, serializedString), False, 60, _interOp)
 
         'Ověření funkce uložené procedury a logování chyby
-        If tmpResult.State <> SqlStmtStateEnum.OK OrElse tmpResult.Events.Count > 0 Then
-            _log.OperationEventWrite("SP:DataboxDeliveryInfoByIdsSpIncommingMessages", tmpResult)
+        If spResult.State <> SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
+            _log.OperationEventWrite("SP:DataboxDeliveryInfoByIdsSpIncommingMessages", spResult)
             'Hodnoty jsou 0 nebo chyba - je nutné vrátit chybu
-            If tmpResult.State <> SqlStmtStateEnum.OK Then
-                fex = tmpResult.Exception
+            If spResult.State <> SqlStmtStateEnum.OK Then
+                fex = spResult.Exception
                 Exit Sub
             End If
         End If
 
         Dim djl As VerifiedItemInfo
-        For Each dr() As Object In CType(tmpResult.Results(0).Data, List(Of Object()))
+        For Each dr() As Object In CType(spResult.Results(0).Data, List(Of Object()))
             ' Only rows whose first column matches an id sent in this batch are used. The second
             ' column becomes InDbTable, which is later passed unchanged to the store procedure.
             If dicRec.ContainsKey(dr(0)) Then
@@ -634,15 +634,15 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                                  result.DeliveryInfo.Signature, serializedEvents}
 
         'Ukládání doručenky do db
-        Dim tmpResult As StmtStoredProcedureResult
-        tmpResult = dbConnector.ExecuteSP("DataboxDeliveryInfoStoreSpIncommingMessage",
+        Dim spResult As StmtStoredProcedureResult
+        spResult = dbConnector.ExecuteSP("DataboxDeliveryInfoStoreSpIncommingMessage",
                                            SqlParamValue.CreateParams(dbParams), True, 60, _interOp)
 
         'Vypsání událostí
-        If tmpResult.State <> SqlStmtStateEnum.OK OrElse tmpResult.Events.Count > 0 Then
-            _log.OperationEventWrite("SP:DataboxDeliveryInfoStoreSpIncommingMessage", tmpResult)
-            If tmpResult.State <> SqlStmtStateEnum.OK Then
-                fEx = tmpResult.Exception
+        If spResult.State <> SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
+            _log.OperationEventWrite("SP:DataboxDeliveryInfoStoreSpIncommingMessage", spResult)
+            If spResult.State <> SqlStmtStateEnum.OK Then
+                fEx = spResult.Exception
                 ' Failed stores are counted here and reported as a warning when the store thread
                 ' ends.
                 _errStoreCnt = _errStoreCnt + 1

@@ -372,21 +372,21 @@ Partial Public Class IncomingDownloadMessages
         Dim l As New List(Of String)
         fex = Nothing
         Dim serializedString As String = GetSerializedStringFromRecords(records.Values.ToArray)
-        Dim r1 As DataConnector.DataConnector.Results.StmtStoredProcedureResult = _dbConnectorVerify.ExecuteSP("DataboxIncomingMessagesInfoByIdsSp",
+        Dim spResult As DataConnector.DataConnector.Results.StmtStoredProcedureResult = _dbConnectorVerify.ExecuteSP("DataboxIncomingMessagesInfoByIdsSp",
                                 DataConnector.DataConnector.SqlParamValue.CreateParams(
                                     databoxId, serializedString), False, 60, _interOp)
         ' Events are logged even when the procedure executed. Only a state other than OK
         ' stops the verification, which it does through fex.
-        If r1.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse r1.Events.Count > 0 Then
-            _log.OperationEventWrite("SP:DataboxIncomingMessagesInfoByIdsSp", r1)
-            If r1.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
-                fex = r1.Exception
+        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
+            _log.OperationEventWrite("SP:DataboxIncomingMessagesInfoByIdsSp", spResult)
+            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
+                fex = spResult.Exception
                 Return
             End If
         End If
-        If r1.Results.Count > 0 Then
+        If spResult.Results.Count > 0 Then
             Dim counter As Integer = 0
-            For Each f As Object() In CType(r1.Results(0).Data, List(Of Object()))
+            For Each f As Object() In CType(spResult.Results(0).Data, List(Of Object()))
                 counter += 1
                 Dim stat As Object
                 Dim it As VerifiedItemInfo
