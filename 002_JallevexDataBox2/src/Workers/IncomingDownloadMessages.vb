@@ -931,7 +931,7 @@ Partial Public Class IncomingDownloadMessages
     End Class
 
 #End Region
-#Region "PatrialResulting"
+#Region "PartialResulting"
     ''' <summary>
     ''' Collects the pages of received-message headers by dmID; a dmID seen twice across pages makes
     ''' Add throw. Once CallStop is called, the next page is ignored and the stop is passed back
