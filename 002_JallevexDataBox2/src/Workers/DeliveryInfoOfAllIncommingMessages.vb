@@ -103,7 +103,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
         If Not _partResult Is Nothing Then _partResult.CallStop()
         _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByUser, Nothing)
     End Sub
-    Private Sub StopByUser_Implements() Implements IOperationWorker.StopByUser
+    Private Sub IOperationWorker_StopByUser() Implements IOperationWorker.StopByUser
         StopByUser()
     End Sub
 

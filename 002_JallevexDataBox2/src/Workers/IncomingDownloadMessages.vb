@@ -109,7 +109,7 @@ Partial Public Class IncomingDownloadMessages
         If _recipientsQueue IsNot Nothing Then _recipientsQueue.CallStop()
         _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByUser, Nothing)
     End Sub
-    Private Sub StopByUser1() Implements IOperationWorker.StopByUser
+    Private Sub IOperationWorker_StopByUser() Implements IOperationWorker.StopByUser
         StopByUser()
     End Sub
     ''' <summary>
