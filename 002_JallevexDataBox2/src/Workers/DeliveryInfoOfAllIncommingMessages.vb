@@ -270,7 +270,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
             Dim toBeDownload As New List(Of VerifiedItemInfo)
             Dim records As List(Of VerifiedItemInfo) = Nothing
             Dim verifyCount As Integer
-            Dim cnt100 As Integer
+            Dim sumCount As Integer
 
             For Each itm As tRecord In lstDeliveryInfo
                 ' Stop and error are checked before each record, so a stop takes effect within one
@@ -294,8 +294,8 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                 ' A new list is created at the start of each batch, so items already added to the
                 ' result are not touched again.
                 If verifyCount = 250 Then
-                    cnt100 = cnt100 + verifyCount
-                    _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování seznamu přijatých zpráv v databázi (" & cnt100 & "/" & lstDeliveryInfo.Count & ")")
+                    sumCount = sumCount + verifyCount
+                    _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování seznamu přijatých zpráv v databázi (" & sumCount & "/" & lstDeliveryInfo.Count & ")")
                     ThrdDownloadExecuteResult(_acct.DataBoxId, records, toBeDownload, ex)
                     verifyCount = 0
                 End If
@@ -312,8 +312,8 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
             End If
 
             If verifyCount <> 0 Then
-                cnt100 = cnt100 + verifyCount
-                _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování seznamu přijatých zpráv v databázi (" & cnt100 & "/" & lstDeliveryInfo.Count & ")")
+                sumCount = sumCount + verifyCount
+                _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování seznamu přijatých zpráv v databázi (" & sumCount & "/" & lstDeliveryInfo.Count & ")")
                 ThrdDownloadExecuteResult(_acct.DataBoxId, records, toBeDownload, ex)
             End If
 

@@ -189,7 +189,7 @@ Namespace Workers
 
       Dim result As List(Of OBV.tRecord) = Nothing
       Dim ex As Exception = Nothing
-      Dim f As Integer
+      Dim actualCount As Integer
       Dim collection As List(Of VerifiedItemInfo) = Nothing
       Dim cntSum As Integer
       Dim verified As List(Of VerifiedItemInfo)
@@ -276,20 +276,20 @@ Namespace Workers
           End If
 
           ' A new list for each batch of 250.
-          If f = 0 Then collection = New List(Of VerifiedItemInfo)
+          If actualCount = 0 Then collection = New List(Of VerifiedItemInfo)
           collection.Add(New VerifiedItemInfo With {
             .DataBoxId = _acct.DataBoxId,
             .dmID = rec.dmID,
             .dmMessageStatus = rec.dmMessageStatus
           })
-          f += 1
+          actualCount += 1
           ' Records go to the stored procedure in batches of 250. For example, 600 records give
           ' two calls inside the loop (250, 250) and a final call after it for the remaining 100.
-          If f = 250 Then
-            cntSum += f
+          If actualCount = 250 Then
+            cntSum += actualCount
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Ověřování seznamu odeslaných zpráv v databázi ({cntSum}/{result.Count})")
             ThrdDownloadExecuteResult(_acct.DataBoxId, collection, verified, ex)
-            f = 0
+            actualCount = 0
           End If
         Next
 
@@ -300,8 +300,8 @@ Namespace Workers
           Return
         End If
 
-        If f <> 0 Then
-          cntSum += f
+        If actualCount <> 0 Then
+          cntSum += actualCount
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Ověřování seznamu odeslaných zpráv v databázi ({cntSum}/{result.Count})")
           ThrdDownloadExecuteResult(_acct.DataBoxId, collection, verified, ex)
         End If

@@ -224,7 +224,7 @@ Partial Public Class IncomingDownloadMessages
         Dim fEx As Exception = Nothing
         Dim cnt As Integer
         Dim recs As Dictionary(Of String, VerifiedItemInfo) = Nothing
-        Dim cn2 As Integer
+        Dim sumCount As Integer
 
         _dlvrToDownload = New Dictionary(Of String, VerifiedItemInfo)
 
@@ -305,9 +305,9 @@ Partial Public Class IncomingDownloadMessages
                         recs.Add(dat.Key, New VerifiedItemInfo With {.DataBoxId = _acct.DataBoxId, .dmID = dat.Key, .Msg = dat.Value, .VoDZ = dat.Value.dmVODZ})
                         cnt += 1
                         If cnt = 1000 Then
-                            cn2 += cnt
+                            sumCount += cnt
                             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování příchozích zpráv v databázi (" &
-                                                      CStr(cn2) & "/" & CStr(_partialResult.Result.Count) & ")")
+                                                      CStr(sumCount) & "/" & CStr(_partialResult.Result.Count) & ")")
                             ThrdDownloadExecuteResult(_acct.DataBoxId, recs, _onlyNotDownloaded, _dlvrToDownload, fEx)
                             cnt = 0
                         End If
@@ -323,9 +323,9 @@ Partial Public Class IncomingDownloadMessages
             End If
 
             If cnt <> 0 Then
-                cn2 += cnt
+                sumCount += cnt
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování příchozích zpráv v databázi (" &
-                                          CStr(cn2) & "/" & CStr(_partialResult.Result.Count) & ")")
+                                          CStr(sumCount) & "/" & CStr(_partialResult.Result.Count) & ")")
                 ThrdDownloadExecuteResult(_acct.DataBoxId, recs, _onlyNotDownloaded, _dlvrToDownload, fEx)
             End If
 
@@ -629,7 +629,7 @@ Partial Public Class IncomingDownloadMessages
         Dim cnt As Integer
         Dim item As VerifiedItemInfo
         Dim storeComplete As Boolean
-        Dim fExceptionCnt As Integer = 0
+        Dim storeCount As Integer = 0
         Dim fEx As Exception = Nothing
         Dim dbConnector As DatabaseConnector
         Dim conn As Services.Connector = Nothing
@@ -666,18 +666,18 @@ Partial Public Class IncomingDownloadMessages
                     End SyncLock
                     If item IsNot Nothing Then
                         If _callStopInternal Then Exit Do
-                        fExceptionCnt += 1
-                        _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání příchozí zprávy " & item.dmID & " (" & CStr(fExceptionCnt) & ").")
+                        storeCount += 1
+                        _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání příchozí zprávy " & item.dmID & " (" & CStr(storeCount) & ").")
                         fEx = Nothing
                         ' The ISDS connection is opened only when the first item arrives.
                         If conn Is Nothing Then conn = New Services.Connector(_acct)
                         StoreIncomingMessageToDB(item, dbConnector, conn, fEx)
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
                         If fEx IsNot Nothing Then
-                            _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Nastala chyba při ukládání příchozí zprávy " & item.dmID & " (" & CStr(fExceptionCnt) & ").")
-                            _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Nastala chyba při ukládání příchozí zprávy " & item.dmID & " (" & CStr(fExceptionCnt) & ").", fEx)
+                            _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Nastala chyba při ukládání příchozí zprávy " & item.dmID & " (" & CStr(storeCount) & ").")
+                            _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Nastala chyba při ukládání příchozí zprávy " & item.dmID & " (" & CStr(storeCount) & ").", fEx)
                         Else
-                            _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Příchozí zpráva " & item.dmID & " byla uložena (" & CStr(fExceptionCnt) & ").")
+                            _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Příchozí zpráva " & item.dmID & " byla uložena (" & CStr(storeCount) & ").")
                         End If
                     End If
                 Loop While item IsNot Nothing
