@@ -73,15 +73,15 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
     End Sub
 
     Public Sub Start(ByRef fEx As Exception) Implements IOperationWorker.Start
-        Dim tmpFromStr As String
-        If _fromDate.HasValue Then tmpFromStr = _fromDate.Value.ToString Else tmpFromStr = "---"
-        Dim tmpToStr As String
-        If _toDate.HasValue Then tmpToStr = _toDate.Value.ToString Else tmpToStr = "---"
+        Dim fromDateStr As String
+        If _fromDate.HasValue Then fromDateStr = _fromDate.Value.ToString Else fromDateStr = "---"
+        Dim toDateStr As String
+        If _toDate.HasValue Then toDateStr = _toDate.Value.ToString Else toDateStr = "---"
 
         _log = OperationLog.CreateLog(_interOp.Core, "DeliveryInfoOfAllIncommingMessages")
         ' If the log cannot be opened, no thread is started, and the log's exception is returned
         ' through fEx.
-        If Not _log.WriteBegin("DataBoxId: " & _acct.DataBoxId & " Od: " & tmpFromStr & " Do: " & tmpToStr) Then
+        If Not _log.WriteBegin("DataBoxId: " & _acct.DataBoxId & " Od: " & fromDateStr & " Do: " & toDateStr) Then
             fEx = _log.LogException
             Exit Sub
         End If
@@ -173,10 +173,10 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                 _log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
             End If
 
-        Catch sex As Exception
+        Catch fex As Exception
             _opMessage = "Selhalo zpracování doručenek příchozích zpráv."
-            _opException = sex
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, sex)
+            _opException = fex
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, fex)
 
         Finally
             _log.WriteEnd(_opMessage)
@@ -188,20 +188,20 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
         Try
 
             Dim ex As Exception = Nothing
-            Dim ccon As Connector = Nothing
+            Dim conn As Connector = Nothing
             Dim lstDeliveryInfo As List(Of tRecord) = Nothing
             If Not _callStopInternal Then
                 'Stahování seznamu přijatých zpráv z ISDS
-                ccon = New Connector(_acct)
+                conn = New Connector(_acct)
 
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Stahování seznamu přijatých zpráv ze systému Contoso pro DS " & _acct.Owner)
                 ' The list and its error are read from _partResult once this call returns.
-                Operations.Info_GetListOfReceivedMessages(ccon, _partResult, _fromDate, _toDate, _organizationUnitNumber, _messageStatus)
+                Operations.Info_GetListOfReceivedMessages(conn, _partResult, _fromDate, _toDate, _organizationUnitNumber, _messageStatus)
                 Try
-                    If Not ccon Is Nothing Then ccon.Close()
+                    If Not conn Is Nothing Then conn.Close()
                 Catch lex As Exception
                 Finally
-                    ccon = Nothing
+                    conn = Nothing
                 End Try
                 ' After a user stop during the list download, neither verification nor downloading
                 ' takes place.
@@ -398,24 +398,24 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
             End If
         End If
 
-        Dim djl As VerifiedItemInfo
+        Dim verifiedItem As VerifiedItemInfo
         For Each dr() As Object In CType(spResult.Results(0).Data, List(Of Object()))
             ' Only rows whose first column matches an id sent in this batch are used. The second
             ' column becomes InDbTable, which is later passed unchanged to the store procedure.
             If dicRec.ContainsKey(dr(0)) Then
-                djl = dicRec(dr(0))
+                verifiedItem = dicRec(dr(0))
                 _infoByIdSpCount += 1
-                djl.InDbTable = dr(1)
-                result.Add(djl)
+                verifiedItem.InDbTable = dr(1)
+                result.Add(verifiedItem)
             End If
         Next dr
     End Sub
 
     Friend Shared Function GetSerializedStringFromRecords(records As List(Of VerifiedItemInfo)) As String
-        Dim sz As New Text.StringBuilder()
-        Dim b As Boolean
+        Dim sb As New Text.StringBuilder()
+        Dim first As Boolean
         For Each itm As VerifiedItemInfo In records
-            If Not b Then b = True Else sz.Append(";")
+            If Not first Then first = True Else sb.Append(";")
             Dim msgStatus As Integer = itm.dmMessageStatus
             ' Status 10 is sent as 0 because, for receipts and status, it does not count as equal
             ' to 9. The string status is converted to Integer implicitly, so a non-numeric status
@@ -424,19 +424,19 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
             ' Each item is its dmID followed directly by its status digits, with items separated
             ' by ";". For example, id "123" with status 4 and id "456" with status 10 give
             ' "1234;4560".
-            sz.Append(itm.dmID).Append(msgStatus.ToString)
+            sb.Append(itm.dmID).Append(msgStatus.ToString)
         Next itm
-        Return sz.ToString
+        Return sb.ToString
     End Function
 
     Private Sub ThrdDownloadDelivery()
-        Dim ccon As Connector = Nothing
+        Dim conn As Connector = Nothing
         Dim ex As Exception = Nothing
         Dim infoRaw As DeliveryInfo
         Dim cntTotal As Integer = _dlvrToDownload.Count
         Dim cnt As Integer = 0
         Try
-            ccon = New Connector(_acct)
+            conn = New Connector(_acct)
 
             For Each itm As VerifiedItemInfo In _dlvrToDownload
                 ' A user stop ends downloading, and the receipts not yet downloaded are skipped.
@@ -450,7 +450,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Stahování doručenky (" & CStr(cnt) & "/" & CStr(cntTotal) & ")")
                 ' A failure on one receipt is logged and skipped, and the remaining receipts
                 ' continue. It does not change _opState.
-                infoRaw = Operations.Info_GetDeliveryInfo(ccon, itm.dmID, True, ex)
+                infoRaw = Operations.Info_GetDeliveryInfo(conn, itm.dmID, True, ex)
                 If Not ex Is Nothing Then
                     _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Doručenka " & itm.dmID, ex)
                     ' A failed download never reaches the store thread, so both steps are added
@@ -474,23 +474,23 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
             If Not _callStop Then _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Bylo staženo " & cnt & " doručenek.")
             _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bylo staženo " & cnt & " doručenek.", Nothing)
 
-            If Not ccon Is Nothing Then ccon.Close()
-        Catch sex As Exception
-            If Not ccon Is Nothing Then
+            If Not conn Is Nothing Then conn.Close()
+        Catch fex As Exception
+            If Not conn Is Nothing Then
                 Try
-                    ccon.Close()
+                    conn.Close()
                 Catch ex2 As Exception
                     'Uzavření bez výsledku.
                 End Try
             End If
             _opMessage = "Selhalo stahování doručenek příchozích zpráv."
-            _opException = sex
+            _opException = fex
             _opState = False
             _callStopInternal = True
             ' The store thread may wait on its queue; completion wakes it to see the stop.
             ThrdStoreResultComplete()
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo stahování doručenek příchozích zpráv.")
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo stahování doručenek příchozích zpráv.", sex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo stahování doručenek příchozích zpráv.", fex)
         Finally
             _thrdDownloadDeliveryARE.Set()
         End Try
@@ -519,9 +519,9 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
         Dim isDownloadComplete As Boolean
         Dim cnt As Integer = 0
         Dim ex As Exception = Nothing
-        Dim dbCntor As New DatabaseConnector(_interOp.Core)
+        Dim dbConnector As New DatabaseConnector(_interOp.Core)
 
-        dbCntor.Connect(ex)
+        dbConnector.Connect(ex)
         If Not ex Is Nothing Then
             _opMessage = "Selhalo připojení k databázi."
             _opException = ex
@@ -563,7 +563,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                         cnt = cnt + 1
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání doručenky ke zprávě " & item.MsgId & " (" & cnt & ").")
                         ex = Nothing
-                        StoreDeliveryInfoToDB(item, dbCntor, ex)
+                        StoreDeliveryInfoToDB(item, dbConnector, ex)
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
                         If Not ex Is Nothing Then
                             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Nastala chyba při ukládání doručenky ke zprávě " & item.MsgId & " (" & cnt & ").")
@@ -577,9 +577,9 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                 If _callStopInternal Then Exit Do
             Loop Until queueCount <= 0 And isDownloadComplete
 
-            If Not dbCntor Is Nothing Then
+            If Not dbConnector Is Nothing Then
                 Try
-                    dbCntor.Close()
+                    dbConnector.Close()
                 Catch iex As Exception
                     'Uzavření bez výsledku
                 End Try
@@ -601,20 +601,20 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
                 _log.OperationEventWrite(LoggerMsgTypeEnum.Warning, _opMessage, Nothing)
             End If
 
-        Catch sex As Exception
-            If Not dbCntor Is Nothing Then
+        Catch fex As Exception
+            If Not dbConnector Is Nothing Then
                 Try
-                    dbCntor.Close()
+                    dbConnector.Close()
                 Catch ex3 As Exception
                     'Uzavření bez výsledku.
                 End Try
             End If
             _opMessage = "Selhalo ukládání doručenek příchozích zpráv."
-            _opException = sex
+            _opException = fex
             _opState = False
             _callStopInternal = True
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo ukládání doručenek příchozích zpráv.")
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo ukládání doručenek příchozích zpráv.", sex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo ukládání doručenek příchozích zpráv.", fex)
         Finally
             _thrdStoreDeliveryARE.Set()
         End Try
