@@ -30,7 +30,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
     Private _affectedRows As Integer              'Počet ovlivněných řádků při ukládání
 
     Private _errStoreCnt As Integer               'Počet nepovedených uložení doručenek do databáze
-    Private _partResult As ListOfSentMessagesPartialResult 'Dílčí výsledek stahování seznamu zpráv
+    Private _partResult As ListOfReceivedMessagesPartialResult 'Dílčí výsledek stahování seznamu zpráv
     Private _infoByIdSpCount As Integer
 
     Private _fromDate As Date?
@@ -112,7 +112,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
 
             Dim ex As Exception = Nothing
 
-            _partResult = New ListOfSentMessagesPartialResult(_interOp)
+            _partResult = New ListOfReceivedMessagesPartialResult(_interOp)
             _thrdDownloadARE = New ManualResetEvent(False)
             _thrdDownload = New Thread(AddressOf ThrdDownloadInfo)
             _thrdDownload.Name = "DeliveryInfoOfAllIncommingMessages_ISDSDownloadInfo_VerifyDB"
@@ -664,7 +664,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
         Public Property InDbTable As String
     End Class
 
-    Public Class ListOfSentMessagesPartialResult
+    Public Class ListOfReceivedMessagesPartialResult
         Implements IListOfMessagesPartialResult
 
         Private _stopCalled As Boolean
