@@ -265,7 +265,7 @@ Partial Public Class DeliveryInfoOfChanges
             End If
 
             Dim records As List(Of VerifiedItemInfo) = Nothing
-            Dim result2Info As New List(Of VerifiedItemInfo)
+            Dim verified As New List(Of VerifiedItemInfo)
             Dim actualCount As Integer = 0
             Dim sumCount As Integer = 0
             ' Changes are checked against the database in batches of 1000. A new list is started
@@ -290,7 +290,7 @@ Partial Public Class DeliveryInfoOfChanges
                 If actualCount = 1000 Then
                     sumCount += actualCount
                     Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování doručenek v databázi (" & CStr(sumCount) & "/" & CStr(changes.Count) & ")")
-                    ThrdDownloadExecuteResult(Me._acct.DataBoxId, records, result2Info, ex)
+                    ThrdDownloadExecuteResult(Me._acct.DataBoxId, records, verified, ex)
                     actualCount = 0
                 End If
             Next
@@ -309,7 +309,7 @@ Partial Public Class DeliveryInfoOfChanges
             If actualCount <> 0 Then
                 sumCount += actualCount
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování doručenek v databázi (" & CStr(sumCount) & "/" & CStr(changes.Count) & ")")
-                ThrdDownloadExecuteResult(Me._acct.DataBoxId, records, result2Info, ex)
+                ThrdDownloadExecuteResult(Me._acct.DataBoxId, records, verified, ex)
             End If
 
             If Me._callStopInternal Or ex IsNot Nothing Then
@@ -323,15 +323,15 @@ Partial Public Class DeliveryInfoOfChanges
 
             ' Only dmIDs returned by the stored procedure become download candidates. An empty
             ' result means every stored receipt is current.
-            If result2Info.Count = 0 Then
+            If verified.Count = 0 Then
                 Me._opMessage = "Není zapotřebí stahovat doručenky. Doručenky za zadané období jsou aktuální."
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, Me._opMessage)
                 Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, Me._opMessage, Nothing)
                 Me._nothingToDo = True
             Else
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Bude staženo " & CStr(Me._infoByIdSpCount) & " doručenek.")
-                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bude staženo " & CStr(result2Info.Count) & " doručenek.", Nothing)
-                Me._dlvrToDownload = result2Info
+                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bude staženo " & CStr(verified.Count) & " doručenek.", Nothing)
+                Me._dlvrToDownload = verified
             End If
 
         Catch ex As Exception
@@ -367,7 +367,7 @@ Partial Public Class DeliveryInfoOfChanges
             recordsDict.Add(item.dmID, item)
         Next
         Dim serializedString As String = GetSerializedStringFromRecords(records)
-        Dim result2Info As VerifiedItemInfo
+        Dim verifiedItem As VerifiedItemInfo
         Dim spResult As DataConnector.DataConnector.Results.StmtStoredProcedureResult = Me._dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSp", DataConnector.DataConnector.SqlParamValue.CreateParams(databoxId, serializedString), False, 60, Me._interOp)
         ' Events are logged even when the procedure completes. Only a state other than OK
         ' fails the batch.
@@ -383,10 +383,10 @@ Partial Public Class DeliveryInfoOfChanges
             ' skipped. Column 1 is kept as InDbTable and later passed to the store procedure.
             For Each row In CType(spResult.Results(0).Data, List(Of Object()))
                 If recordsDict.ContainsKey(CStr(row(0))) Then
-                    result2Info = recordsDict(CStr(row(0)))
+                    verifiedItem = recordsDict(CStr(row(0)))
                     Me._infoByIdSpCount += 1
-                    result2Info.InDbTable = CStr(row(1))
-                    result.Add(result2Info)
+                    verifiedItem.InDbTable = CStr(row(1))
+                    result.Add(verifiedItem)
                 End If
             Next
         End If
