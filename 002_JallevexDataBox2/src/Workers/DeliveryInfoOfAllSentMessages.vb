@@ -1,4 +1,4 @@
-Imports OBV = Jallevex.DataBox2.Services.ISDSServices.WSDM_Info
+Imports WSDM_Info = Jallevex.DataBox2.Services.ISDSServices.WSDM_Info
 Imports DC = DataConnector.DataConnector
 
 Namespace Workers
@@ -185,29 +185,29 @@ Namespace Workers
 
 
     Private Sub ThrdDownloadInfo()
-      Dim cl As Services.Connector = Nothing
+      Dim conn As Services.Connector = Nothing
 
-      Dim result As List(Of OBV.tRecord) = Nothing
+      Dim result As List(Of WSDM_Info.tRecord) = Nothing
       Dim ex As Exception = Nothing
       Dim actualCount As Integer
       Dim collection As List(Of VerifiedItemInfo) = Nothing
       Dim cntSum As Integer
       Dim verified As List(Of VerifiedItemInfo)
-      Dim exTmp As Exception
+      Dim closeEx As Exception
 
       Try
         If Not _callStopInternal Then
-          cl = New Services.Connector(_acct)
+          conn = New Services.Connector(_acct)
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Stahování seznamu odeslaných zpráv ze schránky {_acct.Owner}")
 
-          Services.Operations.Info_GetListOfSentMessages(cl, _partResult, _fromDate, _toDate)
+          Services.Operations.Info_GetListOfSentMessages(conn, _partResult, _fromDate, _toDate)
 
           Try
-            If cl IsNot Nothing Then cl.Close()
-          Catch exTmp2 As Exception
-            exTmp = exTmp2
+            If conn IsNot Nothing Then conn.Close()
+          Catch ex2 As Exception
+            closeEx = ex2
           Finally
-            cl = Nothing
+            conn = Nothing
           End Try
 
           ' A user stop during the list download skips the database check.
@@ -266,7 +266,7 @@ Namespace Workers
         End If
 
         verified = New List(Of VerifiedItemInfo)
-        For Each rec As OBV.tRecord In result
+        For Each rec As WSDM_Info.tRecord In result
           ' ex is set by a failed batch, so the loop stops at the next record.
           If _callStopInternal Or ex IsNot Nothing Then
             If _dbConnectorVerify IsNot Nothing Then _dbConnectorVerify.Close()
@@ -400,20 +400,20 @@ Namespace Workers
     Friend Shared Function GetSerializedStringFromRecords(records As List(Of VerifiedItemInfo)) As String
       Dim sb As New System.Text.StringBuilder
       Dim first As Boolean
-      Dim newSt As Integer
+      Dim msgStatus As Integer
 
       For Each recordInfo As VerifiedItemInfo In records
         If Not first Then first = True Else sb.Append(";")
         ' dmMessageStatus is a string; implicit conversion to Integer throws if it is not numeric.
-        newSt = recordInfo.dmMessageStatus
-        If newSt = 10 Then newSt = 0
-        sb.Append(recordInfo.dmID).Append(newSt.ToString)
+        msgStatus = recordInfo.dmMessageStatus
+        If msgStatus = 10 Then msgStatus = 0
+        sb.Append(recordInfo.dmID).Append(msgStatus.ToString)
       Next
       Return sb.ToString
     End Function
 
     Private Sub ThrdDownloadDelivery()
-      Dim cl As Services.Connector = Nothing
+      Dim conn As Services.Connector = Nothing
 
       Dim all As Integer = _dlvrToDownload.Count
       Dim i As Integer = 0
@@ -422,7 +422,7 @@ Namespace Workers
       Dim ex As Exception = Nothing
 
       Try
-        cl = New Services.Connector(_acct)
+        conn = New Services.Connector(_acct)
 
         For Each row In _dlvrToDownload
 
@@ -433,7 +433,7 @@ Namespace Workers
           i += 1
 
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Stahování doručenky ({i}/{all})")
-          deliveryInfo = Services.Operations.Info_GetDeliveryInfo(cl, row.dmID, True, ex)
+          deliveryInfo = Services.Operations.Info_GetDeliveryInfo(conn, row.dmID, True, ex)
 
           ' A failed download adds both progress steps at once because nothing will be stored for
           ' it, so the bar still reaches Count*2.
@@ -457,11 +457,11 @@ Namespace Workers
         If Not _callStop Then _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Bylo staženo {i} doručenek.")
         _log.OperationEventWrite(LoggerMsgTypeEnum.Info, $"Bylo staženo {i} doručenek.", Nothing)
 
-        If cl IsNot Nothing Then cl.Close()
+        If conn IsNot Nothing Then conn.Close()
       Catch fex As Exception
-        If cl IsNot Nothing Then
+        If conn IsNot Nothing Then
           Try
-            cl.Close()
+            conn.Close()
           Catch exx As Exception
           End Try
         End If
@@ -668,8 +668,8 @@ Namespace Workers
         _interOp = interOp
       End Sub
 
-      Private _lst As New List(Of OBV.tRecord)
-      Public ReadOnly Property Result As List(Of OBV.tRecord)
+      Private _lst As New List(Of WSDM_Info.tRecord)
+      Public ReadOnly Property Result As List(Of WSDM_Info.tRecord)
         Get
           Return _lst
         End Get
@@ -700,7 +700,7 @@ Namespace Workers
         _stopCalled = True
       End Sub
 
-      Private Sub ListOfMessagesPartialResult_PartDownloaded(dataBoxId As String, list As OBV.tListOfMessOutput, countSum As Integer, ByRef isStopCommand As Boolean) Implements Services.IListOfMessagesPartialResult.PartDownloaded
+      Private Sub ListOfMessagesPartialResult_PartDownloaded(dataBoxId As String, list As WSDM_Info.tListOfMessOutput, countSum As Integer, ByRef isStopCommand As Boolean) Implements Services.IListOfMessagesPartialResult.PartDownloaded
         If _stopCalled Then
           ' Returning isStopCommand = True asks the downloader to stop; parts that come after a
           ' stop are not added.
