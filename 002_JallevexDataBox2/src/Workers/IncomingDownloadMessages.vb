@@ -386,36 +386,36 @@ Partial Public Class IncomingDownloadMessages
         End If
         If spResult.Results.Count > 0 Then
             Dim counter As Integer = 0
-            For Each f As Object() In CType(spResult.Results(0).Data, List(Of Object()))
+            For Each row As Object() In CType(spResult.Results(0).Data, List(Of Object()))
                 counter += 1
                 Dim stat As Object
-                Dim it As VerifiedItemInfo
+                Dim item As VerifiedItemInfo
                 Dim typ As String
                 Dim klientExists As Boolean
                 Dim done As Boolean
                 done = False
-                stat = f(1)
-                it = records(CStr(f(0)))
-                typ = CStr(f(2))
+                stat = row(1)
+                item = records(CStr(row(0)))
+                typ = CStr(row(2))
                 ' The client counts as known only when column 4 is not null; column 3 is read only
                 ' in that case.
-                If f(4) Is Nothing OrElse IsDBNull(f(4)) Then
+                If row(4) Is Nothing OrElse IsDBNull(row(4)) Then
                     klientExists = False
                 Else
-                    it.IdKlient = CType(f(3), Integer?)
-                    it.IdKlientAdr = CType(f(4), Integer?)
+                    item.IdKlient = CType(row(3), Integer?)
+                    item.IdKlientAdr = CType(row(4), Integer?)
                     klientExists = True
                 End If
                 ' A null status means the message is not yet stored, so it is always downloaded. A
                 ' stored message is downloaded again only when onlyNotDownloaded is False.
                 If stat Is Nothing OrElse IsDBNull(stat) Then
-                    it.Stat = Nothing
-                    result.Add(CStr(f(0)), it)
+                    item.Stat = Nothing
+                    result.Add(CStr(row(0)), item)
                     done = True
                 Else
                     If onlyNotDownloaded = False Then
-                        it.Stat = CType(stat, Byte?)
-                        result.Add(CStr(f(0)), it)
+                        item.Stat = CType(stat, Byte?)
+                        result.Add(CStr(row(0)), item)
                         done = True
                     End If
                 End If
@@ -424,10 +424,10 @@ Partial Public Class IncomingDownloadMessages
                 ' applies to all of its messages.
                 If done Then
                     If klientExists = False Then
-                        If _unknownSenders.ContainsKey(it.Msg.dbIDSender) = False Then
-                            _unknownSenders.Add(it.Msg.dbIDSender, New RecipientInfo(it, it.Msg.dbIDSender, it.Msg.dmSender, it.Msg.dmSenderAddress))
+                        If _unknownSenders.ContainsKey(item.Msg.dbIDSender) = False Then
+                            _unknownSenders.Add(item.Msg.dbIDSender, New RecipientInfo(item, item.Msg.dbIDSender, item.Msg.dmSender, item.Msg.dmSenderAddress))
                         Else
-                            _unknownSenders(it.Msg.dbIDSender).Messages.Add(it)
+                            _unknownSenders(item.Msg.dbIDSender).Messages.Add(item)
                         End If
                     End If
                 End If
@@ -442,20 +442,20 @@ Partial Public Class IncomingDownloadMessages
     ''' </summary>
     Private Sub ThrdSendersDownload()
         Dim fex As Exception = Nothing
-        Dim cn As Services.Connector
+        Dim conn As Services.Connector
         Dim found As List(Of Services.ISDSServices.WSDB_Search.tDbOwnerInfoExt)
         Dim dbInfo As Services.ISDSServices.WSDB_Search.tDbOwnerInfoExt
         Dim cnt As Integer
         Dim total As Integer = _unknownSenders.Count
         Try
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Připojování k ISDS")
-            cn = New Services.Connector(_acct)
+            conn = New Services.Connector(_acct)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Dohledávání odesilatelů (" & CStr(total) & ")")
             _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Dohledávání odesilatelů (" & CStr(total) & ")", Nothing)
             If Not _callStop Then
                 For Each rec As RecipientInfo In _unknownSenders.Values
                     Try
-                        found = Operations.Search_FindDataBox(cn, rec.SenderId, fex)
+                        found = Operations.Search_FindDataBox(conn, rec.SenderId, fex)
                         If fex Is Nothing Then
                             If found Is Nothing OrElse found.Count < 1 Then
                                 rec.DownloadState = RecipientInfo.DownloadStateEnum.NotFound
@@ -504,7 +504,7 @@ Partial Public Class IncomingDownloadMessages
                 _interOp.WorkerSetMessage(5, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Dohledávání odesilatelů bylo přerušeno.")
             End If
             Try
-                If cn IsNot Nothing Then cn.Close()
+                If conn IsNot Nothing Then conn.Close()
             Catch ex As Exception
             End Try
         Catch ex As Exception
@@ -766,7 +766,7 @@ Partial Public Class IncomingDownloadMessages
             End If
 
             Dim batch As DataConnector.DataConnector.Batches.Batch
-            Dim resb As DataConnector.DataConnector.Batches.SessionBatchState
+            Dim batchState As DataConnector.DataConnector.Batches.SessionBatchState
             batch = dbConnector.CreateBatch(True, "dimMsgId", "difSeq")
             ' #incomingFiles is a session temporary table. If it remains from an earlier message
             ' in the same session, its rows are deleted so the store procedure sees only this
@@ -791,39 +791,39 @@ Partial Public Class IncomingDownloadMessages
 
             With result.IncomingMessage.ReturnedMessage
                 With .dmDm
-                    Dim stw As New List(Of String)(If(.dmFiles Is Nothing, 0, .dmFiles.Length))
+                    Dim fileNames As New List(Of String)(If(.dmFiles Is Nothing, 0, .dmFiles.Length))
                     If .dmFiles IsNot Nothing Then
                         For Each fil As Services.ISDSServices.WSDM_Operations.tFilesArrayDmFile In result.IncomingMessage.ReturnedMessage.dmDm.dmFiles
                             ' A duplicate description gets a suffix that counts the earlier files
                             ' with the same original name, so three files named "a.pdf" become
-                            ' "a.pdf", "a_1.pdf" and "a_2.pdf". stw keeps the original names, so
+                            ' "a.pdf", "a_1.pdf" and "a_2.pdf". fileNames keeps the original names, so
                             ' the count does not depend on earlier renames.
-                            Dim c1 As Integer = stw.Where(Function(x) x = fil.dmFileDescr).Count
-                            stw.Add(fil.dmFileDescr)
-                            If c1 > 0 Then
-                                fil.dmFileDescr = IO.Path.GetFileNameWithoutExtension(fil.dmFileDescr) & "_" & c1.ToString & IO.Path.GetExtension(fil.dmFileDescr)
+                            Dim sameNameCount As Integer = fileNames.Where(Function(x) x = fil.dmFileDescr).Count
+                            fileNames.Add(fil.dmFileDescr)
+                            If sameNameCount > 0 Then
+                                fil.dmFileDescr = IO.Path.GetFileNameWithoutExtension(fil.dmFileDescr) & "_" & sameNameCount.ToString & IO.Path.GetExtension(fil.dmFileDescr)
                             End If
-                            Dim uf As String = Nothing
-                            Dim ob As Integer = 0
+                            Dim xmlItem As String = Nothing
+                            Dim orgSize As Integer = 0
                             Dim content As Byte() = Nothing
-                            Dim state2 As ZfoPackStateEnum
+                            Dim fileState As ZfoPackStateEnum
                             Dim name As String
                             Dim jeXml As Boolean
                             If TypeOf fil.Item Is Byte() Then
-                                ob = CType(fil.Item, Byte()).Length
-                                content = Fncs.Compress(CType(fil.Item, Byte()), 0, ob)
-                                If content.Length >= ob Then
-                                    state2 = ZfoPackStateEnum.BinaryNotPacked
+                                orgSize = CType(fil.Item, Byte()).Length
+                                content = Fncs.Compress(CType(fil.Item, Byte()), 0, orgSize)
+                                If content.Length >= orgSize Then
+                                    fileState = ZfoPackStateEnum.BinaryNotPacked
                                     content = CType(fil.Item, Byte())
                                     name = fil.dmFileDescr
                                 Else
-                                    state2 = ZfoPackStateEnum.BinaryPacked
+                                    fileState = ZfoPackStateEnum.BinaryPacked
                                     name = fil.dmFileDescr & ".zip"
                                 End If
                                 jeXml = False
                             Else
-                                uf = CType(fil.Item, Xml.XmlElement).OuterXml
-                                state2 = ZfoPackStateEnum.XML
+                                xmlItem = CType(fil.Item, Xml.XmlElement).OuterXml
+                                fileState = ZfoPackStateEnum.XML
                                 content = Nothing
                                 jeXml = True
                             End If
@@ -835,9 +835,9 @@ Partial Public Class IncomingDownloadMessages
                                                 New DataConnector.DataConnector.SqlParam("MimeType", fil.dmMimeType),
                                                 New DataConnector.DataConnector.SqlParam("UpFileGuid", fil.dmUpFileGuid),
                                                 New DataConnector.DataConnector.SqlParam("BinaryItem", content),
-                                                New DataConnector.DataConnector.SqlParam("XmlItem", uf),
-                                                New DataConnector.DataConnector.SqlParam("FileState", CByte(state2)),
-                                                New DataConnector.DataConnector.SqlParam("FileOrgSize", ob),
+                                                New DataConnector.DataConnector.SqlParam("XmlItem", xmlItem),
+                                                New DataConnector.DataConnector.SqlParam("FileState", CByte(fileState)),
+                                                New DataConnector.DataConnector.SqlParam("FileOrgSize", orgSize),
                                                 New DataConnector.DataConnector.SqlParam("JeXML", jeXml)}, 60)
                         Next
                     End If
@@ -901,12 +901,12 @@ Partial Public Class IncomingDownloadMessages
             End With
             ' The success and failure counts are changed only by the store thread; ThrdWork reads
             ' _affectedRows after waiting for it.
-            resb = batch.ExecuteBatch
+            batchState = batch.ExecuteBatch
             batch.Close()
-            If resb.State = DataConnector.DataConnector.SqlStmtStateEnum.OK Then
+            If batchState.State = DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 _affectedRows += 1
             Else
-                fEx = resb.StateException
+                fEx = batchState.StateException
                 _errStoreCnt += 1
             End If
         End With
@@ -1171,8 +1171,8 @@ Partial Public Class IncomingDownloadMessages
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Odesilatelé: Ověřování bylo dokončeno.")
                 End If
             Catch ex As Exception
-                Dim lg As OperationLog = OperationLog.CreateLog(_interOp.Core, "IncommingDownloadMessages")
-                lg.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo zpracování odesílatelů.", ex)
+                Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "IncommingDownloadMessages")
+                logger.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo zpracování odesílatelů.", ex)
             Finally
                 Try
                     If _dbConnector IsNot Nothing Then _dbConnector.Close()
@@ -1190,7 +1190,7 @@ Partial Public Class IncomingDownloadMessages
             End Try
         End Sub
         Private Sub ExecuteResult(result As RecipientInfo)
-            Dim sp As DataConnector.DataConnector.Results.StmtStoredProcedureResult
+            Dim stmRes As DataConnector.DataConnector.Results.StmtStoredProcedureResult
             Dim param() As Object
             Dim fex As Exception = Nothing
             Select Case result.DownloadState
@@ -1203,26 +1203,26 @@ Partial Public Class IncomingDownloadMessages
                     result.GetResult(DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.RecipientNotOnISMatch)
                     result.Close()
                 Case RecipientInfo.DownloadStateEnum.Ok
-                    Dim typ As Byte
+                    Dim klientType As Byte
                     ' A box type containing "FO" is passed as type 2, and every other value as
                     ' type 1.
-                    If result.DbType.Contains("FO") Then typ = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.OneMatch Else typ = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.UnsupportedIsdsDbType
-                    If typ = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.UnsupportedIsdsDbType Or typ = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.OneMatch Then
+                    If result.DbType.Contains("FO") Then klientType = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.OneMatch Else klientType = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.UnsupportedIsdsDbType
+                    If klientType = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.UnsupportedIsdsDbType Or klientType = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.OneMatch Then
                         If _dbConnector.IsConnected = False Then _dbConnector.Connect(fex)
-                        param = {result.SenderId, typ, result.IC, result.Person_FirstName, result.Person_LastName, result.Birth_Date,
+                        param = {result.SenderId, klientType, result.IC, result.Person_FirstName, result.Person_LastName, result.Birth_Date,
                                      result.Sender, result.SenderAddress, result.DbType, Nothing, Nothing, Nothing, Nothing}
-                        sp = _dbConnector.ExecuteSP("DataboxKlientCreateIfNotFoundSp",
+                        stmRes = _dbConnector.ExecuteSP("DataboxKlientCreateIfNotFoundSp",
                                 DataConnector.DataConnector.SqlParamValue.CreateParams(param), True, 60, _interOp)
                         ' Output parameters 0, 1 and 2 are the client id, the address id and the
                         ' state. For state 4, the messages keep no client ids and record only 4 as
                         ' their found type.
-                        Dim stat As Byte = CByte(sp.ReturnedParams(2).Value)
-                        Dim klid As Integer = CInt(sp.ReturnedParams(0).Value)
-                        Dim adrid As Integer = CInt(sp.ReturnedParams(1).Value)
-                        If stat <> DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.RecipientNotOnISNoDbMatch Then
-                            result.GetResult(klid, adrid, stat)
+                        Dim foundType As Byte = CByte(stmRes.ReturnedParams(2).Value)
+                        Dim klientId As Integer = CInt(stmRes.ReturnedParams(0).Value)
+                        Dim klientAdrId As Integer = CInt(stmRes.ReturnedParams(1).Value)
+                        If foundType <> DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.RecipientNotOnISNoDbMatch Then
+                            result.GetResult(klientId, klientAdrId, foundType)
                         Else
-                            result.GetResult(stat)
+                            result.GetResult(foundType)
                         End If
                         result.Close()
                     Else
