@@ -21,16 +21,16 @@ Namespace Workers
 
         Public Sub New(interOp As InterOpObject, dataBoxId As String)
             _interOp = interOp
-            Dim tmp As Exception = Nothing
+            Dim lookupEx As Exception = Nothing
             Try
                 ' Any failure of the lookup, including no enabled account for the id, is turned
                 ' into an ArgumentException. A Nothing id is shown as empty text.
                 _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds({dataBoxId}).ToArray()(0)
             Catch ex As Exception
-                tmp = ex
+                lookupEx = ex
             End Try
 
-            If Not tmp Is Nothing Then
+            If Not lookupEx Is Nothing Then
                 Dim id As String = ""
                 If Not dataBoxId Is Nothing Then id = dataBoxId
                 Throw New ArgumentException($"DataBoxId {id} nebyl nalezen.")
@@ -71,7 +71,7 @@ Namespace Workers
         End Sub
 
         Private Sub ThrdWork()
-            Dim tmp As Exception = Nothing
+            Dim connectEx As Exception = Nothing
             Dim ct As Integer = 0
             Dim connector As Services.Connector = Nothing
             Dim dbConnector As DatabaseConnector = Nothing
@@ -79,9 +79,9 @@ Namespace Workers
             Try
                 dbConnector = New DatabaseConnector(_interOp.Core)
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Připojování k databázi")
-                dbConnector.Connect(tmp)
-                If Not tmp Is Nothing Then
-                    FinishWithException(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi", tmp)
+                dbConnector.Connect(connectEx)
+                If Not connectEx Is Nothing Then
+                    FinishWithException(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi", connectEx)
                     Exit Sub
                 End If
 
@@ -216,16 +216,16 @@ Namespace Workers
         End Sub
 
         Private Sub SendAndFinalize(connector As Services.Connector, dbConnector As DatabaseConnector, msgInfo As MsgInfo)
-            Dim tmp As Exception = Nothing
+            Dim sendEx As Exception = Nothing
             Dim newMsgId As String = Nothing
             If msgInfo.Msg.dmFiles Is Nothing Then
                 Dim m As String = "Zpráva ExternalId = " & msgInfo.ExternalId & " MsgId = " & msgInfo.MsgId & " nemá žádné přílohy"
                 _log.OperationEventWrite(LoggerMsgTypeEnum.Error, m, Nothing)
-                tmp = New Exception(m)
+                sendEx = New Exception(m)
             End If
 
             Dim sumFsize As Long
-            If tmp Is Nothing Then
+            If sendEx Is Nothing Then
                 ' Only attachments whose Item is set count toward the size, an XML one with its
                 ' UTF-8 text. For example, items of 1,000, 2,000 and 500 bytes sum to 3,500, and
                 ' that total is compared with the account's limit for ordinary messages.
@@ -234,37 +234,37 @@ Namespace Workers
                 ' large-volume message only when the account has OdesilatVODZ enabled; otherwise
                 ' it fails without any call to the service.
                 If sumFsize <= connector.LimitProObycejneZpravy Then
-                    newMsgId = Operations.Operations_CreateMessage(connector, msgInfo.Msg, tmp)
+                    newMsgId = Operations.Operations_CreateMessage(connector, msgInfo.Msg, sendEx)
                 Else
                     If connector.OdesilatVODZ Then
-                        newMsgId = Operations.Operations_VODZ_CreateBigMessage(connector, msgInfo.Msg, tmp)
+                        newMsgId = Operations.Operations_VODZ_CreateBigMessage(connector, msgInfo.Msg, sendEx)
                     Else
-                        tmp = New Exception("Máte nastaveno v účtu " & connector.DataBoxId & " že nechcete oesílat velkoobjemové zprávy.")
+                        sendEx = New Exception("Máte nastaveno v účtu " & connector.DataBoxId & " že nechcete oesílat velkoobjemové zprávy.")
                     End If
                 End If
             End If
             ' On a WebException the method exits before FinalizeMessage, so no send state is
             ' written for that message. It still gets one progress step and counts in
             ' RowsAffected.
-            If Not tmp Is Nothing Then
+            If Not sendEx Is Nothing Then
                 Dim exWeb As System.Net.WebException
-                If TypeOf tmp Is System.Net.WebException Then
-                    exWeb = tmp
+                If TypeOf sendEx Is System.Net.WebException Then
+                    exWeb = sendEx
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
                     _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId}", exWeb)
                     _log.RowsAffected += 1
                     Exit Sub
                 End If
-                If TypeOf tmp Is ISDSException Then
-                    msgInfo.Ex = tmp
-                    If IsNumeric(CType(tmp, ISDSException).StatusCode) Then
-                        _log.OperationEventWrite(LoggerMsgTypeEnum.Error, CInt(CType(tmp, ISDSException).StatusCode), $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou.", tmp.Message)
+                If TypeOf sendEx Is ISDSException Then
+                    msgInfo.Ex = sendEx
+                    If IsNumeric(CType(sendEx, ISDSException).StatusCode) Then
+                        _log.OperationEventWrite(LoggerMsgTypeEnum.Error, CInt(CType(sendEx, ISDSException).StatusCode), $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou.", sendEx.Message)
                     Else
-                        _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou. SC={CType(tmp, ISDSException).StatusCode}", tmp)
+                        _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou. SC={CType(sendEx, ISDSException).StatusCode}", sendEx)
                     End If
                 Else
-                    msgInfo.Ex = tmp
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou.", tmp)
+                    msgInfo.Ex = sendEx
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou.", sendEx)
                 End If
             Else
                 msgInfo.Id = newMsgId
