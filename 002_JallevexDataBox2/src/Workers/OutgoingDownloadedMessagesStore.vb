@@ -690,17 +690,17 @@ Namespace Workers
       ''' <summary>
       ''' Not synchronised. Callers use it only before Start.
       ''' </summary>
-      Friend Sub AddResultNotSync(recipientInfo As DataObjects.OutgoingDownloadedMessage)
+      Friend Sub AddResultNotSync(message As DataObjects.OutgoingDownloadedMessage)
 
-        _queue.Enqueue(recipientInfo)
+        _queue.Enqueue(message)
 
       End Sub
 
 
-      Friend Sub AddResult(ByRef recipientInfo As DataObjects.OutgoingDownloadedMessage())
+      Friend Sub AddResult(ByRef messages As DataObjects.OutgoingDownloadedMessage())
         SyncLock _syncObj
           If Not _callStop AndAlso Not _closed Then
-            For Each rec As DataObjects.OutgoingDownloadedMessage In recipientInfo
+            For Each rec As DataObjects.OutgoingDownloadedMessage In messages
               _queue.Enqueue(rec)
             Next
 

@@ -270,12 +270,12 @@ Partial Public Class OutgoingDownloadedZfoStore
                 End Try
             End If
         End Sub
-        Friend Sub AddResult(ByRef recipientInfo As ZfoInfo)
+        Friend Sub AddResult(ByRef zfoInfo As ZfoInfo)
             'Pokusím se vložit data do fronty
             SyncLock _syncObj
                 ' Once a stop is requested or the queue is closed, new items are dropped.
                 If _callStop OrElse _closed Then Exit Sub
-                _queue.Enqueue(recipientInfo)
+                _queue.Enqueue(zfoInfo)
                 _are.Set()
             End SyncLock
         End Sub
