@@ -183,8 +183,8 @@ Namespace Workers
         conn = New Connector(_acct)
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "ISDS: Dohledávání příjemců (" & cntMax & ")")
         If Not _callStop Then
-          For Each mnfo As KeyValuePair(Of String, RecipientInfo) In _recipientsToDownloadLst
-            info = mnfo.Value
+          For Each entry As KeyValuePair(Of String, RecipientInfo) In _recipientsToDownloadLst
+            info = entry.Value
 
             Try
               ' A search failure comes back through ex, not as a thrown exception, and marks the

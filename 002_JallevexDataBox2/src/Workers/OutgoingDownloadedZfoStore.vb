@@ -308,7 +308,7 @@ Partial Public Class OutgoingDownloadedZfoStore
         Private Sub ThrdPack()
             Dim queueCount As Integer
             Dim ziObj As ZfoInfo
-            Dim isComlete As Boolean
+            Dim isComplete As Boolean
             Try
                 Do
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo3Text, "Komprimace: Čeká se na data z ISDS.")
@@ -326,7 +326,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                                 queueCount -= 1
                             End If
                             If _isDownloadComplete Then
-                                isComlete = True
+                                isComplete = True
                             End If
                         End SyncLock
                         If ziObj IsNot Nothing Then
@@ -342,7 +342,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                         End If
                     Loop Until ziObj Is Nothing
                     If _callStop Then Exit Do
-                Loop While queueCount > 0 Or Not isComlete
+                Loop While queueCount > 0 Or Not isComplete
                 If _callStop Then
                     _interOp.WorkerSetMessage(5, WorkerMessageTypeEnum.LabelInfo3Text, "Komprimace: Bylo přerušeno uživatelem.")
                 Else
@@ -459,7 +459,7 @@ Partial Public Class OutgoingDownloadedZfoStore
         End Sub
         Private Sub ThrdToDB()
             Dim zfoObj As ZfoInfo
-            Dim isComlete As Boolean
+            Dim isComplete As Boolean
             Dim queueCount As Integer
             Dim cnt As Integer = 0
             Try
@@ -479,7 +479,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                                 queueCount -= 1
                             End If
                             If _isComplete Then
-                                isComlete = True
+                                isComplete = True
                             End If
                         End SyncLock
                         If zfoObj IsNot Nothing Then
@@ -497,7 +497,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                         End If
                     Loop Until zfoObj Is Nothing
                     If _callStop Then Exit Do
-                Loop While queueCount > 0 Or Not isComlete
+                Loop While queueCount > 0 Or Not isComplete
                 If _callStop Then
                     _interOp.WorkerSetMessage(5, WorkerMessageTypeEnum.LabelInfo1Text, "Ukládání: Zápis ZFO přerušen uživatelem.")
                 Else
