@@ -71,27 +71,27 @@ Public Class Config
     ''' query must return at least one row, because row 0 is read directly.
     ''' </summary>
     Friend Shared Function LoadSettings(dbConnector As DatabaseConnector) As Config
-        Dim Rdw = CType(
+        Dim settingsRows = CType(
             dbConnector.ExecuteSelect("SELECT WS, ISDbPrefix, UseProxy, ProxyServer, ProxyUser, ProxyPwd, CertificateType, CertificateHash " +
                                        "FROM databoxSettings"), Results.StmtResult
             ).Results(0).Data
-        Dim Raw = CType(
+        Dim accountRows = CType(
             dbConnector.ExecuteSelect("SELECT DataBoxId, Owner, Disabled, IsOVM, UserName, Pwd, DoVlastnichRukou, TestDS, VoDZURL, " +
                                     "LimitProObycejneZpravy, OdesilatVODZ, AutomatickyStahovatVODZ FROM databoxAccounts"), Results.StmtResult
             ).Results(0).Data
         Dim cfg As New Config
-        cfg.WS = CType(Rdw(0)(0), String)
+        cfg.WS = CType(settingsRows(0)(0), String)
         ' IIf evaluates both branches. A DBNull column becomes Nothing.
-        cfg.ISDbPrefix = IIf(IsDBNull(Rdw(0)(1)), Nothing, Rdw(0)(1))
-        cfg.UseProxy = CType(Rdw(0)(2), Boolean)
-        cfg.ProxyServer = IIf(IsDBNull(Rdw(0)(3)), Nothing, Rdw(0)(3))
-        cfg.ProxyUser = IIf(IsDBNull(Rdw(0)(4)), Nothing, Rdw(0)(4))
+        cfg.ISDbPrefix = IIf(IsDBNull(settingsRows(0)(1)), Nothing, settingsRows(0)(1))
+        cfg.UseProxy = CType(settingsRows(0)(2), Boolean)
+        cfg.ProxyServer = IIf(IsDBNull(settingsRows(0)(3)), Nothing, settingsRows(0)(3))
+        cfg.ProxyUser = IIf(IsDBNull(settingsRows(0)(4)), Nothing, settingsRows(0)(4))
         ' IsCopy is False here, so the setter decrypts right away and fills ProxyPwd.
-        cfg.ProxyPwdCrypted = IIf(IsDBNull(Rdw(0)(5)), Nothing, Rdw(0)(5))
-        cfg.CertType = CType(Rdw(0)(6), CertificateTypeEnum)
-        cfg.CertHash = IIf(IsDBNull(Rdw(0)(7)), Nothing, Rdw(0)(7))
+        cfg.ProxyPwdCrypted = IIf(IsDBNull(settingsRows(0)(5)), Nothing, settingsRows(0)(5))
+        cfg.CertType = CType(settingsRows(0)(6), CertificateTypeEnum)
+        cfg.CertHash = IIf(IsDBNull(settingsRows(0)(7)), Nothing, settingsRows(0)(7))
 
-        For Each r In Raw
+        For Each r In accountRows
             Dim a As New ConfigAccount
             a.DataBoxId = r(0).ToString
             a.Owner = r(1).ToString
@@ -258,18 +258,18 @@ Public Class Config
     ''' Merges newConfig, then writes only the changed settings row and account rows.
     ''' </summary>
     Public Sub StoreChanges(core As Core, newConfig As Config)
-        Dim OK As Integer
+        Dim changes As Integer
         Dim fields As New List(Of String)
         Dim vals As New List(Of Object)
         Dim ex As Exception = Nothing
 
-        OK = Merge(newConfig)
+        changes = Merge(newConfig)
         ' When nothing changed, no connection is opened.
-        If OK = 0 Then Return
+        If changes = 0 Then Return
         Dim dbConnector As New DatabaseConnector(core)
         dbConnector.Connect(ex)
         If ex IsNot Nothing Then Throw ex
-        If (OK And 1) <> 0 Then
+        If (changes And 1) <> 0 Then
             dbConnector.RawUpdate("databoxSettings",
                                   New SqlParam() {
                                       New SqlParam("WS", WS),
@@ -287,7 +287,7 @@ Public Class Config
             _state = 0
         End If
 
-        If (OK And 2) <> 0 Then
+        If (changes And 2) <> 0 Then
             ' Runs backwards because Case 3 removes items from _accounts. A forward loop would
             ' skip the item after each removal.
             For i = _accounts.Count - 1 To 0 Step -1
@@ -348,7 +348,7 @@ Public Class Config
         dbConnector.Close()
         dbConnector = Nothing
 
-        If OK <> 0 Then
+        If changes <> 0 Then
             ' Pushes the stored values to the running configuration.
             ConfigRunningValues.UpdateFromConfig(Me)
         End If
