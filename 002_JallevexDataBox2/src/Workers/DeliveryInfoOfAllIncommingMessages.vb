@@ -110,8 +110,6 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
     Private Sub ThrdWork()
         Try
 
-            Dim ex As Exception = Nothing
-
             _partResult = New ListOfReceivedMessagesPartialResult(_interOp)
             _thrdDownloadARE = New ManualResetEvent(False)
             _thrdDownload = New Thread(AddressOf ThrdDownloadInfo)
@@ -622,7 +620,6 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
     End Sub
 
     Private Sub StoreDeliveryInfoToDB(result As DeliveryInfoInfo, dbConnector As DatabaseConnector, ByRef fEx As Exception)
-        Dim tmpAcct As ConfigRunningValues.ConfigRunningAccount = Nothing
         fEx = Nothing
         Dim dbParams() As Object
 

@@ -113,7 +113,6 @@ Namespace Workers
     Private Sub ThrdWork()
       Try
         Try
-          Dim ex As Exception = Nothing
           _partResult = New ListOfSentMessagesPartialResult(_interOp)
 
           _thrdDownloadARE = New Threading.ManualResetEvent(False)
@@ -609,7 +608,6 @@ Namespace Workers
     End Sub
 
     Private Sub StoreDeliveryInfoToDB(result As DeliveryInfoInfo, dbConnector As DatabaseConnector, ByRef fEx As Exception)
-      Dim st As ConfigRunningValues.ConfigRunningAccount = Nothing
       fEx = Nothing
 
       ' The events are passed to the procedure as one serialized string.

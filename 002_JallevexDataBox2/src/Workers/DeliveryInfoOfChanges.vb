@@ -104,7 +104,6 @@ Partial Public Class DeliveryInfoOfChanges
 
     Private Sub ThrdWork()
         Try
-            Dim ex As Exception = Nothing
             ' The event is created before the thread starts because ThrdDownloadInfo sets it on
             ' every exit path, including its Finally block. Without it, WaitOne below would block
             ' forever.
@@ -603,7 +602,6 @@ Partial Public Class DeliveryInfoOfChanges
     End Sub
 
     Private Sub StoreDeliveryInfoToDB(result As DeliveryInfoInfo, dbConnector As DatabaseConnector, ByRef fEx As Exception)
-        Dim cfgRunAcct As ConfigRunningValues.ConfigRunningAccount = Nothing
         fEx = Nothing
 
         Dim serializedEvents As String = Fncs.GetSerializedEvents(result.DeliveryInfo.Events)

@@ -119,7 +119,6 @@ Partial Public Class IncomingDownloadMessages
     ''' </summary>
     Private Sub ThrdWork()
         Try
-            Dim fEx As Exception = Nothing
             _thrdDownloadARE = New Threading.ManualResetEvent(False)
             _thrdDownload = New Threading.Thread(AddressOf ThrdDownloadInfo)
             _thrdDownload.Name = "IncomingMessages_ISDSDownloadInfo_VerifyDB"
@@ -369,7 +368,6 @@ Partial Public Class IncomingDownloadMessages
     ''' stored status, and columns 3 and 4 are the client and address ids.
     ''' </summary>
     Private Sub ThrdDownloadExecuteResult(databoxId As String, ByRef records As Dictionary(Of String, VerifiedItemInfo), onlyNotDownloaded As Boolean, result As Dictionary(Of String, VerifiedItemInfo), ByRef fex As Exception)
-        Dim l As New List(Of String)
         fex = Nothing
         Dim serializedString As String = GetSerializedStringFromRecords(records.Values.ToArray)
         Dim spResult As DataConnector.DataConnector.Results.StmtStoredProcedureResult = _dbConnectorVerify.ExecuteSP("DataboxIncomingMessagesInfoByIdsSp",
@@ -475,7 +473,6 @@ Partial Public Class IncomingDownloadMessages
                                     rec.DbType = ""
                                     rec.DbTypeId = -1
                                 End If
-                                Dim tx As Object = dbInfo.dbType
                                 If dbInfo.biDate.HasValue AndAlso Not String.IsNullOrEmpty(CStr(dbInfo.biDate.Value)) Then rec.Birth_Date = dbInfo.biDate
 
                                 rec.DownloadState = RecipientInfo.DownloadStateEnum.Ok
