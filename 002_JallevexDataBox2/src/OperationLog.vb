@@ -121,7 +121,7 @@ Public Class OperationLog
                                                                         New DataConnector.DataConnector.SqlParam() {
                                                                          New DataConnector.DataConnector.SqlParam("OpState", CByte(_maxLevel)),
                                                                          New DataConnector.DataConnector.SqlParam("EndMessage", [message]),
-                                                                         New DataConnector.DataConnector.SqlParam("EndTime", CDate(endDt)),
+                                                                         New DataConnector.DataConnector.SqlParam("EndTime", endDt),
                                                                          New DataConnector.DataConnector.SqlParam("UsedTime", usedTime),
                                                                          New DataConnector.DataConnector.SqlParam("RowsAffected", _affectedRows),
                                                                          New DataConnector.DataConnector.SqlParam("WarningsCount", _warningsCount),

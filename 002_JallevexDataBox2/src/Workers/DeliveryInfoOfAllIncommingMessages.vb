@@ -397,7 +397,7 @@ Partial Public Class DeliveryInfoOfAllIncommingMessages
         End If
 
         Dim verifiedItem As VerifiedItemInfo
-        For Each dr() As Object In CType(spResult.Results(0).Data, List(Of Object()))
+        For Each dr() As Object In spResult.Results(0).Data
             ' Only rows whose first column matches an id sent in this batch are used. The second
             ' column becomes InDbTable, which is later passed unchanged to the store procedure.
             If dicRec.ContainsKey(dr(0)) Then

@@ -380,7 +380,7 @@ Partial Public Class DeliveryInfoOfChanges
         If spResult.Results.Count > 0 Then
             ' Column 0 is matched back to a dmID in this batch, and rows for unknown ids are
             ' skipped. Column 1 is kept as InDbTable and later passed to the store procedure.
-            For Each row In CType(spResult.Results(0).Data, List(Of Object()))
+            For Each row In spResult.Results(0).Data
                 If recordsDict.ContainsKey(CStr(row(0))) Then
                     verifiedItem = recordsDict(CStr(row(0)))
                     Me._infoByIdSpCount += 1

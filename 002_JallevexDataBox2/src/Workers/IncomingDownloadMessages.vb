@@ -384,7 +384,7 @@ Partial Public Class IncomingDownloadMessages
         End If
         If spResult.Results.Count > 0 Then
             Dim counter As Integer = 0
-            For Each row As Object() In CType(spResult.Results(0).Data, List(Of Object()))
+            For Each row As Object() In spResult.Results(0).Data
                 counter += 1
                 Dim stat As Object
                 Dim item As VerifiedItemInfo
@@ -845,10 +845,10 @@ Partial Public Class IncomingDownloadMessages
                 ' Milliseconds are cut off so both times carry whole seconds only; for example,
                 ' 10:15:30.789 becomes 10:15:30.000.
                 If result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.HasValue Then
-                    msgAcceptanceTime = CType(result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.Value.AddMilliseconds(-1 * result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.Value.Millisecond), Date?)
+                    msgAcceptanceTime = result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.Value.AddMilliseconds(-1 * result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.Value.Millisecond)
                 End If
                 If result.IncomingMessage.ReturnedMessage.dmDeliveryTime.HasValue Then
-                    msgDeliveryTime = CType(result.IncomingMessage.ReturnedMessage.dmDeliveryTime.Value.AddMilliseconds(-1 * result.IncomingMessage.ReturnedMessage.dmDeliveryTime.Value.Millisecond), Date?)
+                    msgDeliveryTime = result.IncomingMessage.ReturnedMessage.dmDeliveryTime.Value.AddMilliseconds(-1 * result.IncomingMessage.ReturnedMessage.dmDeliveryTime.Value.Millisecond)
                 End If
                 batch.StoredProcedure("DataboxIncomingMessageStoreSp", New DataConnector.DataConnector.SqlParam() {
                                       New DataConnector.DataConnector.SqlParam("DataBoxId", _acct.DataBoxId),

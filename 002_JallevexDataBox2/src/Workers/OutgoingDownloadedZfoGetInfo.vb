@@ -130,8 +130,8 @@ Namespace Workers
 
             Dim len As Integer
             If resDataConn.Results.Count > 0 Then
-                len = CType(resDataConn.Results(0).Data, List(Of Object())).Count
-                For Each rec In CType(resDataConn.Results(0).Data, List(Of Object()))
+                len = resDataConn.Results(0).Data.Count
+                For Each rec In resDataConn.Results(0).Data
 
                     If _callStop Then Exit For
 

@@ -96,7 +96,7 @@ Namespace Workers
                     Exit Sub
                 End If
 
-                Dim ctAll As Integer = CType(result.ActiveResult.Data, Generic.List(Of Object())).Count
+                Dim ctAll As Integer = result.ActiveResult.Data.Count
                 If ctAll = 0 Then
                     FinishWithException(LoggerMsgTypeEnum.Info, "Nebyla nalezena žádná zpráva pro odeslání", Nothing)
                     If dbConnector Is Nothing = False Then dbConnector.Close() : dbConnector = Nothing
@@ -115,7 +115,7 @@ Namespace Workers
                 ' still fills its share.
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarSetMaxValue, ctAll * 3)
 
-                For Each row In CType(result.ActiveResult.Data, Generic.List(Of Object()))
+                For Each row In result.ActiveResult.Data
                     Try
                         ' The stop flag is checked before each message, so a message already being
                         ' processed is finished first.
@@ -155,7 +155,7 @@ Namespace Workers
 
                         ' The envelope result set must hold exactly one row, because
                         ' PrepareMessage reads only row 0.
-                        If CType(result.Results.Item(0).Data, Generic.List(Of Object())).Count <> 1 Then
+                        If result.Results.Item(0).Data.Count <> 1 Then
                             _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Zpráva " & result.ReturnedParams.Item(0).Value & ": Pro obálku zprávy se vrátil nesprávný počet záznamů.", Nothing)
                             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
                             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
