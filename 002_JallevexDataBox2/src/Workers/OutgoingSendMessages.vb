@@ -247,11 +247,9 @@ Namespace Workers
             ' written for that message. It still gets one progress step and counts in
             ' RowsAffected.
             If Not sendEx Is Nothing Then
-                Dim exWeb As System.Net.WebException
                 If TypeOf sendEx Is System.Net.WebException Then
-                    exWeb = sendEx
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId}", exWeb)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId}", sendEx)
                     _log.RowsAffected += 1
                     Exit Sub
                 End If
@@ -381,9 +379,8 @@ Namespace Workers
                 sendStav = 0
                 errorMessage = msgInfo.Ex.Message
                 If TypeOf msgInfo.Ex Is System.Net.WebException Then
-                    Dim exWeb As System.Net.WebException = msgInfo.Ex
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId}", exWeb)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId}", msgInfo.Ex)
                     Return
                 End If
             End If
