@@ -81,13 +81,13 @@ Partial Public Class IncomingDownloadMessages
     ''' starts.
     ''' </summary>
     Sub Start(ByRef fEx As Exception) Implements IOperationWorker.Start
-        Dim fd As String = If(_fromDate.HasValue, _fromDate.Value.ToString, "---")
-        Dim td As String = If(_toDate.HasValue, _toDate.Value.ToString, "---")
-        Dim ou As String = If(_organizationUnitNumber Is Nothing, "---", _organizationUnitNumber)
-        Dim ms As String = If(_messageStatus Is Nothing, "---", _messageStatus)
+        Dim fromDateStr As String = If(_fromDate.HasValue, _fromDate.Value.ToString, "---")
+        Dim toDateStr As String = If(_toDate.HasValue, _toDate.Value.ToString, "---")
+        Dim orgUnitStr As String = If(_organizationUnitNumber Is Nothing, "---", _organizationUnitNumber)
+        Dim msgStatusStr As String = If(_messageStatus Is Nothing, "---", _messageStatus)
         _log = OperationLog.CreateLog(_interOp.Core, "IncomingMessages")
-        If Not _log.WriteBegin("DataBoxId: " & _acct.DataBoxId & " Od: " & fd & " Do: " & td & " OrgNumber: " & ou &
-                               " MsgStatus: " & ms & " OnlyNotDownloaded: " & _onlyNotDownloaded.ToString) Then
+        If Not _log.WriteBegin("DataBoxId: " & _acct.DataBoxId & " Od: " & fromDateStr & " Do: " & toDateStr & " OrgNumber: " & orgUnitStr &
+                               " MsgStatus: " & msgStatusStr & " OnlyNotDownloaded: " & _onlyNotDownloaded.ToString) Then
             fEx = _log.LogException
             Return
         End If

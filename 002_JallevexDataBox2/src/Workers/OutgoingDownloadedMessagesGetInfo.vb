@@ -344,23 +344,23 @@ Namespace Workers
                 resDataConn = _dbConnector.ExecuteSP("DataboxOutgoingDownloadedMessagesGetInfoSp",
                                              SqlParamValue.CreateParams(_dataBoxId, resData),
                                              False, 60, _interOp)
-                Dim reccols As List(Of Object())
+                Dim rows As List(Of Object())
 
-                reccols = resDataConn.Results(0).Data
+                rows = resDataConn.Results(0).Data
 
                 For cnt As Integer = 0 To result.Length - 1
                     rec = Nothing
-                    If dicResult.TryGetValue(reccols(cnt)(0), rec) Then
-                        Dim omso As New OutgoingDownloadedMessage(rec,
-                                                                  reccols(cnt)(1),
-                                                                  IIf(IsDBNull(reccols(cnt)(2)), Nothing, reccols(cnt)(2)),
-                                                                  IIf(IsDBNull(reccols(cnt)(3)), Nothing, reccols(cnt)(3)),
-                                                                  reccols(cnt)(4).ToString)
+                    If dicResult.TryGetValue(rows(cnt)(0), rec) Then
+                        Dim message As New OutgoingDownloadedMessage(rec,
+                                                                  rows(cnt)(1),
+                                                                  IIf(IsDBNull(rows(cnt)(2)), Nothing, rows(cnt)(2)),
+                                                                  IIf(IsDBNull(rows(cnt)(3)), Nothing, rows(cnt)(3)),
+                                                                  rows(cnt)(4).ToString)
 
                         If _interOp.UsingUI Then
-                            _interOp.BaseUIObject.ResponseItemComplete(omso, cnt = 0, cnt = result.Length - 1)
+                            _interOp.BaseUIObject.ResponseItemComplete(message, cnt = 0, cnt = result.Length - 1)
                         Else
-                            CType(_interOp.Result, List(Of OutgoingDownloadedMessage)).Add(omso)
+                            CType(_interOp.Result, List(Of OutgoingDownloadedMessage)).Add(message)
                         End If
                     End If
                 Next

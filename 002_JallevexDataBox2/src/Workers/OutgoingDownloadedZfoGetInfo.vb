@@ -135,7 +135,7 @@ Namespace Workers
 
                     If _callStop Then Exit For
 
-                    Dim omso As New OutgoingDownloadedMessage(
+                    Dim message As New OutgoingDownloadedMessage(
                         IIf(IsDBNull(rec(0)), Nothing, rec(0)),
                         IIf(IsDBNull(rec(1)), Nothing, rec(1)),
                         IIf(IsDBNull(rec(2)), Nothing, rec(2)),
@@ -146,9 +146,9 @@ Namespace Workers
                         rec(7))
 
                     If _interOp.UsingUI Then
-                        _interOp.BaseUIObject.ResponseItemComplete(omso, _workerIndex = 0, _workerIndex = len - 1)
+                        _interOp.BaseUIObject.ResponseItemComplete(message, _workerIndex = 0, _workerIndex = len - 1)
                     Else
-                        CType(_interOp.Result, List(Of OutgoingDownloadedMessage)).Add(omso)
+                        CType(_interOp.Result, List(Of OutgoingDownloadedMessage)).Add(message)
                     End If
                     _workerIndex += 1
                 Next

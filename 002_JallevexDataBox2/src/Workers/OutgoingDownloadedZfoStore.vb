@@ -368,17 +368,17 @@ Partial Public Class OutgoingDownloadedZfoStore
             End Try
         End Sub
         Private Sub ExecuteResult(result As OutgoingDownloadedZfoStore.ZfoInfo)
-            Dim po As Byte()
+            Dim packed As Byte()
             If result.StateOK Then
                 ' Compression is kept only if it makes the data smaller. For example, 1000 bytes
                 ' that compress to 1200 stay as the original 1000 bytes and are marked
                 ' BinaryNotPacked.
-                po = Fncs.Compress(result.Data, 0, result.Data.Length)
-                If po.Length >= result.Data.Length Then
+                packed = Fncs.Compress(result.Data, 0, result.Data.Length)
+                If packed.Length >= result.Data.Length Then
                     result.PackState = ZfoPackStateEnum.BinaryNotPacked
                 Else
                     result.PackState = ZfoPackStateEnum.BinaryPacked
-                    result.Data = po
+                    result.Data = packed
                 End If
             End If
             ' Failed and unpacked items are forwarded as well, so storage still counts them.
