@@ -105,7 +105,7 @@ Public Class DatabaseConnector
     Public Function ExecuteSP(spName As String, params() As SqlParam, inTran As Boolean, timeout As Integer) As Results.StmtStoredProcedureResult
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
-                Return _ss.ExecuteSimpleStmt.ExecuteStoredProcedure(spName, params, SqlStmtParamsModeEnum.namedParams, inTran, timeout)
+                Return _ss.ExecuteSimpleStmt.ExecuteStoredProcedure(spName, params, SqlStmtParamsModeEnum.ReturnOnlyRWParams, inTran, timeout)
         End Select
 
         Throw New NotImplementedException
@@ -121,7 +121,7 @@ Public Class DatabaseConnector
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
                 Try
-                    r = _ss.ExecuteSimpleStmt.ExecuteStoredProcedure(spName, params, SqlStmtParamsModeEnum.namedParams, inTran, timeout)
+                    r = _ss.ExecuteSimpleStmt.ExecuteStoredProcedure(spName, params, SqlStmtParamsModeEnum.ReturnOnlyRWParams, inTran, timeout)
                 Catch ex As Exception
                     Dim msg As String = WriteException(spName, params, interOp, ex)
                     Throw New InvalidOperationException(msg, ex)
@@ -161,7 +161,7 @@ Public Class DatabaseConnector
 
         Dim msg As String = "Procedura " & sb.ToString & " provedla neplatnou operaci."
         Dim operation As OperationLog = OperationLog.CreateLog(interOp.Core, "DatabaseConnector.ExecuteSP")
-        operation.OperationEventWrite(LoggerMsgTypeEnum.Err_Neuspech, msg, ex)
+        operation.OperationEventWrite(LoggerMsgTypeEnum.Error, msg, ex)
 
         Return msg
 

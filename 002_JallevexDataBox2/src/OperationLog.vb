@@ -1,4 +1,3 @@
-Imports Jallevex.DataBox2.Enums
 Imports System.Runtime.CompilerServices
 Imports System.Data.SqlClient
 
@@ -100,7 +99,7 @@ Public Class OperationLog
                                                                         New DataConnector.DataConnector.SqlParam("StartTime", _startTime),
                                                                         New DataConnector.DataConnector.SqlParam("StartParams", startParams)
                                                                        }, False, -2)
-            If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.Success Then
+            If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 _logException = res.Exception : Return False
             End If
 
@@ -122,7 +121,7 @@ Public Class OperationLog
                                                                         New DataConnector.DataConnector.SqlParam() {
                                                                          New DataConnector.DataConnector.SqlParam("OpState", CByte(_maxLevel)),
                                                                          New DataConnector.DataConnector.SqlParam("EndMessage", [message]),
-                                                                         New DataConnector.DataConnector.SqlParam("EndTime", CDate(endDt)),
+                                                                         New DataConnector.DataConnector.SqlParam("EndTime", endDt),
                                                                          New DataConnector.DataConnector.SqlParam("UsedTime", usedTime),
                                                                          New DataConnector.DataConnector.SqlParam("RowsAffected", _affectedRows),
                                                                          New DataConnector.DataConnector.SqlParam("WarningsCount", _warningsCount),
@@ -132,7 +131,7 @@ Public Class OperationLog
                                                                        New DataConnector.DataConnector.SqlParam() {
                                                                         New DataConnector.DataConnector.SqlParam("Id", _logId)
                                                                        }, False, -2)
-            If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.Success Then
+            If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 _logException = res.Exception
             Else
                 ok = True
@@ -164,7 +163,7 @@ Public Class OperationLog
                                                 New DataConnector.DataConnector.SqlParam("Msg", [msg]),
                                                 New DataConnector.DataConnector.SqlParam("Ex", ex)
                                                 }, False, -2)
-                If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.Success Then
+                If res.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                     _logException = res.Exception : Return False
                 End If
 

@@ -1,4 +1,4 @@
-Imports OBV = Jallevex.DataBox2.Services.ISDSServices.WSDM_Info
+Imports WSDM_Info = Jallevex.DataBox2.Services.ISDSServices.WSDM_Info
 Imports DC = DataConnector.DataConnector
 
 Namespace Workers
@@ -113,7 +113,6 @@ Namespace Workers
     Private Sub ThrdWork()
       Try
         Try
-          Dim ex As Exception = Nothing
           _partResult = New ListOfSentMessagesPartialResult(_interOp)
 
           _thrdDownloadARE = New Threading.ManualResetEvent(False)
@@ -166,13 +165,13 @@ Namespace Workers
 
           If _callStop Then
             _opMessage = "Operace přerušena uživatelem"
-            _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, -2, _opMessage, Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
           End If
 
         Catch ex As Exception
           _opMessage = "Selhalo zpracování doručenek odchozích zpráv."
           _opException = ex
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, _opMessage, ex)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
         End Try
       Finally
         _log.WriteEnd(_opMessage)
@@ -185,29 +184,29 @@ Namespace Workers
 
 
     Private Sub ThrdDownloadInfo()
-      Dim cl As Services.Connector = Nothing
+      Dim conn As Services.Connector = Nothing
 
-      Dim result As List(Of OBV.tRecord) = Nothing
+      Dim result As List(Of WSDM_Info.tRecord) = Nothing
       Dim ex As Exception = Nothing
-      Dim f As Integer
+      Dim actualCount As Integer
       Dim collection As List(Of VerifiedItemInfo) = Nothing
       Dim cntSum As Integer
       Dim verified As List(Of VerifiedItemInfo)
-      Dim exTmp As Exception
+      Dim closeEx As Exception
 
       Try
         If Not _callStopInternal Then
-          cl = New Services.Connector(_acct)
+          conn = New Services.Connector(_acct)
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Stahování seznamu odeslaných zpráv ze schránky {_acct.Owner}")
 
-          Services.Operations.Info_GetListOfSentMessages(cl, _partResult, _fromDate, _toDate)
+          Services.Operations.Info_GetListOfSentMessages(conn, _partResult, _fromDate, _toDate)
 
           Try
-            If cl IsNot Nothing Then cl.Close()
-          Catch exTmp2 As Exception
-            exTmp = exTmp2
+            If conn IsNot Nothing Then conn.Close()
+          Catch ex2 As Exception
+            closeEx = ex2
           Finally
-            cl = Nothing
+            conn = Nothing
           End Try
 
           ' A user stop during the list download skips the database check.
@@ -224,20 +223,20 @@ Namespace Workers
             If result.Count = 0 Then
               _opMessage = $"Nebyla nalezen žádný záznam v seznamu odeslaných zpráv ve schránce {_acct.Owner}"
               _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
-              _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, _opMessage, Nothing)
+              _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, Nothing)
               _nothingToDo = True
               _thrdDownloadARE.Set()
               Return
             Else
               Dim msg = $"Bylo staženo {result.Count} záznamů seznamu odeslaných zpráv ze schránky {_acct.Owner}"
-              _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, msg, Nothing)
+              _log.OperationEventWrite(LoggerMsgTypeEnum.Info, msg, Nothing)
               _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, msg)
             End If
           Else
             _opException = ex
             _opState = False
             _opMessage = "Stažení seznamu odeslaných zpráv skončilo chybou ISDS."
-            _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, ex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
           End If
         End If
@@ -250,7 +249,7 @@ Namespace Workers
           Return
         End If
 
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, $"Bude ověřeno {result.Count} záznamů odeslaných zpráv oproti databázi.", Nothing)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, $"Bude ověřeno {result.Count} záznamů odeslaných zpráv oproti databázi.", Nothing)
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Přihlašování k databázi.")
         _dbConnectorVerify = New DatabaseConnector(_interOp.Core)
         _dbConnectorVerify.Connect(ex)
@@ -258,7 +257,7 @@ Namespace Workers
           _opException = ex
           _opMessage = "Selhalo připojení k databázi"
           _opState = False
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, _opMessage, ex)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
           _nothingToDo = True
           _thrdDownloadARE.Set()
@@ -266,7 +265,7 @@ Namespace Workers
         End If
 
         verified = New List(Of VerifiedItemInfo)
-        For Each rec As OBV.tRecord In result
+        For Each rec As WSDM_Info.tRecord In result
           ' ex is set by a failed batch, so the loop stops at the next record.
           If _callStopInternal Or ex IsNot Nothing Then
             If _dbConnectorVerify IsNot Nothing Then _dbConnectorVerify.Close()
@@ -276,20 +275,20 @@ Namespace Workers
           End If
 
           ' A new list for each batch of 250.
-          If f = 0 Then collection = New List(Of VerifiedItemInfo)
+          If actualCount = 0 Then collection = New List(Of VerifiedItemInfo)
           collection.Add(New VerifiedItemInfo With {
             .DataBoxId = _acct.DataBoxId,
             .dmID = rec.dmID,
             .dmMessageStatus = rec.dmMessageStatus
           })
-          f += 1
+          actualCount += 1
           ' Records go to the stored procedure in batches of 250. For example, 600 records give
           ' two calls inside the loop (250, 250) and a final call after it for the remaining 100.
-          If f = 250 Then
-            cntSum += f
+          If actualCount = 250 Then
+            cntSum += actualCount
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Ověřování seznamu odeslaných zpráv v databázi ({cntSum}/{result.Count})")
             ThrdDownloadExecuteResult(_acct.DataBoxId, collection, verified, ex)
-            f = 0
+            actualCount = 0
           End If
         Next
 
@@ -300,8 +299,8 @@ Namespace Workers
           Return
         End If
 
-        If f <> 0 Then
-          cntSum += f
+        If actualCount <> 0 Then
+          cntSum += actualCount
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Ověřování seznamu odeslaných zpráv v databázi ({cntSum}/{result.Count})")
           ThrdDownloadExecuteResult(_acct.DataBoxId, collection, verified, ex)
         End If
@@ -316,19 +315,19 @@ Namespace Workers
         If verified.Count = 0 Then
           _opMessage = "Není zapotřebí stahovat doručenky. Doručenky za zadané období jsou aktuální."
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, _opMessage, Nothing)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, Nothing)
           _nothingToDo = True
         Else
           ' _infoByIdSpCount and verified.Count grow together in ThrdDownloadExecuteResult.
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Bude staženo {_infoByIdSpCount} doručenek.")
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, $"Bude staženo {verified.Count} doručenek.", Nothing)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Info, $"Bude staženo {verified.Count} doručenek.", Nothing)
           _dlvrToDownload = verified
         End If
       Catch fex As Exception
         _opException = fex
         _opMessage = "Selhalo stahování doručenek odchozích zpráv."
         _opState = False
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, _opMessage, fex)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, fex)
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
         _nothingToDo = True
       Finally
@@ -368,11 +367,11 @@ Namespace Workers
 
       Dim spResult = _dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSp", DC.SqlParamValue.CreateParams(databoxId, serializedString), False, 60, _interOp)
 
-      ' A result with events but the stDone state is only logged and processing goes on; any other
+      ' A result with events but the OK state is only logged and processing goes on; any other
       ' state ends the batch with its exception.
-      If spResult.State <> DC.SqlStmtStateEnum.stDone OrElse spResult.Events.Count > 0 Then
+      If spResult.State <> DC.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
         _log.OperationEventWrite($"SP:DataboxDeliveryInfoByIdsSp {databoxId}, {serializedString}", spResult)
-        If spResult.State <> DC.SqlStmtStateEnum.stDone Then
+        If spResult.State <> DC.SqlStmtStateEnum.OK Then
           fex = spResult.Exception
           Return
         End If
@@ -400,20 +399,20 @@ Namespace Workers
     Friend Shared Function GetSerializedStringFromRecords(records As List(Of VerifiedItemInfo)) As String
       Dim sb As New System.Text.StringBuilder
       Dim first As Boolean
-      Dim newSt As Integer
+      Dim msgStatus As Integer
 
       For Each recordInfo As VerifiedItemInfo In records
         If Not first Then first = True Else sb.Append(";")
         ' dmMessageStatus is a string; implicit conversion to Integer throws if it is not numeric.
-        newSt = recordInfo.dmMessageStatus
-        If newSt = 10 Then newSt = 0
-        sb.Append(recordInfo.dmID).Append(newSt.ToString)
+        msgStatus = recordInfo.dmMessageStatus
+        If msgStatus = 10 Then msgStatus = 0
+        sb.Append(recordInfo.dmID).Append(msgStatus.ToString)
       Next
       Return sb.ToString
     End Function
 
     Private Sub ThrdDownloadDelivery()
-      Dim cl As Services.Connector = Nothing
+      Dim conn As Services.Connector = Nothing
 
       Dim all As Integer = _dlvrToDownload.Count
       Dim i As Integer = 0
@@ -422,7 +421,7 @@ Namespace Workers
       Dim ex As Exception = Nothing
 
       Try
-        cl = New Services.Connector(_acct)
+        conn = New Services.Connector(_acct)
 
         For Each row In _dlvrToDownload
 
@@ -433,12 +432,12 @@ Namespace Workers
           i += 1
 
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Stahování doručenky ({i}/{all})")
-          deliveryInfo = Services.Operations.Info_GetDeliveryInfo(cl, row.dmID, True, ex)
+          deliveryInfo = Services.Operations.Info_GetDeliveryInfo(conn, row.dmID, True, ex)
 
           ' A failed download adds both progress steps at once because nothing will be stored for
           ' it, so the bar still reaches Count*2.
           If ex IsNot Nothing Then
-            _log.OperationEventWrite(LoggerMsgTypeEnum.LogError, $"Doručenka {row.dmID}", ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Doručenka {row.dmID}", ex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
           Else
@@ -455,13 +454,13 @@ Namespace Workers
         ' Called after a normal end or a user stop, so the store thread can leave its wait.
         ThrdStoreResultComplete()
         If Not _callStop Then _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, $"Bylo staženo {i} doručenek.")
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, $"Bylo staženo {i} doručenek.", Nothing)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, $"Bylo staženo {i} doručenek.", Nothing)
 
-        If cl IsNot Nothing Then cl.Close()
+        If conn IsNot Nothing Then conn.Close()
       Catch fex As Exception
-        If cl IsNot Nothing Then
+        If conn IsNot Nothing Then
           Try
-            cl.Close()
+            conn.Close()
           Catch exx As Exception
           End Try
         End If
@@ -473,7 +472,7 @@ Namespace Workers
         _callStopInternal = True
         ThrdStoreResultComplete()
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo stahování doručenek odchozích zpráv.")
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, "Selhalo stahování doručenek odchozích zpráv.", fex)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo stahování doručenek odchozích zpráv.", fex)
       Finally
         _thrdDownloadDeliveryARE.Set()
       End Try
@@ -521,7 +520,7 @@ Namespace Workers
           ' The failure is recorded in the shared operation state, so ThrdWork reports it.
           _callStopInternal = True
           _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání doručenek bylo přerušeno z důvodu selhání připojení k databázi.")
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, "Selhalo připojení k databázi.", ex)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi.", ex)
           _thrdStoreDeliveryARE.Set()
           Return
         End If
@@ -583,12 +582,12 @@ Namespace Workers
           End If
         End If
 
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogInfo, "Bylo uloženo " & _affectedRows & " doručenek.", Nothing)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bylo uloženo " & _affectedRows & " doručenek.", Nothing)
         ' Store failures do not stop the loop; they are counted and reported here as a warning.
         If _errStoreCnt > 0 Then
           _opMessage = _errStoreCnt & " doručenek nebylo uloženo z důvodu chyby."
           If Not _callStop Then _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, _opMessage)
-          _log.OperationEventWrite(LoggerMsgTypeEnum.LogWarning, _opMessage, Nothing)
+          _log.OperationEventWrite(LoggerMsgTypeEnum.Warning, _opMessage, Nothing)
         End If
 
       Catch fex As Exception
@@ -597,7 +596,7 @@ Namespace Workers
         _opState = False
         _callStopInternal = True
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo ukládání doručenek odchozích zpráv.")
-        _log.OperationEventWrite(LoggerMsgTypeEnum.LogCriticalError, "Selhalo ukládání doručenek odchozích zpráv.", fex)
+        _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo ukládání doručenek odchozích zpráv.", fex)
       Finally
         If _thrdStoreDeliveryARE IsNot Nothing Then
           Try
@@ -609,7 +608,6 @@ Namespace Workers
     End Sub
 
     Private Sub StoreDeliveryInfoToDB(result As DeliveryInfoInfo, dbConnector As DatabaseConnector, ByRef fEx As Exception)
-      Dim st As ConfigRunningValues.ConfigRunningAccount = Nothing
       fEx = Nothing
 
       ' The events are passed to the procedure as one serialized string.
@@ -633,9 +631,9 @@ Namespace Workers
 
       Dim spResult = dbConnector.ExecuteSP("DataboxDeliveryInfoStoreSp", DC.SqlParamValue.CreateParams(params), True, 60, _interOp)
 
-      If spResult.State <> DC.SqlStmtStateEnum.stDone OrElse spResult.Events.Count > 0 Then
+      If spResult.State <> DC.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
         _log.OperationEventWrite("SP:DataboxDeliveryInfoStoreSp", spResult)
-        If spResult.State <> DC.SqlStmtStateEnum.stDone Then
+        If spResult.State <> DC.SqlStmtStateEnum.OK Then
           fEx = spResult.Exception
           ' Only the store thread changes _errStoreCnt and _affectedRows.
           _errStoreCnt += 1
@@ -668,8 +666,8 @@ Namespace Workers
         _interOp = interOp
       End Sub
 
-      Private _lst As New List(Of OBV.tRecord)
-      Public ReadOnly Property Result As List(Of OBV.tRecord)
+      Private _lst As New List(Of WSDM_Info.tRecord)
+      Public ReadOnly Property Result As List(Of WSDM_Info.tRecord)
         Get
           Return _lst
         End Get
@@ -700,7 +698,7 @@ Namespace Workers
         _stopCalled = True
       End Sub
 
-      Private Sub ListOfMessagesPartialResult_PartDownloaded(dataBoxId As String, list As OBV.tListOfMessOutput, countSum As Integer, ByRef isStopCommand As Boolean) Implements Services.IListOfMessagesPartialResult.PartDownloaded
+      Private Sub ListOfMessagesPartialResult_PartDownloaded(dataBoxId As String, list As WSDM_Info.tListOfMessOutput, countSum As Integer, ByRef isStopCommand As Boolean) Implements Services.IListOfMessagesPartialResult.PartDownloaded
         If _stopCalled Then
           ' Returning isStopCommand = True asks the downloader to stop; parts that come after a
           ' stop are not added.

@@ -104,7 +104,6 @@ Partial Public Class DeliveryInfoOfChanges
 
     Private Sub ThrdWork()
         Try
-            Dim ex As Exception = Nothing
             ' The event is created before the thread starts because ThrdDownloadInfo sets it on
             ' every exit path, including its Finally block. Without it, WaitOne below would block
             ' forever.
@@ -169,12 +168,12 @@ Partial Public Class DeliveryInfoOfChanges
             Me._log.RowsAffected = Me._affectedRows
             If Me._callStop Then
                 Me._opMessage = "Operace přerušena uživatelem"
-                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, -2, Me._opMessage, Nothing)
+                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, Me._opMessage, Nothing)
             End If
         Catch ex As Exception
             Me._opMessage = "Selhalo zpracování změnových doručenek odchozích zpráv."
             Me._opException = ex
-            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, Me._opMessage, ex)
+            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, Me._opMessage, ex)
         Finally
             Me._log.WriteEnd(Me._opMessage)
             Me._interOp.WorkerFinishedWork(Me._opState AndAlso Not Me._callStop, Me._opMessage, Me._opException)
@@ -257,7 +256,7 @@ Partial Public Class DeliveryInfoOfChanges
                 Me._opException = ex
                 Me._opMessage = "Selhalo připojení k databázi"
                 Me._opState = False
-                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, Me._opMessage, ex)
+                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, Me._opMessage, ex)
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, Me._opMessage)
                 Me._nothingToDo = True
                 Me._thrdDownloadARE.Set()
@@ -265,7 +264,7 @@ Partial Public Class DeliveryInfoOfChanges
             End If
 
             Dim records As List(Of VerifiedItemInfo) = Nothing
-            Dim result2Info As New List(Of VerifiedItemInfo)
+            Dim verified As New List(Of VerifiedItemInfo)
             Dim actualCount As Integer = 0
             Dim sumCount As Integer = 0
             ' Changes are checked against the database in batches of 1000. A new list is started
@@ -290,7 +289,7 @@ Partial Public Class DeliveryInfoOfChanges
                 If actualCount = 1000 Then
                     sumCount += actualCount
                     Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování doručenek v databázi (" & CStr(sumCount) & "/" & CStr(changes.Count) & ")")
-                    ThrdDownloadExecuteResult(Me._acct.DataBoxId, records, result2Info, ex)
+                    ThrdDownloadExecuteResult(Me._acct.DataBoxId, records, verified, ex)
                     actualCount = 0
                 End If
             Next
@@ -309,7 +308,7 @@ Partial Public Class DeliveryInfoOfChanges
             If actualCount <> 0 Then
                 sumCount += actualCount
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování doručenek v databázi (" & CStr(sumCount) & "/" & CStr(changes.Count) & ")")
-                ThrdDownloadExecuteResult(Me._acct.DataBoxId, records, result2Info, ex)
+                ThrdDownloadExecuteResult(Me._acct.DataBoxId, records, verified, ex)
             End If
 
             If Me._callStopInternal Or ex IsNot Nothing Then
@@ -323,22 +322,22 @@ Partial Public Class DeliveryInfoOfChanges
 
             ' Only dmIDs returned by the stored procedure become download candidates. An empty
             ' result means every stored receipt is current.
-            If result2Info.Count = 0 Then
+            If verified.Count = 0 Then
                 Me._opMessage = "Není zapotřebí stahovat doručenky. Doručenky za zadané období jsou aktuální."
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, Me._opMessage)
                 Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, Me._opMessage, Nothing)
                 Me._nothingToDo = True
             Else
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Bude staženo " & CStr(Me._infoByIdSpCount) & " doručenek.")
-                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bude staženo " & CStr(result2Info.Count) & " doručenek.", Nothing)
-                Me._dlvrToDownload = result2Info
+                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bude staženo " & CStr(verified.Count) & " doručenek.", Nothing)
+                Me._dlvrToDownload = verified
             End If
 
         Catch ex As Exception
             Me._opException = ex
             Me._opMessage = "Selhalo stahování změnových doručenek odchozíh zpráv."
             Me._opState = False
-            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, Me._opMessage, ex)
+            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, Me._opMessage, ex)
             Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, Me._opMessage)
             Me._nothingToDo = True
         Finally
@@ -366,14 +365,14 @@ Partial Public Class DeliveryInfoOfChanges
         For Each item In records
             recordsDict.Add(item.dmID, item)
         Next
-        Dim in_Serialized_data As String = GetSerializedStringFromRecords(records)
-        Dim result2Info As VerifiedItemInfo
-        Dim spResult As DataConnector.DataConnector.Results.StmtStoredProcedureResult = Me._dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSp", DataConnector.DataConnector.SqlParamValue.CreateParams(databoxId, in_Serialized_data), False, 60, Me._interOp)
-        ' Events are logged even when the procedure completes. Only a state other than Complete
+        Dim serializedString As String = GetSerializedStringFromRecords(records)
+        Dim verifiedItem As VerifiedItemInfo
+        Dim spResult As DataConnector.DataConnector.Results.StmtStoredProcedureResult = Me._dbConnectorVerify.ExecuteSP("DataboxDeliveryInfoByIdsSp", DataConnector.DataConnector.SqlParamValue.CreateParams(databoxId, serializedString), False, 60, Me._interOp)
+        ' Events are logged even when the procedure completes. Only a state other than OK
         ' fails the batch.
-        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.Complete OrElse spResult.Events.Count > 0 Then
+        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
             Me._log.OperationEventWrite("SP:DataboxDeliveryInfoByIdsSp", spResult)
-            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.Complete Then
+            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 fex = spResult.Exception
                 Exit Sub
             End If
@@ -381,12 +380,12 @@ Partial Public Class DeliveryInfoOfChanges
         If spResult.Results.Count > 0 Then
             ' Column 0 is matched back to a dmID in this batch, and rows for unknown ids are
             ' skipped. Column 1 is kept as InDbTable and later passed to the store procedure.
-            For Each row In CType(spResult.Results(0).Data, List(Of Object()))
+            For Each row In spResult.Results(0).Data
                 If recordsDict.ContainsKey(CStr(row(0))) Then
-                    result2Info = recordsDict(CStr(row(0)))
+                    verifiedItem = recordsDict(CStr(row(0)))
                     Me._infoByIdSpCount += 1
-                    result2Info.InDbTable = CStr(row(1))
-                    result.Add(result2Info)
+                    verifiedItem.InDbTable = CStr(row(1))
+                    result.Add(verifiedItem)
                 End If
             Next
         End If
@@ -473,7 +472,7 @@ Partial Public Class DeliveryInfoOfChanges
             ' wait forever.
             Me._callStopInternal = True
             Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, Me._opMessage)
-            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, Me._opMessage, ex)
+            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, Me._opMessage, ex)
             Me._thrdStoreDeliveryQueueARE.Set()
         Finally
             Me._thrdDownloadDeliveryARE.Set()
@@ -513,7 +512,7 @@ Partial Public Class DeliveryInfoOfChanges
                 Me._opState = False
                 Me._callStopInternal = True
                 Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání doručenek bylo přerušeno z důvodu selhání připojení k databázi.")
-                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, "Selhalo připojení k databázi.", ex)
+                Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi.", ex)
                 Me._thrdStoreDeliveryARE.Set()
                 Exit Sub
             End If
@@ -591,7 +590,7 @@ Partial Public Class DeliveryInfoOfChanges
             Me._opState = False
             Me._callStopInternal = True
             Me._interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Selhalo ukládání změnových doručenek odchozíh zpráv.")
-            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Exception, "Selhalo ukládání změnových doručenek odchozíh zpráv.", ex)
+            Me._log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo ukládání změnových doručenek odchozíh zpráv.", ex)
         Finally
             If Me._thrdStoreDeliveryARE IsNot Nothing Then
                 Try
@@ -603,7 +602,6 @@ Partial Public Class DeliveryInfoOfChanges
     End Sub
 
     Private Sub StoreDeliveryInfoToDB(result As DeliveryInfoInfo, dbConnector As DatabaseConnector, ByRef fEx As Exception)
-        Dim cfgRunAcct As ConfigRunningValues.ConfigRunningAccount = Nothing
         fEx = Nothing
 
         Dim serializedEvents As String = Fncs.GetSerializedEvents(result.DeliveryInfo.Events)
@@ -619,9 +617,9 @@ Partial Public Class DeliveryInfoOfChanges
                                          result.DeliveryInfo.HashAlgorithm, result.DeliveryInfo.HashValue,
                                          result.DeliveryInfo.QTimestamp, result.DeliveryInfo.MessageStatus, result.DeliveryInfo.Signature,
                                          serializedEvents), True, 60, Me._interOp)
-        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.Complete OrElse spResult.Events.Count > 0 Then
+        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
             Me._log.OperationEventWrite("SP:DataboxDeliveryInfoStoreSp", spResult)
-            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.Complete Then
+            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 fEx = spResult.Exception
                 ' This method is called only from the store thread, so these counters are updated
                 ' by one thread only.

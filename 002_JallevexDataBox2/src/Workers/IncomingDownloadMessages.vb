@@ -81,13 +81,13 @@ Partial Public Class IncomingDownloadMessages
     ''' starts.
     ''' </summary>
     Sub Start(ByRef fEx As Exception) Implements IOperationWorker.Start
-        Dim fd As String = If(_fromDate.HasValue, _fromDate.Value.ToString, "---")
-        Dim td As String = If(_toDate.HasValue, _toDate.Value.ToString, "---")
-        Dim ou As String = If(_organizationUnitNumber Is Nothing, "---", _organizationUnitNumber)
-        Dim ms As String = If(_messageStatus Is Nothing, "---", _messageStatus)
+        Dim fromDateStr As String = If(_fromDate.HasValue, _fromDate.Value.ToString, "---")
+        Dim toDateStr As String = If(_toDate.HasValue, _toDate.Value.ToString, "---")
+        Dim orgUnitStr As String = If(_organizationUnitNumber Is Nothing, "---", _organizationUnitNumber)
+        Dim msgStatusStr As String = If(_messageStatus Is Nothing, "---", _messageStatus)
         _log = OperationLog.CreateLog(_interOp.Core, "IncomingMessages")
-        If Not _log.WriteBegin("DataBoxId: " & _acct.DataBoxId & " Od: " & fd & " Do: " & td & " OrgNumber: " & ou &
-                               " MsgStatus: " & ms & " OnlyNotDownloaded: " & _onlyNotDownloaded.ToString) Then
+        If Not _log.WriteBegin("DataBoxId: " & _acct.DataBoxId & " Od: " & fromDateStr & " Do: " & toDateStr & " OrgNumber: " & orgUnitStr &
+                               " MsgStatus: " & msgStatusStr & " OnlyNotDownloaded: " & _onlyNotDownloaded.ToString) Then
             fEx = _log.LogException
             Return
         End If
@@ -109,7 +109,7 @@ Partial Public Class IncomingDownloadMessages
         If _recipientsQueue IsNot Nothing Then _recipientsQueue.CallStop()
         _interOp.WorkerChangeState(WorkerWorkStateEnum.StoppingByUser, Nothing)
     End Sub
-    Private Sub StopByUser1() Implements IOperationWorker.StopByUser
+    Private Sub IOperationWorker_StopByUser() Implements IOperationWorker.StopByUser
         StopByUser()
     End Sub
     ''' <summary>
@@ -119,7 +119,6 @@ Partial Public Class IncomingDownloadMessages
     ''' </summary>
     Private Sub ThrdWork()
         Try
-            Dim fEx As Exception = Nothing
             _thrdDownloadARE = New Threading.ManualResetEvent(False)
             _thrdDownload = New Threading.Thread(AddressOf ThrdDownloadInfo)
             _thrdDownload.Name = "IncomingMessages_ISDSDownloadInfo_VerifyDB"
@@ -161,10 +160,10 @@ Partial Public Class IncomingDownloadMessages
                         _recipientsQueueARE.Close()
                         _recipientsQueueARE = Nothing
                     End If
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Odesilatelé byli staženi (" & CStr(_unknownSenders.Count) & ")", Nothing)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Odesilatelé byli staženi (" & CStr(_unknownSenders.Count) & ")", Nothing)
                 Else
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarSetMaxValue, CStr(_dlvrToDownload.Count * 2))
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Odesilatelé jsou aktuální.", Nothing)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Odesilatelé jsou aktuální.", Nothing)
                 End If
                 ' The queue and its event must exist before either thread starts. The store thread
                 ' starts first so it is already waiting when the first message is enqueued.
@@ -201,12 +200,12 @@ Partial Public Class IncomingDownloadMessages
             _log.RowsAffected = _affectedRows
             If _callStop Then
                 _opMessage = "Operace přerušena uživatelem"
-                _log.OperationEventWrite(LoggerMsgTypeEnum.Information, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
             End If
         Catch ex As Exception
             _opMessage = "Selhalo zpracování příchozích zpráv."
             _opException = ex
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
         Finally
             _log.WriteEnd(_opMessage)
             _interOp.WorkerFinishedWork(_opState AndAlso Not _callStop, _opMessage, _opException)
@@ -224,7 +223,7 @@ Partial Public Class IncomingDownloadMessages
         Dim fEx As Exception = Nothing
         Dim cnt As Integer
         Dim recs As Dictionary(Of String, VerifiedItemInfo) = Nothing
-        Dim cn2 As Integer
+        Dim sumCount As Integer
 
         _dlvrToDownload = New Dictionary(Of String, VerifiedItemInfo)
 
@@ -244,13 +243,13 @@ Partial Public Class IncomingDownloadMessages
                     If _partialResult.Result.Count = 0 Then
                         _opMessage = "Nebyla nalezena žádná příchozí zpráva ve schránce " & _acct.Owner
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
-                        _log.OperationEventWrite(LoggerMsgTypeEnum.Information, _opMessage, Nothing)
+                        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, Nothing)
                         _nothingToDo = True
                         _thrdDownloadARE.Set()
                         Return
                     Else
                         Dim msg As String = "Bylo staženo " & CStr(_partialResult.Result.Count) & " hlaviček příchozích zpráv ze schránky " & _acct.Owner
-                        _log.OperationEventWrite(LoggerMsgTypeEnum.Information, msg, Nothing)
+                        _log.OperationEventWrite(LoggerMsgTypeEnum.Info, msg, Nothing)
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, msg)
                     End If
                 Else
@@ -258,7 +257,7 @@ Partial Public Class IncomingDownloadMessages
                     _opException = fEx
                     _opState = False
                     _opMessage = "Stažení příchozích zpráv skončilo chybou ISDS."
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Information, _opMessage, fEx)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, fEx)
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
                 End If
 
@@ -272,7 +271,7 @@ Partial Public Class IncomingDownloadMessages
             End If
 
             'verify ids vs db
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Ověřování " & CStr(_partialResult.Result.Count) & " hlaviček příchozích zpráv v databázi.", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Ověřování " & CStr(_partialResult.Result.Count) & " hlaviček příchozích zpráv v databázi.", Nothing)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Přihlašování k databázi.")
             _dbConnectorVerify = New DatabaseConnector(_interOp.Core)
             _dbConnectorVerify.Connect(fEx)
@@ -280,7 +279,7 @@ Partial Public Class IncomingDownloadMessages
                 _opException = fEx
                 _opMessage = "Selhalo připojení k databázi"
                 _opState = False
-                _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, fEx)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, fEx)
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
                 _nothingToDo = True
                 _thrdDownloadARE.Set()
@@ -305,9 +304,9 @@ Partial Public Class IncomingDownloadMessages
                         recs.Add(dat.Key, New VerifiedItemInfo With {.DataBoxId = _acct.DataBoxId, .dmID = dat.Key, .Msg = dat.Value, .VoDZ = dat.Value.dmVODZ})
                         cnt += 1
                         If cnt = 1000 Then
-                            cn2 += cnt
+                            sumCount += cnt
                             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování příchozích zpráv v databázi (" &
-                                                      CStr(cn2) & "/" & CStr(_partialResult.Result.Count) & ")")
+                                                      CStr(sumCount) & "/" & CStr(_partialResult.Result.Count) & ")")
                             ThrdDownloadExecuteResult(_acct.DataBoxId, recs, _onlyNotDownloaded, _dlvrToDownload, fEx)
                             cnt = 0
                         End If
@@ -323,9 +322,9 @@ Partial Public Class IncomingDownloadMessages
             End If
 
             If cnt <> 0 Then
-                cn2 += cnt
+                sumCount += cnt
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Ověřování příchozích zpráv v databázi (" &
-                                          CStr(cn2) & "/" & CStr(_partialResult.Result.Count) & ")")
+                                          CStr(sumCount) & "/" & CStr(_partialResult.Result.Count) & ")")
                 ThrdDownloadExecuteResult(_acct.DataBoxId, recs, _onlyNotDownloaded, _dlvrToDownload, fEx)
             End If
 
@@ -339,17 +338,17 @@ Partial Public Class IncomingDownloadMessages
             If _dlvrToDownload.Count = 0 Then
                 _opMessage = "Není zapotřebí stahovat příchozí zprávy. Příchozí zprávy jsou aktuální."
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
-                _log.OperationEventWrite(LoggerMsgTypeEnum.Information, _opMessage, Nothing)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, _opMessage, Nothing)
                 _nothingToDo = True
             Else
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Bude staženo " & CStr(_dlvrToDownload.Count) & " příchozích zpráv.")
-                _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Bude staženo " & CStr(_dlvrToDownload.Count) & " příchozích zpráv.", Nothing)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bude staženo " & CStr(_dlvrToDownload.Count) & " příchozích zpráv.", Nothing)
             End If
         Catch ex As Exception
             _opException = ex
             _opMessage = "Selhalo stahování příchozích zpráv."
             _opState = False
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
             _nothingToDo = True
         Finally
@@ -369,53 +368,52 @@ Partial Public Class IncomingDownloadMessages
     ''' stored status, and columns 3 and 4 are the client and address ids.
     ''' </summary>
     Private Sub ThrdDownloadExecuteResult(databoxId As String, ByRef records As Dictionary(Of String, VerifiedItemInfo), onlyNotDownloaded As Boolean, result As Dictionary(Of String, VerifiedItemInfo), ByRef fex As Exception)
-        Dim l As New List(Of String)
         fex = Nothing
-        Dim s As String = GetSerializedStringFromRecords(records.Values.ToArray)
-        Dim r1 As DataConnector.DataConnector.Results.StmtStoredProcedureResult = _dbConnectorVerify.ExecuteSP("DataboxIncomingMessagesInfoByIdsSp",
+        Dim serializedString As String = GetSerializedStringFromRecords(records.Values.ToArray)
+        Dim spResult As DataConnector.DataConnector.Results.StmtStoredProcedureResult = _dbConnectorVerify.ExecuteSP("DataboxIncomingMessagesInfoByIdsSp",
                                 DataConnector.DataConnector.SqlParamValue.CreateParams(
-                                    databoxId, s), False, 60, _interOp)
-        ' Events are logged even when the procedure executed. Only a state other than Executed
+                                    databoxId, serializedString), False, 60, _interOp)
+        ' Events are logged even when the procedure executed. Only a state other than OK
         ' stops the verification, which it does through fex.
-        If r1.State <> DataConnector.DataConnector.SqlStmtStateEnum.Executed OrElse r1.Events.Count > 0 Then
-            _log.OperationEventWrite("SP:DataboxIncomingMessagesInfoByIdsSp", r1)
-            If r1.State <> DataConnector.DataConnector.SqlStmtStateEnum.Executed Then
-                fex = r1.Exception
+        If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK OrElse spResult.Events.Count > 0 Then
+            _log.OperationEventWrite("SP:DataboxIncomingMessagesInfoByIdsSp", spResult)
+            If spResult.State <> DataConnector.DataConnector.SqlStmtStateEnum.OK Then
+                fex = spResult.Exception
                 Return
             End If
         End If
-        If r1.Results.Count > 0 Then
+        If spResult.Results.Count > 0 Then
             Dim counter As Integer = 0
-            For Each f As Object() In CType(r1.Results(0).Data, List(Of Object()))
+            For Each row As Object() In spResult.Results(0).Data
                 counter += 1
                 Dim stat As Object
-                Dim it As VerifiedItemInfo
+                Dim item As VerifiedItemInfo
                 Dim typ As String
                 Dim klientExists As Boolean
                 Dim done As Boolean
                 done = False
-                stat = f(1)
-                it = records(CStr(f(0)))
-                typ = CStr(f(2))
+                stat = row(1)
+                item = records(CStr(row(0)))
+                typ = CStr(row(2))
                 ' The client counts as known only when column 4 is not null; column 3 is read only
                 ' in that case.
-                If f(4) Is Nothing OrElse IsDBNull(f(4)) Then
+                If row(4) Is Nothing OrElse IsDBNull(row(4)) Then
                     klientExists = False
                 Else
-                    it.IdKlient = CType(f(3), Integer?)
-                    it.IdKlientAdr = CType(f(4), Integer?)
+                    item.IdKlient = CType(row(3), Integer?)
+                    item.IdKlientAdr = CType(row(4), Integer?)
                     klientExists = True
                 End If
                 ' A null status means the message is not yet stored, so it is always downloaded. A
                 ' stored message is downloaded again only when onlyNotDownloaded is False.
                 If stat Is Nothing OrElse IsDBNull(stat) Then
-                    it.Stat = Nothing
-                    result.Add(CStr(f(0)), it)
+                    item.Stat = Nothing
+                    result.Add(CStr(row(0)), item)
                     done = True
                 Else
                     If onlyNotDownloaded = False Then
-                        it.Stat = CType(stat, Byte?)
-                        result.Add(CStr(f(0)), it)
+                        item.Stat = CType(stat, Byte?)
+                        result.Add(CStr(row(0)), item)
                         done = True
                     End If
                 End If
@@ -424,10 +422,10 @@ Partial Public Class IncomingDownloadMessages
                 ' applies to all of its messages.
                 If done Then
                     If klientExists = False Then
-                        If _unknownSenders.ContainsKey(it.Msg.dbIDSender) = False Then
-                            _unknownSenders.Add(it.Msg.dbIDSender, New RecipientInfo(it, it.Msg.dbIDSender, it.Msg.dmSender, it.Msg.dmSenderAddress))
+                        If _unknownSenders.ContainsKey(item.Msg.dbIDSender) = False Then
+                            _unknownSenders.Add(item.Msg.dbIDSender, New RecipientInfo(item, item.Msg.dbIDSender, item.Msg.dmSender, item.Msg.dmSenderAddress))
                         Else
-                            _unknownSenders(it.Msg.dbIDSender).Messages.Add(it)
+                            _unknownSenders(item.Msg.dbIDSender).Messages.Add(item)
                         End If
                     End If
                 End If
@@ -442,20 +440,20 @@ Partial Public Class IncomingDownloadMessages
     ''' </summary>
     Private Sub ThrdSendersDownload()
         Dim fex As Exception = Nothing
-        Dim cn As Services.Connector
+        Dim conn As Services.Connector
         Dim found As List(Of Services.ISDSServices.WSDB_Search.tDbOwnerInfoExt)
         Dim dbInfo As Services.ISDSServices.WSDB_Search.tDbOwnerInfoExt
         Dim cnt As Integer
         Dim total As Integer = _unknownSenders.Count
         Try
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Připojování k ISDS")
-            cn = New Services.Connector(_acct)
+            conn = New Services.Connector(_acct)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Dohledávání odesilatelů (" & CStr(total) & ")")
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Dohledávání odesilatelů (" & CStr(total) & ")", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Dohledávání odesilatelů (" & CStr(total) & ")", Nothing)
             If Not _callStop Then
                 For Each rec As RecipientInfo In _unknownSenders.Values
                     Try
-                        found = Operations.Search_FindDataBox(cn, rec.SenderId, fex)
+                        found = Operations.Search_FindDataBox(conn, rec.SenderId, fex)
                         If fex Is Nothing Then
                             If found Is Nothing OrElse found.Count < 1 Then
                                 rec.DownloadState = RecipientInfo.DownloadStateEnum.NotFound
@@ -475,7 +473,6 @@ Partial Public Class IncomingDownloadMessages
                                     rec.DbType = ""
                                     rec.DbTypeId = -1
                                 End If
-                                Dim tx As Object = dbInfo.dbType
                                 If dbInfo.biDate.HasValue AndAlso Not String.IsNullOrEmpty(CStr(dbInfo.biDate.Value)) Then rec.Birth_Date = dbInfo.biDate
 
                                 rec.DownloadState = RecipientInfo.DownloadStateEnum.Ok
@@ -496,7 +493,7 @@ Partial Public Class IncomingDownloadMessages
                 Next
             End If
 
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Bylo dohledáno " & CStr(total) & " odesilatelů", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bylo dohledáno " & CStr(total) & " odesilatelů", Nothing)
 
             If Not _callStop Then
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Bylo prohledáno " & CStr(total) & " odesilatelů.")
@@ -504,7 +501,7 @@ Partial Public Class IncomingDownloadMessages
                 _interOp.WorkerSetMessage(5, WorkerMessageTypeEnum.LabelInfo1Text, "Odesilatelé: Dohledávání odesilatelů bylo přerušeno.")
             End If
             Try
-                If cn IsNot Nothing Then cn.Close()
+                If conn IsNot Nothing Then conn.Close()
             Catch ex As Exception
             End Try
         Catch ex As Exception
@@ -513,7 +510,7 @@ Partial Public Class IncomingDownloadMessages
             _opState = False
             _callStopInternal = True
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, _opMessage)
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
         Finally
             ' Completion is always reported, even after a failure or stop, so ThrdToDB can leave
             ' its loop and set the event that ThrdWork waits on.
@@ -587,14 +584,14 @@ Partial Public Class IncomingDownloadMessages
             If Not _callStop Then
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Bylo staženo " & CStr(counter) & " příchozích zpráv.")
             End If
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Bylo staženo " & CStr(counter) & " příchozích zpráv.", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bylo staženo " & CStr(counter) & " příchozích zpráv.", Nothing)
             If conn IsNot Nothing Then conn.Close()
         Catch ex As Exception
             If conn IsNot Nothing Then conn.Close()
             _opException = ex
             _opMessage = "Selhalo stahování příchozí zprávy."
             _opState = False
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, _opMessage)
             _nothingToDo = True
             ' The store thread may wait on its queue; completion lets it store what is queued and
@@ -629,7 +626,7 @@ Partial Public Class IncomingDownloadMessages
         Dim cnt As Integer
         Dim item As VerifiedItemInfo
         Dim storeComplete As Boolean
-        Dim fExceptionCnt As Integer = 0
+        Dim storeCount As Integer = 0
         Dim fEx As Exception = Nothing
         Dim dbConnector As DatabaseConnector
         Dim conn As Services.Connector = Nothing
@@ -642,7 +639,7 @@ Partial Public Class IncomingDownloadMessages
                 _opState = False
                 _callStopInternal = True
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání příchozích zpráv bylo přerušeno z důvodu selhání připojení k databázi.")
-                _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, "Selhalo připojení k databázi.", fEx)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi.", fEx)
                 _thrdStoreDeliveryARE.Set()
                 Return
             End If
@@ -666,18 +663,18 @@ Partial Public Class IncomingDownloadMessages
                     End SyncLock
                     If item IsNot Nothing Then
                         If _callStopInternal Then Exit Do
-                        fExceptionCnt += 1
-                        _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání příchozí zprávy " & item.dmID & " (" & CStr(fExceptionCnt) & ").")
+                        storeCount += 1
+                        _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání příchozí zprávy " & item.dmID & " (" & CStr(storeCount) & ").")
                         fEx = Nothing
                         ' The ISDS connection is opened only when the first item arrives.
                         If conn Is Nothing Then conn = New Services.Connector(_acct)
                         StoreIncomingMessageToDB(item, dbConnector, conn, fEx)
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
                         If fEx IsNot Nothing Then
-                            _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Nastala chyba při ukládání příchozí zprávy " & item.dmID & " (" & CStr(fExceptionCnt) & ").")
-                            _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Nastala chyba při ukládání příchozí zprávy " & item.dmID & " (" & CStr(fExceptionCnt) & ").", fEx)
+                            _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Nastala chyba při ukládání příchozí zprávy " & item.dmID & " (" & CStr(storeCount) & ").")
+                            _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Nastala chyba při ukládání příchozí zprávy " & item.dmID & " (" & CStr(storeCount) & ").", fEx)
                         Else
-                            _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Příchozí zpráva " & item.dmID & " byla uložena (" & CStr(fExceptionCnt) & ").")
+                            _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Příchozí zpráva " & item.dmID & " byla uložena (" & CStr(storeCount) & ").")
                         End If
                     End If
                 Loop While item IsNot Nothing
@@ -704,7 +701,7 @@ Partial Public Class IncomingDownloadMessages
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Ukládání příchozích zpráv bylo úspěšně dokončeno (" & CStr(_affectedRows) & " záznamů).")
                 End If
             End If
-            _log.OperationEventWrite(LoggerMsgTypeEnum.Information, "Bylo uloženo " & CStr(_affectedRows) & " příchozích zpráv.", Nothing)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Info, "Bylo uloženo " & CStr(_affectedRows) & " příchozích zpráv.", Nothing)
             If _errStoreCnt > 0 Then
                 _opMessage = CStr(_errStoreCnt) & " příchozích zpráv nebylo uloženo z důvodu chyby."
                 If Not _callStop Then
@@ -718,7 +715,7 @@ Partial Public Class IncomingDownloadMessages
             _opState = False
             _callStopInternal = True
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, _opMessage)
-            _log.OperationEventWrite(LoggerMsgTypeEnum.OperationError, _opMessage, ex)
+            _log.OperationEventWrite(LoggerMsgTypeEnum.Critical, _opMessage, ex)
         Finally
             If _thrdStoreDeliveryARE IsNot Nothing Then
                 Try
@@ -766,7 +763,7 @@ Partial Public Class IncomingDownloadMessages
             End If
 
             Dim batch As DataConnector.DataConnector.Batches.Batch
-            Dim resb As DataConnector.DataConnector.Batches.SessionBatchState
+            Dim batchState As DataConnector.DataConnector.Batches.SessionBatchState
             batch = dbConnector.CreateBatch(True, "dimMsgId", "difSeq")
             ' #incomingFiles is a session temporary table. If it remains from an earlier message
             ' in the same session, its rows are deleted so the store procedure sees only this
@@ -791,39 +788,39 @@ Partial Public Class IncomingDownloadMessages
 
             With result.IncomingMessage.ReturnedMessage
                 With .dmDm
-                    Dim stw As New List(Of String)(If(.dmFiles Is Nothing, 0, .dmFiles.Length))
+                    Dim fileNames As New List(Of String)(If(.dmFiles Is Nothing, 0, .dmFiles.Length))
                     If .dmFiles IsNot Nothing Then
                         For Each fil As Services.ISDSServices.WSDM_Operations.tFilesArrayDmFile In result.IncomingMessage.ReturnedMessage.dmDm.dmFiles
                             ' A duplicate description gets a suffix that counts the earlier files
                             ' with the same original name, so three files named "a.pdf" become
-                            ' "a.pdf", "a_1.pdf" and "a_2.pdf". stw keeps the original names, so
+                            ' "a.pdf", "a_1.pdf" and "a_2.pdf". fileNames keeps the original names, so
                             ' the count does not depend on earlier renames.
-                            Dim c1 As Integer = stw.Where(Function(x) x = fil.dmFileDescr).Count
-                            stw.Add(fil.dmFileDescr)
-                            If c1 > 0 Then
-                                fil.dmFileDescr = IO.Path.GetFileNameWithoutExtension(fil.dmFileDescr) & "_" & c1.ToString & IO.Path.GetExtension(fil.dmFileDescr)
+                            Dim sameNameCount As Integer = fileNames.Where(Function(x) x = fil.dmFileDescr).Count
+                            fileNames.Add(fil.dmFileDescr)
+                            If sameNameCount > 0 Then
+                                fil.dmFileDescr = IO.Path.GetFileNameWithoutExtension(fil.dmFileDescr) & "_" & sameNameCount.ToString & IO.Path.GetExtension(fil.dmFileDescr)
                             End If
-                            Dim uf As String = Nothing
-                            Dim ob As Integer = 0
+                            Dim xmlItem As String = Nothing
+                            Dim orgSize As Integer = 0
                             Dim content As Byte() = Nothing
-                            Dim state2 As ZfoPackStateEnum
+                            Dim fileState As ZfoPackStateEnum
                             Dim name As String
                             Dim jeXml As Boolean
                             If TypeOf fil.Item Is Byte() Then
-                                ob = CType(fil.Item, Byte()).Length
-                                content = Fncs.Compress(CType(fil.Item, Byte()), 0, ob)
-                                If content.Length >= ob Then
-                                    state2 = ZfoPackStateEnum.BinaryNotPacked
+                                orgSize = CType(fil.Item, Byte()).Length
+                                content = Fncs.Compress(CType(fil.Item, Byte()), 0, orgSize)
+                                If content.Length >= orgSize Then
+                                    fileState = ZfoPackStateEnum.BinaryNotPacked
                                     content = CType(fil.Item, Byte())
                                     name = fil.dmFileDescr
                                 Else
-                                    state2 = ZfoPackStateEnum.BinaryPacked
+                                    fileState = ZfoPackStateEnum.BinaryPacked
                                     name = fil.dmFileDescr & ".zip"
                                 End If
                                 jeXml = False
                             Else
-                                uf = CType(fil.Item, Xml.XmlElement).OuterXml
-                                state2 = ZfoPackStateEnum.XML
+                                xmlItem = CType(fil.Item, Xml.XmlElement).OuterXml
+                                fileState = ZfoPackStateEnum.XML
                                 content = Nothing
                                 jeXml = True
                             End If
@@ -835,9 +832,9 @@ Partial Public Class IncomingDownloadMessages
                                                 New DataConnector.DataConnector.SqlParam("MimeType", fil.dmMimeType),
                                                 New DataConnector.DataConnector.SqlParam("UpFileGuid", fil.dmUpFileGuid),
                                                 New DataConnector.DataConnector.SqlParam("BinaryItem", content),
-                                                New DataConnector.DataConnector.SqlParam("XmlItem", uf),
-                                                New DataConnector.DataConnector.SqlParam("FileState", CByte(state2)),
-                                                New DataConnector.DataConnector.SqlParam("FileOrgSize", ob),
+                                                New DataConnector.DataConnector.SqlParam("XmlItem", xmlItem),
+                                                New DataConnector.DataConnector.SqlParam("FileState", CByte(fileState)),
+                                                New DataConnector.DataConnector.SqlParam("FileOrgSize", orgSize),
                                                 New DataConnector.DataConnector.SqlParam("JeXML", jeXml)}, 60)
                         Next
                     End If
@@ -848,10 +845,10 @@ Partial Public Class IncomingDownloadMessages
                 ' Milliseconds are cut off so both times carry whole seconds only; for example,
                 ' 10:15:30.789 becomes 10:15:30.000.
                 If result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.HasValue Then
-                    msgAcceptanceTime = CType(result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.Value.AddMilliseconds(-1 * result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.Value.Millisecond), Date?)
+                    msgAcceptanceTime = result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.Value.AddMilliseconds(-1 * result.IncomingMessage.ReturnedMessage.dmAcceptanceTime.Value.Millisecond)
                 End If
                 If result.IncomingMessage.ReturnedMessage.dmDeliveryTime.HasValue Then
-                    msgDeliveryTime = CType(result.IncomingMessage.ReturnedMessage.dmDeliveryTime.Value.AddMilliseconds(-1 * result.IncomingMessage.ReturnedMessage.dmDeliveryTime.Value.Millisecond), Date?)
+                    msgDeliveryTime = result.IncomingMessage.ReturnedMessage.dmDeliveryTime.Value.AddMilliseconds(-1 * result.IncomingMessage.ReturnedMessage.dmDeliveryTime.Value.Millisecond)
                 End If
                 batch.StoredProcedure("DataboxIncomingMessageStoreSp", New DataConnector.DataConnector.SqlParam() {
                                       New DataConnector.DataConnector.SqlParam("DataBoxId", _acct.DataBoxId),
@@ -897,16 +894,16 @@ Partial Public Class IncomingDownloadMessages
                                       New DataConnector.DataConnector.SqlParam("UseAcceptanceTime", _acct.IncomingMessageUseAcceptanceTime),
                                       New DataConnector.DataConnector.SqlParam("IdVlastnik", _acct.Owner),
                                       New DataConnector.DataConnector.SqlParam("IdUcet", _acct.Owner)},
-                                      CType(1, DataConnector.DataConnector.SqlStmtParamsModeEnum), 60)
+                                      DataConnector.DataConnector.SqlStmtParamsModeEnum.ReturnOnlyRWParams, 60)
             End With
             ' The success and failure counts are changed only by the store thread; ThrdWork reads
             ' _affectedRows after waiting for it.
-            resb = batch.ExecuteBatch
+            batchState = batch.ExecuteBatch
             batch.Close()
-            If resb.State = DataConnector.DataConnector.SqlStmtStateEnum.Executed Then
+            If batchState.State = DataConnector.DataConnector.SqlStmtStateEnum.OK Then
                 _affectedRows += 1
             Else
-                fEx = resb.StateException
+                fEx = batchState.StateException
                 _errStoreCnt += 1
             End If
         End With
@@ -931,7 +928,7 @@ Partial Public Class IncomingDownloadMessages
     End Class
 
 #End Region
-#Region "PatrialResulting"
+#Region "PartialResulting"
     ''' <summary>
     ''' Collects the pages of received-message headers by dmID; a dmID seen twice across pages makes
     ''' Add throw. Once CallStop is called, the next page is ignored and the stop is passed back
@@ -1171,8 +1168,8 @@ Partial Public Class IncomingDownloadMessages
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "Odesilatelé: Ověřování bylo dokončeno.")
                 End If
             Catch ex As Exception
-                Dim lg As OperationLog = OperationLog.CreateLog(_interOp.Core, "IncommingDownloadMessages")
-                lg.OperationEventWrite(LoggerMsgTypeEnum.OperationError, "Selhalo zpracování odesílatelů.", ex)
+                Dim logger As OperationLog = OperationLog.CreateLog(_interOp.Core, "IncommingDownloadMessages")
+                logger.OperationEventWrite(LoggerMsgTypeEnum.Critical, "Selhalo zpracování odesílatelů.", ex)
             Finally
                 Try
                     If _dbConnector IsNot Nothing Then _dbConnector.Close()
@@ -1190,43 +1187,43 @@ Partial Public Class IncomingDownloadMessages
             End Try
         End Sub
         Private Sub ExecuteResult(result As RecipientInfo)
-            Dim sp As DataConnector.DataConnector.Results.StmtStoredProcedureResult
+            Dim stmRes As DataConnector.DataConnector.Results.StmtStoredProcedureResult
             Dim param() As Object
             Dim fex As Exception = Nothing
             Select Case result.DownloadState
                 Case RecipientInfo.DownloadStateEnum.Exception
                     ' Lookup failures are marked with found type 10 and not-found senders with 11;
                     ' neither reaches the database here.
-                    result.GetResult(10)
+                    result.GetResult(DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.RecipientOnISNoDbMatch)
                     result.Close()
                 Case RecipientInfo.DownloadStateEnum.NotFound
-                    result.GetResult(11)
+                    result.GetResult(DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.RecipientNotOnISMatch)
                     result.Close()
                 Case RecipientInfo.DownloadStateEnum.Ok
-                    Dim typ As Byte
+                    Dim klientType As Byte
                     ' A box type containing "FO" is passed as type 2, and every other value as
                     ' type 1.
-                    If result.DbType.Contains("FO") Then typ = 2 Else typ = 1
-                    If typ = 1 Or typ = 2 Then
+                    If result.DbType.Contains("FO") Then klientType = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.OneMatch Else klientType = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.UnsupportedIsdsDbType
+                    If klientType = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.UnsupportedIsdsDbType Or klientType = DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.OneMatch Then
                         If _dbConnector.IsConnected = False Then _dbConnector.Connect(fex)
-                        param = {result.SenderId, typ, result.IC, result.Person_FirstName, result.Person_LastName, result.Birth_Date,
+                        param = {result.SenderId, klientType, result.IC, result.Person_FirstName, result.Person_LastName, result.Birth_Date,
                                      result.Sender, result.SenderAddress, result.DbType, Nothing, Nothing, Nothing, Nothing}
-                        sp = _dbConnector.ExecuteSP("DataboxKlientCreateIfNotFoundSp",
+                        stmRes = _dbConnector.ExecuteSP("DataboxKlientCreateIfNotFoundSp",
                                 DataConnector.DataConnector.SqlParamValue.CreateParams(param), True, 60, _interOp)
                         ' Output parameters 0, 1 and 2 are the client id, the address id and the
                         ' state. For state 4, the messages keep no client ids and record only 4 as
                         ' their found type.
-                        Dim stat As Byte = CByte(sp.ReturnedParams(2).Value)
-                        Dim klid As Integer = CInt(sp.ReturnedParams(0).Value)
-                        Dim adrid As Integer = CInt(sp.ReturnedParams(1).Value)
-                        If stat <> 4 Then
-                            result.GetResult(klid, adrid, stat)
+                        Dim foundType As Byte = CByte(stmRes.ReturnedParams(2).Value)
+                        Dim klientId As Integer = CInt(stmRes.ReturnedParams(0).Value)
+                        Dim klientAdrId As Integer = CInt(stmRes.ReturnedParams(1).Value)
+                        If foundType <> DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.RecipientNotOnISNoDbMatch Then
+                            result.GetResult(klientId, klientAdrId, foundType)
                         Else
-                            result.GetResult(stat)
+                            result.GetResult(foundType)
                         End If
                         result.Close()
                     Else
-                        result.GetResult(13)
+                        result.GetResult(DataObjects.OutgoingDownloadedMessage.ISKlientFoundTypeEnum.NoSupportedIsdsDbType)
                         result.Close()
                     End If
                     ' Only found senders add their second progress step.

@@ -183,8 +183,8 @@ Namespace Workers
         conn = New Connector(_acct)
         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo2Text, "ISDS: Dohledávání příjemců (" & cntMax & ")")
         If Not _callStop Then
-          For Each mnfo As KeyValuePair(Of String, RecipientInfo) In _recipientsToDownloadLst
-            info = mnfo.Value
+          For Each entry As KeyValuePair(Of String, RecipientInfo) In _recipientsToDownloadLst
+            info = entry.Value
 
             Try
               ' A search failure comes back through ex, not as a thrown exception, and marks the
@@ -690,17 +690,17 @@ Namespace Workers
       ''' <summary>
       ''' Not synchronised. Callers use it only before Start.
       ''' </summary>
-      Friend Sub AddResultNotSync(recipientInfo As DataObjects.OutgoingDownloadedMessage)
+      Friend Sub AddResultNotSync(message As DataObjects.OutgoingDownloadedMessage)
 
-        _queue.Enqueue(recipientInfo)
+        _queue.Enqueue(message)
 
       End Sub
 
 
-      Friend Sub AddResult(ByRef recipientInfo As DataObjects.OutgoingDownloadedMessage())
+      Friend Sub AddResult(ByRef messages As DataObjects.OutgoingDownloadedMessage())
         SyncLock _syncObj
           If Not _callStop AndAlso Not _closed Then
-            For Each rec As DataObjects.OutgoingDownloadedMessage In recipientInfo
+            For Each rec As DataObjects.OutgoingDownloadedMessage In messages
               _queue.Enqueue(rec)
             Next
 

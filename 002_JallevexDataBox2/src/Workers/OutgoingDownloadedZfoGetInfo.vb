@@ -73,7 +73,7 @@ Namespace Workers
                     result = False
                     mess = "Selhalo přihlášení k databázi"
                     ex = exCore
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error_, mess, exCore)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, mess, exCore)
                     _log.WriteEnd(mess)
                     Return
                 End If
@@ -97,7 +97,7 @@ Namespace Workers
                 mess = exCore.Message
                 ex = exCore
                 log = OperationLog.CreateLog(_interOp.Core, "OutgoingDownloadedZfoGetInfo")
-                log.OperationEventWrite(LoggerMsgTypeEnum.Error_, "Selhalo načtení dat ZFO.", exCatch)
+                log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Selhalo načtení dat ZFO.", exCatch)
 
             Finally
                 _interOp.WorkerFinishedWork(result AndAlso Not _callStop, mess, ex)
@@ -130,12 +130,12 @@ Namespace Workers
 
             Dim len As Integer
             If resDataConn.Results.Count > 0 Then
-                len = CType(resDataConn.Results(0).Data, List(Of Object())).Count
-                For Each rec In CType(resDataConn.Results(0).Data, List(Of Object()))
+                len = resDataConn.Results(0).Data.Count
+                For Each rec In resDataConn.Results(0).Data
 
                     If _callStop Then Exit For
 
-                    Dim omso As New OutgoingDownloadedMessage(
+                    Dim message As New OutgoingDownloadedMessage(
                         IIf(IsDBNull(rec(0)), Nothing, rec(0)),
                         IIf(IsDBNull(rec(1)), Nothing, rec(1)),
                         IIf(IsDBNull(rec(2)), Nothing, rec(2)),
@@ -146,9 +146,9 @@ Namespace Workers
                         rec(7))
 
                     If _interOp.UsingUI Then
-                        _interOp.BaseUIObject.ResponseItemComplete(omso, _workerIndex = 0, _workerIndex = len - 1)
+                        _interOp.BaseUIObject.ResponseItemComplete(message, _workerIndex = 0, _workerIndex = len - 1)
                     Else
-                        CType(_interOp.Result, List(Of OutgoingDownloadedMessage)).Add(omso)
+                        CType(_interOp.Result, List(Of OutgoingDownloadedMessage)).Add(message)
                     End If
                     _workerIndex += 1
                 Next

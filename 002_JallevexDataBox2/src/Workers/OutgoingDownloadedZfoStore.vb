@@ -93,7 +93,7 @@ Partial Public Class OutgoingDownloadedZfoStore
             _log.RowsAffected = _toDo.Count
             If _callStop Then
                 _opMessage = "Operace přerušena uživatelem"
-                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, -2, _opMessage, Nothing)
+                _log.OperationEventWrite(LoggerMsgTypeEnum.Info, LoggerMsgIdEnum.OperationCanceledByUser, _opMessage, Nothing)
             ElseIf _storeQueue.IsFailed Then
                 ' Storage failed and logged it.
                 _opState = False
@@ -270,12 +270,12 @@ Partial Public Class OutgoingDownloadedZfoStore
                 End Try
             End If
         End Sub
-        Friend Sub AddResult(ByRef recipientInfo As ZfoInfo)
+        Friend Sub AddResult(ByRef zfoInfo As ZfoInfo)
             'Pokusím se vložit data do fronty
             SyncLock _syncObj
                 ' Once a stop is requested or the queue is closed, new items are dropped.
                 If _callStop OrElse _closed Then Exit Sub
-                _queue.Enqueue(recipientInfo)
+                _queue.Enqueue(zfoInfo)
                 _are.Set()
             End SyncLock
         End Sub
@@ -308,7 +308,7 @@ Partial Public Class OutgoingDownloadedZfoStore
         Private Sub ThrdPack()
             Dim queueCount As Integer
             Dim ziObj As ZfoInfo
-            Dim isComlete As Boolean
+            Dim isComplete As Boolean
             Try
                 Do
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo3Text, "Komprimace: Čeká se na data z ISDS.")
@@ -326,7 +326,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                                 queueCount -= 1
                             End If
                             If _isDownloadComplete Then
-                                isComlete = True
+                                isComplete = True
                             End If
                         End SyncLock
                         If ziObj IsNot Nothing Then
@@ -342,7 +342,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                         End If
                     Loop Until ziObj Is Nothing
                     If _callStop Then Exit Do
-                Loop While queueCount > 0 Or Not isComlete
+                Loop While queueCount > 0 Or Not isComplete
                 If _callStop Then
                     _interOp.WorkerSetMessage(5, WorkerMessageTypeEnum.LabelInfo3Text, "Komprimace: Bylo přerušeno uživatelem.")
                 Else
@@ -368,17 +368,17 @@ Partial Public Class OutgoingDownloadedZfoStore
             End Try
         End Sub
         Private Sub ExecuteResult(result As OutgoingDownloadedZfoStore.ZfoInfo)
-            Dim po As Byte()
+            Dim packed As Byte()
             If result.StateOK Then
                 ' Compression is kept only if it makes the data smaller. For example, 1000 bytes
                 ' that compress to 1200 stay as the original 1000 bytes and are marked
                 ' BinaryNotPacked.
-                po = Fncs.Compress(result.Data, 0, result.Data.Length)
-                If po.Length >= result.Data.Length Then
+                packed = Fncs.Compress(result.Data, 0, result.Data.Length)
+                If packed.Length >= result.Data.Length Then
                     result.PackState = ZfoPackStateEnum.BinaryNotPacked
                 Else
                     result.PackState = ZfoPackStateEnum.BinaryPacked
-                    result.Data = po
+                    result.Data = packed
                 End If
             End If
             ' Failed and unpacked items are forwarded as well, so storage still counts them.
@@ -459,7 +459,7 @@ Partial Public Class OutgoingDownloadedZfoStore
         End Sub
         Private Sub ThrdToDB()
             Dim zfoObj As ZfoInfo
-            Dim isComlete As Boolean
+            Dim isComplete As Boolean
             Dim queueCount As Integer
             Dim cnt As Integer = 0
             Try
@@ -479,7 +479,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                                 queueCount -= 1
                             End If
                             If _isComplete Then
-                                isComlete = True
+                                isComplete = True
                             End If
                         End SyncLock
                         If zfoObj IsNot Nothing Then
@@ -497,7 +497,7 @@ Partial Public Class OutgoingDownloadedZfoStore
                         End If
                     Loop Until zfoObj Is Nothing
                     If _callStop Then Exit Do
-                Loop While queueCount > 0 Or Not isComlete
+                Loop While queueCount > 0 Or Not isComplete
                 If _callStop Then
                     _interOp.WorkerSetMessage(5, WorkerMessageTypeEnum.LabelInfo1Text, "Ukládání: Zápis ZFO přerušen uživatelem.")
                 Else

@@ -21,16 +21,16 @@ Namespace Workers
 
         Public Sub New(interOp As InterOpObject, dataBoxId As String)
             _interOp = interOp
-            Dim tmp As Exception = Nothing
+            Dim lookupEx As Exception = Nothing
             Try
                 ' Any failure of the lookup, including no enabled account for the id, is turned
                 ' into an ArgumentException. A Nothing id is shown as empty text.
                 _acct = ConfigRunningValues.GetEnabledAcctByDataBoxIds({dataBoxId}).ToArray()(0)
             Catch ex As Exception
-                tmp = ex
+                lookupEx = ex
             End Try
 
-            If Not tmp Is Nothing Then
+            If Not lookupEx Is Nothing Then
                 Dim id As String = ""
                 If Not dataBoxId Is Nothing Then id = dataBoxId
                 Throw New ArgumentException($"DataBoxId {id} nebyl nalezen.")
@@ -71,7 +71,7 @@ Namespace Workers
         End Sub
 
         Private Sub ThrdWork()
-            Dim tmp As Exception = Nothing
+            Dim connectEx As Exception = Nothing
             Dim ct As Integer = 0
             Dim connector As Services.Connector = Nothing
             Dim dbConnector As DatabaseConnector = Nothing
@@ -79,16 +79,16 @@ Namespace Workers
             Try
                 dbConnector = New DatabaseConnector(_interOp.Core)
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Připojování k databázi")
-                dbConnector.Connect(tmp)
-                If Not tmp Is Nothing Then
-                    FinishWithException(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi", tmp)
+                dbConnector.Connect(connectEx)
+                If Not connectEx Is Nothing Then
+                    FinishWithException(LoggerMsgTypeEnum.Critical, "Selhalo připojení k databázi", connectEx)
                     Exit Sub
                 End If
 
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.LabelInfo1Text, "Seznam zpráv pro odeslání")
                 Dim result As Results.StmtStoredProcedureResult
                 result = dbConnector.ExecuteSP("DataboxSendMessagesPrepareSp", SqlParamValue.CreateParams(_acct.Owner, _interOp.Log.LogId), False, 0, _interOp)
-                If result.State <> SqlStmtStateEnum.Dataset Then
+                If result.State <> SqlStmtStateEnum.OK Then
                     FinishWithException(LoggerMsgTypeEnum.Critical, "Selhalo volání SP: DataboxSendMessagesPrepareSp", result.Exception)
                     ' The database connection is closed on each early exit before leaving the
                     ' thread.
@@ -96,7 +96,7 @@ Namespace Workers
                     Exit Sub
                 End If
 
-                Dim ctAll As Integer = CType(result.ActiveResult.Data, Generic.List(Of Object())).Count
+                Dim ctAll As Integer = result.ActiveResult.Data.Count
                 If ctAll = 0 Then
                     FinishWithException(LoggerMsgTypeEnum.Info, "Nebyla nalezena žádná zpráva pro odeslání", Nothing)
                     If dbConnector Is Nothing = False Then dbConnector.Close() : dbConnector = Nothing
@@ -115,7 +115,7 @@ Namespace Workers
                 ' still fills its share.
                 _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarSetMaxValue, ctAll * 3)
 
-                For Each row In CType(result.ActiveResult.Data, Generic.List(Of Object()))
+                For Each row In result.ActiveResult.Data
                     Try
                         ' The stop flag is checked before each message, so a message already being
                         ' processed is finished first.
@@ -127,7 +127,7 @@ Namespace Workers
                         ' and then the files, plus the message id as the first returned parameter.
                         result = dbConnector.ExecuteSP("DataboxSendMessagesStoreExecuteSp", SqlParamValue.CreateParams(_acct.DataBoxId, row(0), Nothing), True, 60, _interOp)
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
-                        If result.State <> SqlStmtStateEnum.Dataset Then
+                        If result.State <> SqlStmtStateEnum.OK Then
                             If result.State = SqlStmtStateEnum.SqlError Then
                                 Dim resultUpdate As Results.StmtStoredProcedureResult
                                 ' An SQL error marks the queue row with state "EC" and the error
@@ -155,7 +155,7 @@ Namespace Workers
 
                         ' The envelope result set must hold exactly one row, because
                         ' PrepareMessage reads only row 0.
-                        If CType(result.Results.Item(0).Data, Generic.List(Of Object())).Count <> 1 Then
+                        If result.Results.Item(0).Data.Count <> 1 Then
                             _log.OperationEventWrite(LoggerMsgTypeEnum.Error, "Zpráva " & result.ReturnedParams.Item(0).Value & ": Pro obálku zprávy se vrátil nesprávný počet záznamů.", Nothing)
                             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
                             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
@@ -216,16 +216,16 @@ Namespace Workers
         End Sub
 
         Private Sub SendAndFinalize(connector As Services.Connector, dbConnector As DatabaseConnector, msgInfo As MsgInfo)
-            Dim tmp As Exception = Nothing
+            Dim sendEx As Exception = Nothing
             Dim newMsgId As String = Nothing
             If msgInfo.Msg.dmFiles Is Nothing Then
                 Dim m As String = "Zpráva ExternalId = " & msgInfo.ExternalId & " MsgId = " & msgInfo.MsgId & " nemá žádné přílohy"
                 _log.OperationEventWrite(LoggerMsgTypeEnum.Error, m, Nothing)
-                tmp = New Exception(m)
+                sendEx = New Exception(m)
             End If
 
             Dim sumFsize As Long
-            If tmp Is Nothing Then
+            If sendEx Is Nothing Then
                 ' Only attachments whose Item is set count toward the size, an XML one with its
                 ' UTF-8 text. For example, items of 1,000, 2,000 and 500 bytes sum to 3,500, and
                 ' that total is compared with the account's limit for ordinary messages.
@@ -234,37 +234,35 @@ Namespace Workers
                 ' large-volume message only when the account has OdesilatVODZ enabled; otherwise
                 ' it fails without any call to the service.
                 If sumFsize <= connector.LimitProObycejneZpravy Then
-                    newMsgId = Operations.Operations_CreateMessage(connector, msgInfo.Msg, tmp)
+                    newMsgId = Operations.Operations_CreateMessage(connector, msgInfo.Msg, sendEx)
                 Else
                     If connector.OdesilatVODZ Then
-                        newMsgId = Operations.Operations_VODZ_CreateBigMessage(connector, msgInfo.Msg, tmp)
+                        newMsgId = Operations.Operations_VODZ_CreateBigMessage(connector, msgInfo.Msg, sendEx)
                     Else
-                        tmp = New Exception("Máte nastaveno v účtu " & connector.DataBoxId & " že nechcete oesílat velkoobjemové zprávy.")
+                        sendEx = New Exception("Máte nastaveno v účtu " & connector.DataBoxId & " že nechcete oesílat velkoobjemové zprávy.")
                     End If
                 End If
             End If
             ' On a WebException the method exits before FinalizeMessage, so no send state is
             ' written for that message. It still gets one progress step and counts in
             ' RowsAffected.
-            If Not tmp Is Nothing Then
-                Dim exWeb As System.Net.WebException
-                If TypeOf tmp Is System.Net.WebException Then
-                    exWeb = tmp
+            If Not sendEx Is Nothing Then
+                If TypeOf sendEx Is System.Net.WebException Then
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId}", exWeb)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId}", sendEx)
                     _log.RowsAffected += 1
                     Exit Sub
                 End If
-                If TypeOf tmp Is ISDSException Then
-                    msgInfo.Ex = tmp
-                    If IsNumeric(CType(tmp, ISDSException).StatusCode) Then
-                        _log.OperationEventWrite(LoggerMsgTypeEnum.Error, CInt(CType(tmp, ISDSException).StatusCode), $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou.", tmp.Message)
+                If TypeOf sendEx Is ISDSException Then
+                    msgInfo.Ex = sendEx
+                    If IsNumeric(CType(sendEx, ISDSException).StatusCode) Then
+                        _log.OperationEventWrite(LoggerMsgTypeEnum.Error, CInt(CType(sendEx, ISDSException).StatusCode), $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou.", sendEx.Message)
                     Else
-                        _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou. SC={CType(tmp, ISDSException).StatusCode}", tmp)
+                        _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou. SC={CType(sendEx, ISDSException).StatusCode}", sendEx)
                     End If
                 Else
-                    msgInfo.Ex = tmp
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou.", tmp)
+                    msgInfo.Ex = sendEx
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Odeslání zprávy ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} skončilo chybou.", sendEx)
                 End If
             Else
                 msgInfo.Id = newMsgId
@@ -381,9 +379,8 @@ Namespace Workers
                 sendStav = 0
                 errorMessage = msgInfo.Ex.Message
                 If TypeOf msgInfo.Ex Is System.Net.WebException Then
-                    Dim exWeb As System.Net.WebException = msgInfo.Ex
                     _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
-                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId}", exWeb)
+                    _log.OperationEventWrite(LoggerMsgTypeEnum.Error, $"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId}", msgInfo.Ex)
                     Return
                 End If
             End If
@@ -394,7 +391,7 @@ Namespace Workers
             result = dbConnector.ExecuteSP("DataboxSendMessagesFinalizeSp", SqlParamValue.CreateParams(prms), True, 60, _interOp)
             _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
             ' A failed finalize is only logged, and the progress step was already added.
-            If result.State <> SqlStmtStateEnum.Dataset Then
+            If result.State <> SqlStmtStateEnum.OK Then
                 _log.OperationEventWrite($"Zpráva ExternalId = {msgInfo.ExternalId} MsgId = {msgInfo.MsgId} se nepodařila finalizovat.", result)
             End If
         End Sub
