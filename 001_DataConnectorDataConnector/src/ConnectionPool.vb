@@ -144,7 +144,7 @@ Public Class ConnectionPool
         If _metadataRoutinesSP.TryGetValue(spName.ToLower(), item) Then
             Return item
         Else
-            stmtResult.SetException(New SqlExecuteStmtException("EX_SQL_SP_ROUTINENOTFOUND", {spName}, 16, SqlStmtStateEnum.SpNameNotFound, Nothing))
+            stmtResult.SetException(New SqlExecuteStmtException("EX_SQL_SP_ROUTINENOTFOUND", {spName}, 16, SqlStmtStateEnum.RoutineMetadataSPNotFound, Nothing))
             Return Nothing
         End If
     End Function

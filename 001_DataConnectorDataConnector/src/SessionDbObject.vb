@@ -46,7 +46,7 @@ Friend Class SessionDbObject
                     ' so the statement is failed and the batch aborted here.
                     If fErr.Class > 10 Then
                         Dim fException As Exception = New SqlExecuteStmtException(
-                                fErr.Message, fErr.Class, SqlStmtStateEnum.SQLServerUserMessage, fErr, fConstraintName, Nothing)
+                                fErr.Message, fErr.Class, SqlStmtStateEnum.UserError, fErr, fConstraintName, Nothing)
                         ' Needs both _sessionBatchState and _stmtResultCurrent to be set, so
                         ' this handler expects to run inside an Execute call.
                         Me._sessionBatchState.AbortBatch = True
@@ -374,7 +374,7 @@ Friend Class SessionDbObject
                                             "EX_SQL_TIMEOUT",
                                             New String() {},
                                             16,
-                                            SqlStmtStateEnum.ServerTimeout, ex))
+                                            SqlStmtStateEnum.ExecTimeout, ex))
                     ' 233 means the server ended the connection.
                     Case 233
                         'Connection ended

@@ -268,7 +268,7 @@ Public MustInherit Class SessionStmt
         spMetadata = _pool.MetadataSPGet(spName, stmtResult)
 
         If spMetadata Is Nothing Then
-            stmtResult.SetException(New SqlExecuteStmtException("SP: " + spName + " was not found.", 17, SqlStmtStateEnum.RaiseError, Nothing))
+            stmtResult.SetException(New SqlExecuteStmtException("SP: " + spName + " was not found.", 17, SqlStmtStateEnum.RoutineMetadataSPNotFound, Nothing))
             batchState.AbortBatch = True
             ' A rollback is tried only for a pending transaction in a transactional batch. If
             ' the state is still Pending afterwards, it is forced to Rollbacked, so
@@ -378,7 +378,7 @@ Public MustInherit Class SessionStmt
         spMetadata = _pool.MetadataSPGet(spName, stmtResult)
 
         If spMetadata Is Nothing Then
-            stmtResult.SetException(New SqlExecuteStmtException("SP: " + spName + " was not found.", 17, SqlStmtStateEnum.RaiseError, Nothing))
+            stmtResult.SetException(New SqlExecuteStmtException("SP: " + spName + " was not found.", 17, SqlStmtStateEnum.RoutineMetadataSPNotFound, Nothing))
             batchState.AbortBatch = True
             If batchState.ExecuteInTransaction And batchState.TransactionState = SqlTransactionHandlingEnum.TransactionPending Then
                 TransactionRollback(batchState, Nothing)
@@ -394,7 +394,7 @@ Public MustInherit Class SessionStmt
             Dim paramsCount As Integer = If(params IsNot Nothing, params.Length, 0)
 
             If Not spMetadata.ParametersCount = paramsCount Then
-                stmtResult.SetException(New SqlExecuteStmtException("SP: " + spName + " params count different.", 16, SqlStmtStateEnum.RaiseWarning, Nothing))
+                stmtResult.SetException(New SqlExecuteStmtException("SP: " + spName + " params count different.", 16, SqlStmtStateEnum.RoutineMetadataSPParamsCountDiff, Nothing))
                 batchState.AbortBatch = True
                 If batchState.ExecuteInTransaction And batchState.TransactionState = SqlTransactionHandlingEnum.TransactionPending Then
                     TransactionRollback(batchState, Nothing)

@@ -30,7 +30,7 @@ Public Class DatabaseConnector
         Select Case _storageType
             Case StorageTypeEnum.dataConnector
                 Dim sc As Results.ConnectResult = _core.ConfigDB.PoolDS.CreateConnect
-                If sc.State = SqlConnectStateEnum.Connected Then
+                If sc.State = SqlConnectStateEnum.Ok Then
                     _ss = sc.Session
                     _isConnected = True
                 Else

@@ -55,16 +55,16 @@ Public Class DatabaseScriptTests
         Dim log = OperationLog.CreateLog(_core, "SendMessages")
         Assert.True(log.WriteBegin(_box))
         Dim prepared = _dbc.ExecuteSP("DataboxSendMessagesPrepareSp", SqlParamValue.CreateParams(owner, log.LogId), False, 0, _interOp)
-        Assert.Equal(SqlStmtStateEnum.Dataset, prepared.State)
+        Assert.Equal(SqlStmtStateEnum.OK, prepared.State)
         Assert.Equal(Of Object)(ext.Cast(Of Object), prepared.ActiveResult.Data.Select(Function(r) r(0)))
         ' nothing waiting is still a dataset, with no rows
         Dim none = _dbc.ExecuteSP("DataboxSendMessagesPrepareSp", SqlParamValue.CreateParams("Nikdo " & _box, log.LogId), False, 0, _interOp)
-        Assert.Equal(SqlStmtStateEnum.Dataset, none.State)
+        Assert.Equal(SqlStmtStateEnum.OK, none.State)
         Assert.Empty(none.ActiveResult.Data)
         log.Close()
         ' the envelope (one row) and the files, read by column name; the new MsgId as the first output
         Dim stored = Sp("DataboxSendMessagesStoreExecuteSp", True, _box, ext(0), Nothing)
-        Assert.Equal(SqlStmtStateEnum.Dataset, stored.State)
+        Assert.Equal(SqlStmtStateEnum.OK, stored.State)
         Assert.Equal(0, stored.Severity)
         Assert.Equal(2, stored.Results.Count)
         Dim env = stored.Results(0).GetDataTable.Rows
@@ -82,7 +82,7 @@ Public Class DatabaseScriptTests
         Dim msgId = CType(stored.ReturnedParams.Item(0).Value, Integer)
         ' an item without files is an SQL error, which the worker writes back as 'EC'
         Dim failed = Sp("DataboxSendMessagesStoreExecuteSp", True, _box, ext(1), Nothing)
-        Assert.Equal(SqlStmtStateEnum.SqlError, failed.State)
+        Assert.Equal(SqlStmtStateEnum.UserError, failed.State)
         Assert.Equal(SqlStmtStateEnum.OK, Sp("DataboxSendMessagesUpdatePodatelnaStavSp", True, ext(1), "EC", failed.Exception.Message).State)
         ' finalized as sent, and as refused by ISDS
         Assert.Equal(SqlStmtStateEnum.OK, Sp("DataboxSendMessagesFinalizeSp", True, ext(0), msgId, "1001", CByte(1), Nothing).State)
@@ -139,7 +139,7 @@ Public Class DatabaseScriptTests
             batch.StoredProcedure("DataboxIncomingMessageStoreSp", names.Select(Function(n, i) New SqlParam(n, values(i))).ToArray(), CType(1, SqlStmtParamsModeEnum), 60)
             Dim res = batch.ExecuteBatch
             batch.Close()
-            Assert.True(res.State = SqlStmtStateEnum.Executed, If(res.StateException Is Nothing, res.State.ToString(), res.StateException.Message))
+            Assert.True(res.State = SqlStmtStateEnum.OK, If(res.StateException Is Nothing, res.State.ToString(), res.StateException.Message))
             Assert.Equal(3 - pass, Sql("SELECT count(*) FROM databoxIncomingFiles f JOIN databoxIncomingMessages m ON m.MsgId = f.MsgId WHERE m.DataBoxId = @p0", _box))
         Next
         ' one message, dated by its acceptance (the account is no OVM), with its ZFO and the sender's client

@@ -16,7 +16,7 @@ Public Class SqlServerStandInTests
 
     Private Function Session() As DataConnector.DataConnector.Session
         Dim r = Connect()
-        Assert(r.State = DataConnector.DataConnector.SqlConnectStateEnum.Connected, If(r.Exception Is Nothing, "", r.Exception.Message))
+        Assert(r.State = DataConnector.DataConnector.SqlConnectStateEnum.Ok, If(r.Exception Is Nothing, "", r.Exception.Message))
         Return r.Session
     End Function
 
@@ -37,7 +37,7 @@ Public Class SqlServerStandInTests
     <Xunit.Fact>
     Public Sub OnlyTheConfiguredLoginConnects()
         Dim ok = Connect()
-        Xunit.Assert.Equal(DataConnector.DataConnector.SqlConnectStateEnum.Connected, ok.State)
+        Xunit.Assert.Equal(DataConnector.DataConnector.SqlConnectStateEnum.Ok, ok.State)
         ok.Session.Close(True)
         ' The pool reads the procedures' metadata when it is made, so a wrong login fails there.
         Dim ex = Xunit.Assert.Throws(Of Data.SqlClient.SqlException)(Function() Connect("wrong"))
@@ -85,7 +85,7 @@ Public Class SqlServerStandInTests
     <Xunit.Fact>
     Public Sub ProcedureGivesOutputReturnValueAndTwoResultSets()
         Dim s = Session()
-        Dim r = s.ExecuteSimpleStmt.ExecuteStoredProcedure("ItemAdd", DataConnector.DataConnector.SqlParamValue.CreateParams("Proc", CByte(4), Nothing), DataConnector.DataConnector.SqlStmtParamsModeEnum.namedParams, True, 20)
+        Dim r = s.ExecuteSimpleStmt.ExecuteStoredProcedure("ItemAdd", DataConnector.DataConnector.SqlParamValue.CreateParams("Proc", CByte(4), Nothing), DataConnector.DataConnector.SqlStmtParamsModeEnum.ReturnOnlyRWParams, True, 20)
         Assert(r.Exception Is Nothing, If(r.Exception Is Nothing, "", r.Exception.Message))
         Xunit.Assert.Equal(0, CInt(r.Severity))
         Dim id = CInt(r.ReturnedParams(0).Value)
@@ -95,7 +95,7 @@ Public Class SqlServerStandInTests
         Xunit.Assert.Equal(Rows(s, "SELECT COUNT(*) FROM Items")(0)(0), r.Results(1).Data(0)(0))
         Xunit.Assert.Equal("added Proc", r.Events(0).PrintText)
 
-        Dim again = s.ExecuteSimpleStmt.ExecuteStoredProcedure("ItemAdd", DataConnector.DataConnector.SqlParamValue.CreateParams("Proc", CByte(4), Nothing), DataConnector.DataConnector.SqlStmtParamsModeEnum.namedParams, True, 20)
+        Dim again = s.ExecuteSimpleStmt.ExecuteStoredProcedure("ItemAdd", DataConnector.DataConnector.SqlParamValue.CreateParams("Proc", CByte(4), Nothing), DataConnector.DataConnector.SqlStmtParamsModeEnum.ReturnOnlyRWParams, True, 20)
         Xunit.Assert.Equal(1, CInt(again.Severity))
         Xunit.Assert.Contains("Item Proc exists", again.Exception.Message)
         Xunit.Assert.Equal(1, Rows(s, "SELECT COUNT(*) FROM Items WHERE Name = 'Proc'")(0)(0))
@@ -107,7 +107,7 @@ Public Class SqlServerStandInTests
         Dim s = Session()
         Dim batch = s.CreateBatch(True, {})
         batch.CommandInsert("Items", {P("Name", "Batched")}, 20)
-        batch.StoredProcedure("ItemFail", DataConnector.DataConnector.SqlParamValue.CreateParams("Batched"), DataConnector.DataConnector.SqlStmtParamsModeEnum.namedParams, 20)
+        batch.StoredProcedure("ItemFail", DataConnector.DataConnector.SqlParamValue.CreateParams("Batched"), DataConnector.DataConnector.SqlStmtParamsModeEnum.ReturnOnlyRWParams, 20)
         Dim state = batch.ExecuteBatch()
         batch.Close()
         Xunit.Assert.NotEqual(DataConnector.DataConnector.SqlStmtStateEnum.OK, state.State)

@@ -26,7 +26,6 @@ End Enum
 
 Public Enum SqlConnectStateEnum As Byte
     Ok = 1
-    Connected = Ok
     Exception = 2
 End Enum
 
@@ -52,24 +51,11 @@ Public Enum SqlStmtStateEnum As Byte
     ForeignKeyViolation = &H41
     RoutineMetadataSPNotFound = &H5E
     RoutineMetadataSPParamsCountDiff = &H5F
-    Success = OK
-    Finished = OK
-    stDone = OK
-    Complete = OK
-    Executed = OK
-    Dataset = OK
-    SqlError = UserError
-    SQLServerUserMessage = UserError
-    ServerTimeout = ExecTimeout
-    SpNameNotFound = RoutineMetadataSPNotFound
-    RaiseError = RoutineMetadataSPNotFound
-    RaiseWarning = RoutineMetadataSPParamsCountDiff
 End Enum
 
 Public Enum SqlStmtParamsModeEnum As Byte
     ReturnAllParams = 0
     ReturnOnlyRWParams = 1
-    namedParams = ReturnOnlyRWParams
 End Enum
 
 Public Enum SelectStrategy As Integer

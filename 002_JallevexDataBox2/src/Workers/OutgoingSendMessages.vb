@@ -128,7 +128,7 @@ Namespace Workers
                         result = dbConnector.ExecuteSP("DataboxSendMessagesStoreExecuteSp", SqlParamValue.CreateParams(_acct.DataBoxId, row(0), Nothing), True, 60, _interOp)
                         _interOp.WorkerSetMessage(0, WorkerMessageTypeEnum.ProgressBarAdd1ToValue, Nothing)
                         If result.State <> SqlStmtStateEnum.OK Then
-                            If result.State = SqlStmtStateEnum.SqlError Then
+                            If result.State = SqlStmtStateEnum.UserError Then
                                 Dim resultUpdate As Results.StmtStoredProcedureResult
                                 ' An SQL error marks the queue row with state "EC" and the error
                                 ' text, then adds the two remaining progress steps before moving
