@@ -48,8 +48,6 @@ End Enum
 ''' Způsob uložení souborů ESS, pro úschovu a indexy souborů
 ''' </summary>
 Public Enum StorageTypeEnum
-    Local = 0
-    WS = 1
     dataConnector = 0
     sqlOleDB = 1
 End Enum
