@@ -1,4 +1,3 @@
-Imports Jallevex.DataBox2.Common
 Imports Jallevex.DataBox2.Services
 
 Public Class frmAccountChange
