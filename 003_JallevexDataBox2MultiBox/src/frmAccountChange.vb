@@ -37,7 +37,7 @@ Public Class frmAccountChange
                 Return
             End If
 
-            '2.4 jen unikatní Id of databox 
+            'jen unikatní Id of databox
             For Each o As ConfigAccount In _config.Accounts
                 ' The new ID is trimmed before this comparison, but the stored IDs are not.
                 If o.DataBoxId = databoxId Then
