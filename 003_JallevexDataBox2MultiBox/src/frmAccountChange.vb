@@ -100,10 +100,10 @@ Public Class frmAccountChange
     ''' for this check and taken out again at the end.
     ''' </summary>
     Private Sub ButtonValid_Click(sender As Object, e As EventArgs) Handles ButtonValid.Click
-        Dim bFirstTime As Boolean = False
+        Dim bAddedForCheck As Boolean = False
 
         If _acct Is Nothing Then
-            bFirstTime = True
+            bAddedForCheck = True
             _acct = New ConfigAccount With {.DataBoxId = txtId.Text.Trim(),
                     .Owner = txtOwner.Text,
                     .UserName = txtUser.Text,
@@ -137,21 +137,21 @@ Public Class frmAccountChange
         Else
             Dim wsConnector = New Connector(accts(0))
             Dim ex As Exception = Nothing
-            Dim timeout As DateTime = Operations.GetPasswordInfoExpirationDate(wsConnector, ex)
+            Dim expiry As DateTime = Operations.GetPasswordInfoExpirationDate(wsConnector, ex)
             If Not ex Is Nothing Then
                 System.Windows.Forms.MessageBox.Show("Nesprávné přihlašovací údaje. " + ex.Message, "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             Else
                 ' A DateTime.MaxValue expiry is shown as a password that never expires.
-                If timeout = DateTime.MaxValue Then
+                If expiry = DateTime.MaxValue Then
                     System.Windows.Forms.MessageBox.Show("Platnost hesla neomezena.", "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                 Else
-                    System.Windows.Forms.MessageBox.Show("Platnost hesla do " + timeout.ToString(), "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+                    System.Windows.Forms.MessageBox.Show("Platnost hesla do " + expiry.ToString(), "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                 End If
             End If
         End If
 
         ' _acct is reset so a later check builds the account again from the form.
-        If (bFirstTime) Then
+        If (bAddedForCheck) Then
             If _config.Accounts.Contains(_acct) Then
                 _config.Accounts.Remove(_acct)
             End If
