@@ -37,11 +37,11 @@ Partial Class frmAccountChange
         Me.ButtonValid = New System.Windows.Forms.Button()
         Me.CheckBoxdoVlastnichRukou = New System.Windows.Forms.CheckBox()
         Me.chkTest = New System.Windows.Forms.CheckBox()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblVODZ = New System.Windows.Forms.Label()
         Me.txtVODZ = New System.Windows.Forms.TextBox()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.lblLimit = New System.Windows.Forms.Label()
         Me.TextBoxLimit = New System.Windows.Forms.TextBox()
-        Me.CheckBoxVODTOut = New System.Windows.Forms.CheckBox()
+        Me.CheckBoxVODZOut = New System.Windows.Forms.CheckBox()
         Me.CheckBoxVODZIN = New System.Windows.Forms.CheckBox()
         Me.SuspendLayout()
         '
@@ -185,14 +185,14 @@ Partial Class frmAccountChange
         Me.chkTest.Text = "Testovací"
         Me.chkTest.UseVisualStyleBackColor = True
         '
-        'Label1
+        'lblVODZ
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(15, 153)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(38, 13)
-        Me.Label1.TabIndex = 6
-        Me.Label1.Text = "VODZ:"
+        Me.lblVODZ.AutoSize = True
+        Me.lblVODZ.Location = New System.Drawing.Point(15, 153)
+        Me.lblVODZ.Name = "lblVODZ"
+        Me.lblVODZ.Size = New System.Drawing.Size(38, 13)
+        Me.lblVODZ.TabIndex = 6
+        Me.lblVODZ.Text = "VODZ:"
         '
         'txtVODZ
         '
@@ -202,14 +202,14 @@ Partial Class frmAccountChange
         Me.txtVODZ.Size = New System.Drawing.Size(195, 21)
         Me.txtVODZ.TabIndex = 7
         '
-        'Label2
+        'lblLimit
         '
-        Me.Label2.AutoSize = True
-        Me.Label2.Location = New System.Drawing.Point(15, 180)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(120, 13)
-        Me.Label2.TabIndex = 6
-        Me.Label2.Text = "Max. velikost obyč. DZ:"
+        Me.lblLimit.AutoSize = True
+        Me.lblLimit.Location = New System.Drawing.Point(15, 180)
+        Me.lblLimit.Name = "lblLimit"
+        Me.lblLimit.Size = New System.Drawing.Size(120, 13)
+        Me.lblLimit.TabIndex = 6
+        Me.lblLimit.Text = "Max. velikost obyč. DZ:"
         '
         'TextBoxLimit
         '
@@ -219,15 +219,15 @@ Partial Class frmAccountChange
         Me.TextBoxLimit.Size = New System.Drawing.Size(195, 21)
         Me.TextBoxLimit.TabIndex = 7
         '
-        'CheckBoxVODTOut
+        'CheckBoxVODZOut
         '
-        Me.CheckBoxVODTOut.AutoSize = True
-        Me.CheckBoxVODTOut.Location = New System.Drawing.Point(141, 244)
-        Me.CheckBoxVODTOut.Name = "CheckBoxVODTOut"
-        Me.CheckBoxVODTOut.Size = New System.Drawing.Size(95, 17)
-        Me.CheckBoxVODTOut.TabIndex = 16
-        Me.CheckBoxVODTOut.Text = "Odesílat VODZ"
-        Me.CheckBoxVODTOut.UseVisualStyleBackColor = True
+        Me.CheckBoxVODZOut.AutoSize = True
+        Me.CheckBoxVODZOut.Location = New System.Drawing.Point(141, 244)
+        Me.CheckBoxVODZOut.Name = "CheckBoxVODZOut"
+        Me.CheckBoxVODZOut.Size = New System.Drawing.Size(95, 17)
+        Me.CheckBoxVODZOut.TabIndex = 16
+        Me.CheckBoxVODZOut.Text = "Odesílat VODZ"
+        Me.CheckBoxVODZOut.UseVisualStyleBackColor = True
         '
         'CheckBoxVODZIN
         '
@@ -246,7 +246,7 @@ Partial Class frmAccountChange
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.CancelButton = Me.btnCancel
         Me.ClientSize = New System.Drawing.Size(356, 358)
-        Me.Controls.Add(Me.CheckBoxVODTOut)
+        Me.Controls.Add(Me.CheckBoxVODZOut)
         Me.Controls.Add(Me.CheckBoxVODZIN)
         Me.Controls.Add(Me.chkTest)
         Me.Controls.Add(Me.ButtonValid)
@@ -258,9 +258,9 @@ Partial Class frmAccountChange
         Me.Controls.Add(Me.TextBoxLimit)
         Me.Controls.Add(Me.txtVODZ)
         Me.Controls.Add(Me.txtPwd)
-        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.lblLimit)
         Me.Controls.Add(Me.txtUser)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblVODZ)
         Me.Controls.Add(Me.txtId)
         Me.Controls.Add(Me.lblPwd)
         Me.Controls.Add(Me.lblUser)
@@ -294,10 +294,10 @@ Partial Class frmAccountChange
     Friend WithEvents ButtonValid As Button
     Friend WithEvents CheckBoxdoVlastnichRukou As CheckBox
     Friend WithEvents chkTest As CheckBox
-    Private WithEvents Label1 As Label
+    Private WithEvents lblVODZ As Label
     Private WithEvents txtVODZ As TextBox
-    Private WithEvents Label2 As Label
+    Private WithEvents lblLimit As Label
     Private WithEvents TextBoxLimit As TextBox
-    Friend WithEvents CheckBoxVODTOut As CheckBox
+    Friend WithEvents CheckBoxVODZOut As CheckBox
     Friend WithEvents CheckBoxVODZIN As CheckBox
 End Class

@@ -20,7 +20,7 @@ Public Class frmAccountChange
             Me.CheckBoxdoVlastnichRukou.Checked = _acct.DoVlastnichRukou
             Me.chkTest.Checked = _acct.TestDS
             Me.txtVODZ.Text = _acct.VoDZURL
-            Me.CheckBoxVODTOut.Checked = _acct.OdesilatVODZ
+            Me.CheckBoxVODZOut.Checked = _acct.OdesilatVODZ
             Me.CheckBoxVODZIN.Checked = _acct.AutomatickyStahovatVODZ
             Me.TextBoxLimit.Text = _acct.LimitProObycejneZpravy.ToString()
         Else
@@ -56,7 +56,7 @@ Public Class frmAccountChange
                     .TestDS = chkTest.Checked,
                     .VoDZURL = txtVODZ.Text(),
                     .AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked,
-                     .OdesilatVODZ = CheckBoxVODTOut.Checked,
+                     .OdesilatVODZ = CheckBoxVODZOut.Checked,
                     .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
         }
             If Not _config.Accounts.Contains(_acct) Then
@@ -72,7 +72,7 @@ Public Class frmAccountChange
             _acct.TestDS = chkTest.Checked
             _acct.VoDZURL = txtVODZ.Text
             _acct.AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked
-            _acct.OdesilatVODZ = CheckBoxVODTOut.Checked
+            _acct.OdesilatVODZ = CheckBoxVODZOut.Checked
             ' Long.Parse throws on empty or non-numeric limit text.
             _acct.LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
         End If
@@ -114,7 +114,7 @@ Public Class frmAccountChange
                     .TestDS = chkTest.Checked,
                     .VoDZURL = txtVODZ.Text(),
                     .AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked,
-                     .OdesilatVODZ = CheckBoxVODTOut.Checked,
+                     .OdesilatVODZ = CheckBoxVODZOut.Checked,
                      .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
         }
             If Not _config.Accounts.Contains(_acct) Then
