@@ -48,17 +48,17 @@ Public Class frmAccountChange
 
             _acct = New ConfigAccount With {.DataBoxId = txtId.Text.Trim(),
                     .Owner = txtOwner.Text,
-                .UserName = txtUser.Text,
+                    .UserName = txtUser.Text,
                     .Pwd = txtPwd.Text,
                     .Disabled = chckDisable.Checked,
-                     .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
+                    .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
                     .IsOVM = CheckBoxOVMDorucovani.Checked,
                     .TestDS = chkTest.Checked,
                     .VoDZURL = txtVODZ.Text(),
                     .AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked,
-                     .OdesilatVODZ = CheckBoxVODZOut.Checked,
+                    .OdesilatVODZ = CheckBoxVODZOut.Checked,
                     .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
-        }
+            }
             If Not _config.Accounts.Contains(_acct) Then
                 _config.Accounts.Add(_acct)
             End If
@@ -109,14 +109,14 @@ Public Class frmAccountChange
                     .UserName = txtUser.Text,
                     .Pwd = txtPwd.Text,
                     .Disabled = chckDisable.Checked,
-                     .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
+                    .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
                     .IsOVM = CheckBoxOVMDorucovani.Checked,
                     .TestDS = chkTest.Checked,
                     .VoDZURL = txtVODZ.Text(),
                     .AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked,
-                     .OdesilatVODZ = CheckBoxVODZOut.Checked,
-                     .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
-        }
+                    .OdesilatVODZ = CheckBoxVODZOut.Checked,
+                    .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
+            }
             If Not _config.Accounts.Contains(_acct) Then
                 _config.Accounts.Add(_acct)
             End If
