@@ -103,8 +103,8 @@ Public Class frmAcctExport
         ' UTF-16, two bytes per character, so a 30-character record becomes 60 bytes before
         ' encryption.
         Dim dta As Byte() = Encoding.Unicode.GetBytes(s)
-        Dim salt As Integer
-        Dim encrypted As Byte() = Fncs.DataEncrypt(dta, 0, dta.Length, salt).ToArray
+        Dim newLen As Integer
+        Dim encrypted As Byte() = Fncs.DataEncrypt(dta, 0, dta.Length, newLen).ToArray
         Dim encryptedStr As String = Convert.ToBase64String(encrypted)
         Dim acct As XElement = New XElement(XName.Get("Acct"))
         ' Owner is stored in clear text beside the encrypted block, which also contains it.
