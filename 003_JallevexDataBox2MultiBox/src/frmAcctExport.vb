@@ -42,13 +42,13 @@ Public Class frmAcctExport
     End Sub
 
     Private Sub btnFileName_Click(sender As Object, e As EventArgs) Handles btnFileName.Click
-        Dim saveFileDialog1 As New SaveFileDialog()
+        Dim saveDialog As New SaveFileDialog()
 
-        saveFileDialog1.InitialDirectory = Application.StartupPath
-        saveFileDialog1.Filter = "Exported accounts (*.binacct)|*.binacct"
+        saveDialog.InitialDirectory = Application.StartupPath
+        saveDialog.Filter = "Exported accounts (*.binacct)|*.binacct"
 
-        If saveFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            Me.TextBox1.Text = saveFileDialog1.FileName
+        If saveDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+            Me.TextBox1.Text = saveDialog.FileName
         End If
     End Sub
 
@@ -92,24 +92,24 @@ Public Class frmAcctExport
         Me.Close()
     End Sub
 
-    Private Sub AddAcctToExport(itm As ConfigAccount)
+    Private Sub AddAcctToExport(acct As ConfigAccount)
         ' The field order and the ChrW(4) separator form the record layout, so a reader must split
         ' on the same character in the same order.
-        Dim s As String = itm.Owner & ChrW(4) &
-            itm.DataBoxId & ChrW(4) &
-            itm.UserName & ChrW(4) &
-            itm.Pwd & ChrW(4) &
-            itm.Disabled.ToString
+        Dim s As String = acct.Owner & ChrW(4) &
+            acct.DataBoxId & ChrW(4) &
+            acct.UserName & ChrW(4) &
+            acct.Pwd & ChrW(4) &
+            acct.Disabled.ToString
         ' UTF-16, two bytes per character, so a 30-character record becomes 60 bytes before
         ' encryption.
         Dim dta As Byte() = Encoding.Unicode.GetBytes(s)
         Dim newLen As Integer
         Dim encrypted As Byte() = Fncs.DataEncrypt(dta, 0, dta.Length, newLen).ToArray
         Dim encryptedStr As String = Convert.ToBase64String(encrypted)
-        Dim acct As XElement = New XElement(XName.Get("Acct"))
+        Dim acctElement As XElement = New XElement(XName.Get("Acct"))
         ' Owner is stored in clear text beside the encrypted block, which also contains it.
-        acct.Add(New XAttribute(XName.Get("Owner"), itm.Owner))
-        acct.Add(New XAttribute(XName.Get("Data"), encryptedStr))
-        _xml.Root.Add(acct)
+        acctElement.Add(New XAttribute(XName.Get("Owner"), acct.Owner))
+        acctElement.Add(New XAttribute(XName.Get("Data"), encryptedStr))
+        _xml.Root.Add(acctElement)
     End Sub
 End Class
