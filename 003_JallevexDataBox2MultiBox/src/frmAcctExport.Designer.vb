@@ -22,34 +22,34 @@ Partial Class frmAcctExport
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.Label1 = New System.Windows.Forms.Label()
-        Me.TextBox1 = New System.Windows.Forms.TextBox()
+        Me.lblFileName = New System.Windows.Forms.Label()
+        Me.txtFileName = New System.Windows.Forms.TextBox()
         Me.btnFileName = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
         Me.btnOK = New System.Windows.Forms.Button()
-        Me.ListView1 = New System.Windows.Forms.ListView()
+        Me.lvAccounts = New System.Windows.Forms.ListView()
         Me.colJmeno = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colId = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colUserName = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.SuspendLayout()
         '
-        'Label1
+        'lblFileName
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(12, 22)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(51, 13)
-        Me.Label1.TabIndex = 1
-        Me.Label1.Text = "Umístění:"
+        Me.lblFileName.AutoSize = True
+        Me.lblFileName.Location = New System.Drawing.Point(12, 22)
+        Me.lblFileName.Name = "lblFileName"
+        Me.lblFileName.Size = New System.Drawing.Size(51, 13)
+        Me.lblFileName.TabIndex = 1
+        Me.lblFileName.Text = "Umístění:"
         '
-        'TextBox1
+        'txtFileName
         '
-        Me.TextBox1.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+        Me.txtFileName.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.TextBox1.Location = New System.Drawing.Point(70, 19)
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.Size = New System.Drawing.Size(489, 21)
-        Me.TextBox1.TabIndex = 2
+        Me.txtFileName.Location = New System.Drawing.Point(70, 19)
+        Me.txtFileName.Name = "txtFileName"
+        Me.txtFileName.Size = New System.Drawing.Size(489, 21)
+        Me.txtFileName.TabIndex = 2
         '
         'btnFileName
         '
@@ -82,20 +82,20 @@ Partial Class frmAcctExport
         Me.btnOK.Text = "Exportovat"
         Me.btnOK.UseVisualStyleBackColor = True
         '
-        'ListView1
+        'lvAccounts
         '
-        Me.ListView1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvAccounts.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ListView1.CheckBoxes = True
-        Me.ListView1.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.colJmeno, Me.colId, Me.colUserName})
-        Me.ListView1.GridLines = True
-        Me.ListView1.Location = New System.Drawing.Point(12, 58)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(581, 266)
-        Me.ListView1.TabIndex = 6
-        Me.ListView1.UseCompatibleStateImageBehavior = False
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvAccounts.CheckBoxes = True
+        Me.lvAccounts.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.colJmeno, Me.colId, Me.colUserName})
+        Me.lvAccounts.GridLines = True
+        Me.lvAccounts.Location = New System.Drawing.Point(12, 58)
+        Me.lvAccounts.Name = "lvAccounts"
+        Me.lvAccounts.Size = New System.Drawing.Size(581, 266)
+        Me.lvAccounts.TabIndex = 6
+        Me.lvAccounts.UseCompatibleStateImageBehavior = False
+        Me.lvAccounts.View = System.Windows.Forms.View.Details
         '
         'colJmeno
         '
@@ -117,12 +117,12 @@ Partial Class frmAcctExport
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(606, 365)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvAccounts)
         Me.Controls.Add(Me.btnOK)
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnFileName)
-        Me.Controls.Add(Me.TextBox1)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.txtFileName)
+        Me.Controls.Add(Me.lblFileName)
         Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(238, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.MaximizeBox = False
@@ -135,12 +135,12 @@ Partial Class frmAcctExport
         Me.PerformLayout()
 
     End Sub
-    Friend WithEvents Label1 As System.Windows.Forms.Label
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents lblFileName As System.Windows.Forms.Label
+    Friend WithEvents txtFileName As System.Windows.Forms.TextBox
     Friend WithEvents btnFileName As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
     Friend WithEvents btnOK As System.Windows.Forms.Button
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvAccounts As System.Windows.Forms.ListView
     Friend WithEvents colJmeno As System.Windows.Forms.ColumnHeader
     Friend WithEvents colId As System.Windows.Forms.ColumnHeader
     Friend WithEvents colUserName As System.Windows.Forms.ColumnHeader

@@ -37,7 +37,7 @@ Public Class frmAcctExport
             itm.SubItems.Add(acct.DataBoxId)
             itm.SubItems.Add(acct.UserName)
             itm.Tag = acct
-            Me.ListView1.Items.Add(itm)
+            Me.lvAccounts.Items.Add(itm)
         Next
     End Sub
 
@@ -48,7 +48,7 @@ Public Class frmAcctExport
         saveDialog.Filter = "Exported accounts (*.binacct)|*.binacct"
 
         If saveDialog.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            Me.TextBox1.Text = saveDialog.FileName
+            Me.txtFileName.Text = saveDialog.FileName
         End If
     End Sub
 
@@ -58,13 +58,13 @@ Public Class frmAcctExport
     End Sub
 
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
-        If Me.TextBox1.Text.Trim() = "" Then
+        If Me.txtFileName.Text.Trim() = "" Then
             MsgBox("Nebyla zadána platná cesta pro export.", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Export")
             Exit Sub
         End If
         ' A bare file name gives an empty directory, which Directory.Exists rejects, so a folder
         ' must be given.
-        Dim dirPath As String = Path.GetDirectoryName(Me.TextBox1.Text)
+        Dim dirPath As String = Path.GetDirectoryName(Me.txtFileName.Text)
         If Not Directory.Exists(dirPath) Then
             MsgBox("Nebyla zadána platná cesta pro export.", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Export")
             Exit Sub
@@ -75,7 +75,7 @@ Public Class frmAcctExport
         ' siblings under the root.
         _xml.Add(New XElement(XName.Get("ExportedAccounts")))
         _xml.Root.Add(New XElement(XName.Get("JallevexDS_1")))
-        For Each itm As ListViewItem In Me.ListView1.Items
+        For Each itm As ListViewItem In Me.lvAccounts.Items
             If itm.Checked Then
                 AddAcctToExport(itm.Tag)
                 itemFound = True
@@ -86,7 +86,7 @@ Public Class frmAcctExport
             MsgBox("Nebyl vybrán žádný účet pro export.", MsgBoxStyle.Exclamation Or MsgBoxStyle.OkOnly, "Export")
             Exit Sub
         End If
-        _xml.Save(Me.TextBox1.Text)
+        _xml.Save(Me.txtFileName.Text)
         MsgBox("Export proběhl úspěšně.", MsgBoxStyle.Information Or MsgBoxStyle.OkOnly, "Export")
         Me.DialogResult = DialogResult.OK
         Me.Close()

@@ -24,7 +24,7 @@ Partial Class frmAcctImport
     Private Sub InitializeComponent()
         Me.btnOK = New System.Windows.Forms.Button()
         Me.btnCancel = New System.Windows.Forms.Button()
-        Me.ListView1 = New System.Windows.Forms.ListView()
+        Me.lvAccounts = New System.Windows.Forms.ListView()
         Me.colJmeno = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colId = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
         Me.colUserName = CType(New System.Windows.Forms.ColumnHeader(), System.Windows.Forms.ColumnHeader)
@@ -50,20 +50,20 @@ Partial Class frmAcctImport
         Me.btnCancel.Text = "Storno"
         Me.btnCancel.UseVisualStyleBackColor = True
         '
-        'ListView1
+        'lvAccounts
         '
-        Me.ListView1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.lvAccounts.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
             Or System.Windows.Forms.AnchorStyles.Left) _
             Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.ListView1.CheckBoxes = True
-        Me.ListView1.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.colJmeno, Me.colId, Me.colUserName})
-        Me.ListView1.GridLines = True
-        Me.ListView1.Location = New System.Drawing.Point(12, 12)
-        Me.ListView1.Name = "ListView1"
-        Me.ListView1.Size = New System.Drawing.Size(543, 230)
-        Me.ListView1.TabIndex = 8
-        Me.ListView1.UseCompatibleStateImageBehavior = False
-        Me.ListView1.View = System.Windows.Forms.View.Details
+        Me.lvAccounts.CheckBoxes = True
+        Me.lvAccounts.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.colJmeno, Me.colId, Me.colUserName})
+        Me.lvAccounts.GridLines = True
+        Me.lvAccounts.Location = New System.Drawing.Point(12, 12)
+        Me.lvAccounts.Name = "lvAccounts"
+        Me.lvAccounts.Size = New System.Drawing.Size(543, 230)
+        Me.lvAccounts.TabIndex = 8
+        Me.lvAccounts.UseCompatibleStateImageBehavior = False
+        Me.lvAccounts.View = System.Windows.Forms.View.Details
         '
         'colJmeno
         '
@@ -85,7 +85,7 @@ Partial Class frmAcctImport
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(567, 283)
-        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.lvAccounts)
         Me.Controls.Add(Me.btnOK)
         Me.Controls.Add(Me.btnCancel)
         Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(238, Byte))
@@ -102,7 +102,7 @@ Partial Class frmAcctImport
 
     Friend WithEvents btnOK As System.Windows.Forms.Button
     Friend WithEvents btnCancel As System.Windows.Forms.Button
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents lvAccounts As System.Windows.Forms.ListView
     Friend WithEvents colJmeno As System.Windows.Forms.ColumnHeader
     Friend WithEvents colId As System.Windows.Forms.ColumnHeader
     Friend WithEvents colUserName As System.Windows.Forms.ColumnHeader

@@ -30,7 +30,7 @@ Public Class frmAcctImport
             itm.SubItems.Add(acct.DataBoxId)
             itm.SubItems.Add(acct.UserName)
             itm.Tag = acct
-            Me.ListView1.Items.Add(itm)
+            Me.lvAccounts.Items.Add(itm)
         Next
     End Sub
 
@@ -42,7 +42,7 @@ Public Class frmAcctImport
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Dim acct As ConfigAccount
         Dim itemFound As Boolean
-        For Each itm As ListViewItem In Me.ListView1.Items
+        For Each itm As ListViewItem In Me.lvAccounts.Items
             If itm.Checked Then
                 acct = itm.Tag
                 ' Exit For right after Remove stops the loop from touching the changed list. Only

@@ -271,8 +271,8 @@ Public Class MainProgramTests
             frm.Show()
             Dim said = ""
             WithDialog("frmAcctExport", Sub(d)
-                                            Ctl(Of Windows.Forms.TextBox)(d, "TextBox1").Text = file
-                                            Ctl(Of Windows.Forms.ListView)(d, "ListView1").Items.Cast(Of Windows.Forms.ListViewItem).Single(Function(i) i.SubItems(1).Text = IsdsFixture.FoBox).Checked = True
+                                            Ctl(Of Windows.Forms.TextBox)(d, "txtFileName").Text = file
+                                            Ctl(Of Windows.Forms.ListView)(d, "lvAccounts").Items.Cast(Of Windows.Forms.ListViewItem).Single(Function(i) i.SubItems(1).Text = IsdsFixture.FoBox).Checked = True
                                             said = WithMsgBox(Sub() Ctl(Of Windows.Forms.Button)(d, "btnOK").PerformClick())
                                         End Sub, Sub() frm.tsbExport.PerformClick())
             Xunit.Assert.Equal("Export proběhl úspěšně.", said)
@@ -281,7 +281,7 @@ Public Class MainProgramTests
             ' the exported login differs from the one in the settings now; the import brings it back
             DirectCast(frm.dgv.DataSource, ComponentModel.BindingList(Of Jallevex.DataBox2.ConfigAccount)).First(Function(a) a.DataBoxId = IsdsFixture.FoBox).Pwd = "jine"
             WithDialog("frmAcctImport", Sub(d)
-                                            Ctl(Of Windows.Forms.ListView)(d, "ListView1").Items(0).Checked = True
+                                            Ctl(Of Windows.Forms.ListView)(d, "lvAccounts").Items(0).Checked = True
                                             said = WithMsgBox(Sub() Ctl(Of Windows.Forms.Button)(d, "btnOK").PerformClick())
                                         End Sub,
                        Sub() WithDialog("DialogForm", Sub(o)
