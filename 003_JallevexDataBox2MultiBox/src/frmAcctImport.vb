@@ -6,14 +6,14 @@ Imports System.ComponentModel
 ''' </summary>
 Public Class frmAcctImport
 
-    Dim _avlblAccts As List(Of ConfigAccount)
+    Dim _availableAccts As List(Of ConfigAccount)
     Dim _accts As BindingList(Of ConfigAccount)
 
     ''' <summary>
     ''' The passed BindingList itself is changed, so the caller sees every removal and addition.
     ''' </summary>
     Friend Sub Init(lst As List(Of ConfigAccount), ByRef accts As BindingList(Of ConfigAccount))
-        Me._avlblAccts = lst
+        Me._availableAccts = lst
         Me._accts = accts
     End Sub
 
@@ -25,7 +25,7 @@ Public Class frmAcctImport
 
     Private Sub frmAcctImport_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Dim itm As ListViewItem
-        For Each acct As ConfigAccount In Me._avlblAccts
+        For Each acct As ConfigAccount In Me._availableAccts
             itm = New ListViewItem(acct.Owner)
             itm.SubItems.Add(acct.DataBoxId)
             itm.SubItems.Add(acct.UserName)
@@ -47,18 +47,18 @@ Public Class frmAcctImport
                 acct = itm.Tag
                 ' Exit For right after Remove stops the loop from touching the changed list. Only
                 ' the first account with a matching DataBoxId is removed.
-                For Each tmpAcct As ConfigAccount In Me._accts
-                    If tmpAcct.DataBoxId <> acct.DataBoxId Then Continue For
+                For Each existingAcct As ConfigAccount In Me._accts
+                    If existingAcct.DataBoxId <> acct.DataBoxId Then Continue For
                     ' The file holds only owner, ID, login and Disabled: the replaced account's
                     ' other settings are kept.
-                    acct.IsOVM = tmpAcct.IsOVM
-                    acct.DoVlastnichRukou = tmpAcct.DoVlastnichRukou
-                    acct.TestDS = tmpAcct.TestDS
-                    acct.VoDZURL = tmpAcct.VoDZURL
-                    acct.OdesilatVODZ = tmpAcct.OdesilatVODZ
-                    acct.AutomatickyStahovatVODZ = tmpAcct.AutomatickyStahovatVODZ
-                    acct.LimitProObycejneZpravy = tmpAcct.LimitProObycejneZpravy
-                    Me._accts.Remove(tmpAcct)
+                    acct.IsOVM = existingAcct.IsOVM
+                    acct.DoVlastnichRukou = existingAcct.DoVlastnichRukou
+                    acct.TestDS = existingAcct.TestDS
+                    acct.VoDZURL = existingAcct.VoDZURL
+                    acct.OdesilatVODZ = existingAcct.OdesilatVODZ
+                    acct.AutomatickyStahovatVODZ = existingAcct.AutomatickyStahovatVODZ
+                    acct.LimitProObycejneZpravy = existingAcct.LimitProObycejneZpravy
+                    Me._accts.Remove(existingAcct)
                     Exit For
                 Next
                 ' The account goes to the end of the list. If two checked items share a DataBoxId,
