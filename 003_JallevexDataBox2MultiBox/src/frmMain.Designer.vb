@@ -34,7 +34,7 @@ Partial Class frmMain
         Me.btnDeliveryInfo = New System.Windows.Forms.Button()
         Me.btnDeliveryInfoChanges = New System.Windows.Forms.Button()
         Me.GroupBox1 = New System.Windows.Forms.GroupBox()
-        Me.Button1 = New System.Windows.Forms.Button()
+        Me.btnDeliveryInfoIncoming = New System.Windows.Forms.Button()
         Me.btnCheckIDDatabox = New System.Windows.Forms.Button()
         Me.GroupBox2 = New System.Windows.Forms.GroupBox()
         Me.btnZFO = New System.Windows.Forms.Button()
@@ -161,7 +161,7 @@ Partial Class frmMain
         '
         'GroupBox1
         '
-        Me.GroupBox1.Controls.Add(Me.Button1)
+        Me.GroupBox1.Controls.Add(Me.btnDeliveryInfoIncoming)
         Me.GroupBox1.Controls.Add(Me.btnDeliveryInfo)
         Me.GroupBox1.Controls.Add(Me.btnDeliveryInfoChanges)
         Me.GroupBox1.Location = New System.Drawing.Point(12, 91)
@@ -171,14 +171,14 @@ Partial Class frmMain
         Me.GroupBox1.TabStop = False
         Me.GroupBox1.Text = "Doručenky"
         '
-        'Button1
+        'btnDeliveryInfoIncoming
         '
-        Me.Button1.Location = New System.Drawing.Point(6, 78)
-        Me.Button1.Name = "Button1"
-        Me.Button1.Size = New System.Drawing.Size(257, 23)
-        Me.Button1.TabIndex = 1
-        Me.Button1.Text = "Stažení doručenek příchozí zprávy - celkové"
-        Me.Button1.UseVisualStyleBackColor = True
+        Me.btnDeliveryInfoIncoming.Location = New System.Drawing.Point(6, 78)
+        Me.btnDeliveryInfoIncoming.Name = "btnDeliveryInfoIncoming"
+        Me.btnDeliveryInfoIncoming.Size = New System.Drawing.Size(257, 23)
+        Me.btnDeliveryInfoIncoming.TabIndex = 1
+        Me.btnDeliveryInfoIncoming.Text = "Stažení doručenek příchozí zprávy - celkové"
+        Me.btnDeliveryInfoIncoming.UseVisualStyleBackColor = True
         '
         'btnCheckIDDatabox
         '
@@ -321,7 +321,7 @@ Partial Class frmMain
     Private WithEvents btnDownloadIncomingMsgToViewer As System.Windows.Forms.Button
     Friend WithEvents lblVerzeCaption As System.Windows.Forms.Label
     Friend WithEvents lblVerzeCislo As System.Windows.Forms.Label
-    Private WithEvents Button1 As System.Windows.Forms.Button
+    Private WithEvents btnDeliveryInfoIncoming As System.Windows.Forms.Button
     Friend WithEvents GroupBox3 As GroupBox
     Friend WithEvents Label1 As Label
     Friend WithEvents DateTimePickerOdData As DateTimePicker

@@ -92,7 +92,7 @@ Public Class frmMain
         downloadVodzForm.Dispose()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub btnDeliveryInfoIncoming_Click(sender As Object, e As EventArgs) Handles btnDeliveryInfoIncoming.Click
         For Each acctId In ConfigRunningValues.GetEnabledAcctIds()
             OpDeliveryInfo.GetDeliveryInfoIncominngMessages(acctId, DateTimePickerOdData.Value, Nothing, Nothing, "-1")
         Next

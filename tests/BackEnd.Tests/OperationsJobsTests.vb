@@ -119,7 +119,7 @@ Public Class OperationsJobsTests
     Public Sub DeliveryInfosOfReceivedMessages()
         Dim id = _f.Isds.Send(IsdsFixture.PoBox, IsdsFixture.FoBox, "Upomínka", "zaplatit")
         Click("btnReceiveIncomingMessages")
-        Click("Button1")
+        Click("btnDeliveryInfoIncoming")
         Assert.NotNull(Sql("SELECT Events FROM databoxIncomingMessages WHERE Id = @p0 AND DeliveryInfo IS NOT NULL", id))
     End Sub
 
@@ -151,7 +151,7 @@ Public Class OperationsJobsTests
         _f.Isds.Send(IsdsFixture.PoBox, IsdsFixture.FoBox, "Přijatá", "text")
         _f.Isds.Send(IsdsFixture.FoBox, IsdsFixture.PoBox, "Odeslaná", "text")
         Dim pool = Jallevex.DataBox2.MultiBox.Program.DataBoxInstance.ConfigDB.PoolDS
-        For Each button In {"btnReceiveIncomingMessages", "Button1", "btnDeliveryInfo", "btnDeliveryInfoChanges"}
+        For Each button In {"btnReceiveIncomingMessages", "btnDeliveryInfoIncoming", "btnDeliveryInfo", "btnDeliveryInfoChanges"}
             Dim before = pool.CurrentSessionCount
             Click(button)
             Assert.True(before = pool.CurrentSessionCount, button)
