@@ -33,23 +33,23 @@ Partial Class frmMain
         Me.btnReceiveIncomingMessages = New System.Windows.Forms.Button()
         Me.btnDeliveryInfo = New System.Windows.Forms.Button()
         Me.btnDeliveryInfoChanges = New System.Windows.Forms.Button()
-        Me.GroupBox1 = New System.Windows.Forms.GroupBox()
+        Me.deliveryInfoGroupBox = New System.Windows.Forms.GroupBox()
         Me.btnDeliveryInfoIncoming = New System.Windows.Forms.Button()
         Me.btnCheckIDDatabox = New System.Windows.Forms.Button()
-        Me.GroupBox2 = New System.Windows.Forms.GroupBox()
+        Me.extendedFunctionsGroupBox = New System.Windows.Forms.GroupBox()
         Me.btnZFO = New System.Windows.Forms.Button()
         Me.ButtonVODZ = New System.Windows.Forms.Button()
         Me.btnDownloadIncomingMsgToViewer = New System.Windows.Forms.Button()
         Me.lblVerzeCaption = New System.Windows.Forms.Label()
         Me.lblVerzeCislo = New System.Windows.Forms.Label()
-        Me.GroupBox3 = New System.Windows.Forms.GroupBox()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.filterGroupBox = New System.Windows.Forms.GroupBox()
+        Me.lblOdData = New System.Windows.Forms.Label()
         Me.DateTimePickerOdData = New System.Windows.Forms.DateTimePicker()
         Me.downloadOutgoingMessagesGroupBox.SuspendLayout()
         Me.separateGroupBox.SuspendLayout()
-        Me.GroupBox1.SuspendLayout()
-        Me.GroupBox2.SuspendLayout()
-        Me.GroupBox3.SuspendLayout()
+        Me.deliveryInfoGroupBox.SuspendLayout()
+        Me.extendedFunctionsGroupBox.SuspendLayout()
+        Me.filterGroupBox.SuspendLayout()
         Me.SuspendLayout()
         '
         'btnSetup
@@ -159,17 +159,17 @@ Partial Class frmMain
         Me.btnDeliveryInfoChanges.Text = "Stažení doručenek odchozí zprávy - změny"
         Me.btnDeliveryInfoChanges.UseVisualStyleBackColor = True
         '
-        'GroupBox1
+        'deliveryInfoGroupBox
         '
-        Me.GroupBox1.Controls.Add(Me.btnDeliveryInfoIncoming)
-        Me.GroupBox1.Controls.Add(Me.btnDeliveryInfo)
-        Me.GroupBox1.Controls.Add(Me.btnDeliveryInfoChanges)
-        Me.GroupBox1.Location = New System.Drawing.Point(12, 91)
-        Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(402, 109)
-        Me.GroupBox1.TabIndex = 6
-        Me.GroupBox1.TabStop = False
-        Me.GroupBox1.Text = "Doručenky"
+        Me.deliveryInfoGroupBox.Controls.Add(Me.btnDeliveryInfoIncoming)
+        Me.deliveryInfoGroupBox.Controls.Add(Me.btnDeliveryInfo)
+        Me.deliveryInfoGroupBox.Controls.Add(Me.btnDeliveryInfoChanges)
+        Me.deliveryInfoGroupBox.Location = New System.Drawing.Point(12, 91)
+        Me.deliveryInfoGroupBox.Name = "deliveryInfoGroupBox"
+        Me.deliveryInfoGroupBox.Size = New System.Drawing.Size(402, 109)
+        Me.deliveryInfoGroupBox.TabIndex = 6
+        Me.deliveryInfoGroupBox.TabStop = False
+        Me.deliveryInfoGroupBox.Text = "Doručenky"
         '
         'btnDeliveryInfoIncoming
         '
@@ -189,18 +189,18 @@ Partial Class frmMain
         Me.btnCheckIDDatabox.Text = "Dohledání datové schránky"
         Me.btnCheckIDDatabox.UseVisualStyleBackColor = True
         '
-        'GroupBox2
+        'extendedFunctionsGroupBox
         '
-        Me.GroupBox2.Controls.Add(Me.btnZFO)
-        Me.GroupBox2.Controls.Add(Me.ButtonVODZ)
-        Me.GroupBox2.Controls.Add(Me.btnDownloadIncomingMsgToViewer)
-        Me.GroupBox2.Controls.Add(Me.btnCheckIDDatabox)
-        Me.GroupBox2.Location = New System.Drawing.Point(12, 261)
-        Me.GroupBox2.Name = "GroupBox2"
-        Me.GroupBox2.Size = New System.Drawing.Size(402, 138)
-        Me.GroupBox2.TabIndex = 8
-        Me.GroupBox2.TabStop = False
-        Me.GroupBox2.Text = "Rozšířené funkce"
+        Me.extendedFunctionsGroupBox.Controls.Add(Me.btnZFO)
+        Me.extendedFunctionsGroupBox.Controls.Add(Me.ButtonVODZ)
+        Me.extendedFunctionsGroupBox.Controls.Add(Me.btnDownloadIncomingMsgToViewer)
+        Me.extendedFunctionsGroupBox.Controls.Add(Me.btnCheckIDDatabox)
+        Me.extendedFunctionsGroupBox.Location = New System.Drawing.Point(12, 261)
+        Me.extendedFunctionsGroupBox.Name = "extendedFunctionsGroupBox"
+        Me.extendedFunctionsGroupBox.Size = New System.Drawing.Size(402, 138)
+        Me.extendedFunctionsGroupBox.TabIndex = 8
+        Me.extendedFunctionsGroupBox.TabStop = False
+        Me.extendedFunctionsGroupBox.Text = "Rozšířené funkce"
         '
         'btnZFO
         '
@@ -249,25 +249,25 @@ Partial Class frmMain
         Me.lblVerzeCislo.TabIndex = 10
         Me.lblVerzeCislo.Text = "---"
         '
-        'GroupBox3
+        'filterGroupBox
         '
-        Me.GroupBox3.Controls.Add(Me.Label1)
-        Me.GroupBox3.Controls.Add(Me.DateTimePickerOdData)
-        Me.GroupBox3.Location = New System.Drawing.Point(12, 405)
-        Me.GroupBox3.Name = "GroupBox3"
-        Me.GroupBox3.Size = New System.Drawing.Size(401, 55)
-        Me.GroupBox3.TabIndex = 11
-        Me.GroupBox3.TabStop = False
-        Me.GroupBox3.Text = "Filtrace"
+        Me.filterGroupBox.Controls.Add(Me.lblOdData)
+        Me.filterGroupBox.Controls.Add(Me.DateTimePickerOdData)
+        Me.filterGroupBox.Location = New System.Drawing.Point(12, 405)
+        Me.filterGroupBox.Name = "filterGroupBox"
+        Me.filterGroupBox.Size = New System.Drawing.Size(401, 55)
+        Me.filterGroupBox.TabIndex = 11
+        Me.filterGroupBox.TabStop = False
+        Me.filterGroupBox.Text = "Filtrace"
         '
-        'Label1
+        'lblOdData
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(11, 27)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(23, 13)
-        Me.Label1.TabIndex = 9
-        Me.Label1.Text = "od:"
+        Me.lblOdData.AutoSize = True
+        Me.lblOdData.Location = New System.Drawing.Point(11, 27)
+        Me.lblOdData.Name = "lblOdData"
+        Me.lblOdData.Size = New System.Drawing.Size(23, 13)
+        Me.lblOdData.TabIndex = 9
+        Me.lblOdData.Text = "od:"
         '
         'DateTimePickerOdData
         '
@@ -282,11 +282,11 @@ Partial Class frmMain
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(430, 498)
         Me.Controls.Add(Me.btnSetup)
-        Me.Controls.Add(Me.GroupBox3)
+        Me.Controls.Add(Me.filterGroupBox)
         Me.Controls.Add(Me.lblVerzeCislo)
         Me.Controls.Add(Me.lblVerzeCaption)
-        Me.Controls.Add(Me.GroupBox2)
-        Me.Controls.Add(Me.GroupBox1)
+        Me.Controls.Add(Me.extendedFunctionsGroupBox)
+        Me.Controls.Add(Me.deliveryInfoGroupBox)
         Me.Controls.Add(Me.separateGroupBox)
         Me.Controls.Add(Me.downloadOutgoingMessagesGroupBox)
         Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(238, Byte))
@@ -296,10 +296,10 @@ Partial Class frmMain
         Me.Text = "Jallevex DS"
         Me.downloadOutgoingMessagesGroupBox.ResumeLayout(False)
         Me.separateGroupBox.ResumeLayout(False)
-        Me.GroupBox1.ResumeLayout(False)
-        Me.GroupBox2.ResumeLayout(False)
-        Me.GroupBox3.ResumeLayout(False)
-        Me.GroupBox3.PerformLayout()
+        Me.deliveryInfoGroupBox.ResumeLayout(False)
+        Me.extendedFunctionsGroupBox.ResumeLayout(False)
+        Me.filterGroupBox.ResumeLayout(False)
+        Me.filterGroupBox.PerformLayout()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
@@ -315,15 +315,15 @@ Partial Class frmMain
     Private WithEvents btnDeliveryInfo As System.Windows.Forms.Button
     Private WithEvents btnReceiveIncomingMessages As System.Windows.Forms.Button
     Private WithEvents btnDeliveryInfoChanges As System.Windows.Forms.Button
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents deliveryInfoGroupBox As System.Windows.Forms.GroupBox
     Private WithEvents btnCheckIDDatabox As System.Windows.Forms.Button
-    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents extendedFunctionsGroupBox As System.Windows.Forms.GroupBox
     Private WithEvents btnDownloadIncomingMsgToViewer As System.Windows.Forms.Button
     Friend WithEvents lblVerzeCaption As System.Windows.Forms.Label
     Friend WithEvents lblVerzeCislo As System.Windows.Forms.Label
     Private WithEvents btnDeliveryInfoIncoming As System.Windows.Forms.Button
-    Friend WithEvents GroupBox3 As GroupBox
-    Friend WithEvents Label1 As Label
+    Friend WithEvents filterGroupBox As GroupBox
+    Friend WithEvents lblOdData As Label
     Friend WithEvents DateTimePickerOdData As DateTimePicker
     Private WithEvents ButtonVODZ As Button
     Private WithEvents btnZFO As Button
