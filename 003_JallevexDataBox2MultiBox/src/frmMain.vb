@@ -86,10 +86,10 @@ Public Class frmMain
     ''' the viewer; the large-message button makes it download a large (VoDZ) message.
     ''' </summary>
     Private Sub btnDownloadIncomingMsgToViewer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDownloadIncomingMsgToViewer.Click, ButtonVODZ.Click
-        Dim downloadVodzForm As New frmDownloadIncomingMsgToViewer
-        downloadVodzForm.IsVoDZ = sender Is ButtonVODZ
-        downloadVodzForm.ShowDialog()
-        downloadVodzForm.Dispose()
+        Dim viewerForm As New frmDownloadIncomingMsgToViewer
+        viewerForm.IsVoDZ = sender Is ButtonVODZ
+        viewerForm.ShowDialog()
+        viewerForm.Dispose()
     End Sub
 
     Private Sub btnDeliveryInfoIncoming_Click(sender As Object, e As EventArgs) Handles btnDeliveryInfoIncoming.Click
