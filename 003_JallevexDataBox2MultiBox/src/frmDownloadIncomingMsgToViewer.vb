@@ -29,7 +29,7 @@ Public Class frmDownloadIncomingMsgToViewer
         Me.Close()
     End Sub
 
-    Private Sub frmOveritIDDatoveSchranky_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frmDownloadIncomingMsgToViewer_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim lstAccts As List(Of IConfigAccount) = ConfigRunningValues.GetListOfAccount
 
         cboDataBox.DataSource = lstAccts
@@ -47,7 +47,7 @@ Public Class frmDownloadIncomingMsgToViewer
         End If
     End Sub
 
-    Private Sub btnOverit_Click(sender As Object, e As EventArgs) Handles btnStahnout.Click
+    Private Sub btnStahnout_Click(sender As Object, e As EventArgs) Handles btnStahnout.Click
         Dim except As Exception = Nothing
         If txtID.Text.Trim = "" Then
             txtState.Text = "Nebylo zadáno ID zprávy."
