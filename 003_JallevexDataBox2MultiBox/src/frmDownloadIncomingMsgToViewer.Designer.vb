@@ -23,17 +23,17 @@ Partial Class frmDownloadIncomingMsgToViewer
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.btnClose = New System.Windows.Forms.Button()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblID = New System.Windows.Forms.Label()
         Me.txtID = New System.Windows.Forms.TextBox()
         Me.btnStahnout = New System.Windows.Forms.Button()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.lblState = New System.Windows.Forms.Label()
         Me.txtState = New System.Windows.Forms.TextBox()
-        Me.PropertyGrid1 = New System.Windows.Forms.PropertyGrid()
+        Me.pgMessage = New System.Windows.Forms.PropertyGrid()
         Me.lblDataBox = New System.Windows.Forms.Label()
         Me.cboDataBox = New System.Windows.Forms.ComboBox()
-        Me.PropertyGrid2 = New System.Windows.Forms.PropertyGrid()
-        Me.DataGridView1 = New System.Windows.Forms.DataGridView()
-        CType(Me.DataGridView1, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.pgMessageData = New System.Windows.Forms.PropertyGrid()
+        Me.dgvFiles = New System.Windows.Forms.DataGridView()
+        CType(Me.dgvFiles, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'btnClose
@@ -46,14 +46,14 @@ Partial Class frmDownloadIncomingMsgToViewer
         Me.btnClose.Text = "Zavřít"
         Me.btnClose.UseVisualStyleBackColor = True
         '
-        'Label1
+        'lblID
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(12, 45)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(22, 13)
-        Me.Label1.TabIndex = 1
-        Me.Label1.Text = "ID:"
+        Me.lblID.AutoSize = True
+        Me.lblID.Location = New System.Drawing.Point(12, 45)
+        Me.lblID.Name = "lblID"
+        Me.lblID.Size = New System.Drawing.Size(22, 13)
+        Me.lblID.TabIndex = 1
+        Me.lblID.Text = "ID:"
         '
         'txtID
         '
@@ -72,14 +72,14 @@ Partial Class frmDownloadIncomingMsgToViewer
         Me.btnStahnout.Text = "Stáhnout"
         Me.btnStahnout.UseVisualStyleBackColor = True
         '
-        'Label2
+        'lblState
         '
-        Me.Label2.AutoSize = True
-        Me.Label2.Location = New System.Drawing.Point(12, 75)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(33, 13)
-        Me.Label2.TabIndex = 4
-        Me.Label2.Text = "Stav:"
+        Me.lblState.AutoSize = True
+        Me.lblState.Location = New System.Drawing.Point(12, 75)
+        Me.lblState.Name = "lblState"
+        Me.lblState.Size = New System.Drawing.Size(33, 13)
+        Me.lblState.TabIndex = 4
+        Me.lblState.Text = "Stav:"
         '
         'txtState
         '
@@ -89,17 +89,17 @@ Partial Class frmDownloadIncomingMsgToViewer
         Me.txtState.Size = New System.Drawing.Size(358, 21)
         Me.txtState.TabIndex = 5
         '
-        'PropertyGrid1
+        'pgMessage
         '
-        Me.PropertyGrid1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.pgMessage.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PropertyGrid1.HelpVisible = False
-        Me.PropertyGrid1.Location = New System.Drawing.Point(70, 102)
-        Me.PropertyGrid1.Name = "PropertyGrid1"
-        Me.PropertyGrid1.Size = New System.Drawing.Size(361, 86)
-        Me.PropertyGrid1.TabIndex = 6
-        Me.PropertyGrid1.ToolbarVisible = False
+        Me.pgMessage.HelpVisible = False
+        Me.pgMessage.Location = New System.Drawing.Point(70, 102)
+        Me.pgMessage.Name = "pgMessage"
+        Me.pgMessage.Size = New System.Drawing.Size(361, 86)
+        Me.pgMessage.TabIndex = 6
+        Me.pgMessage.ToolbarVisible = False
         '
         'lblDataBox
         '
@@ -119,45 +119,45 @@ Partial Class frmDownloadIncomingMsgToViewer
         Me.cboDataBox.Size = New System.Drawing.Size(242, 21)
         Me.cboDataBox.TabIndex = 8
         '
-        'PropertyGrid2
+        'pgMessageData
         '
-        Me.PropertyGrid2.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+        Me.pgMessageData.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
                     Or System.Windows.Forms.AnchorStyles.Left) _
                     Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.PropertyGrid2.HelpVisible = False
-        Me.PropertyGrid2.Location = New System.Drawing.Point(70, 194)
-        Me.PropertyGrid2.Name = "PropertyGrid2"
-        Me.PropertyGrid2.Size = New System.Drawing.Size(361, 181)
-        Me.PropertyGrid2.TabIndex = 9
-        Me.PropertyGrid2.ToolbarVisible = False
+        Me.pgMessageData.HelpVisible = False
+        Me.pgMessageData.Location = New System.Drawing.Point(70, 194)
+        Me.pgMessageData.Name = "pgMessageData"
+        Me.pgMessageData.Size = New System.Drawing.Size(361, 181)
+        Me.pgMessageData.TabIndex = 9
+        Me.pgMessageData.ToolbarVisible = False
         '
-        'DataGridView1
+        'dgvFiles
         '
-        Me.DataGridView1.BackgroundColor = System.Drawing.Color.White
-        Me.DataGridView1.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-        Me.DataGridView1.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.DataGridView1.Location = New System.Drawing.Point(70, 382)
-        Me.DataGridView1.Name = "DataGridView1"
-        Me.DataGridView1.RowHeadersVisible = False
-        Me.DataGridView1.RowTemplate.ReadOnly = True
-        Me.DataGridView1.Size = New System.Drawing.Size(361, 95)
-        Me.DataGridView1.TabIndex = 10
+        Me.dgvFiles.BackgroundColor = System.Drawing.Color.White
+        Me.dgvFiles.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
+        Me.dgvFiles.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.dgvFiles.Location = New System.Drawing.Point(70, 382)
+        Me.dgvFiles.Name = "dgvFiles"
+        Me.dgvFiles.RowHeadersVisible = False
+        Me.dgvFiles.RowTemplate.ReadOnly = True
+        Me.dgvFiles.Size = New System.Drawing.Size(361, 95)
+        Me.dgvFiles.TabIndex = 10
         '
         'frmDownloadIncomingMsgToViewer
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(443, 517)
-        Me.Controls.Add(Me.DataGridView1)
-        Me.Controls.Add(Me.PropertyGrid2)
+        Me.Controls.Add(Me.dgvFiles)
+        Me.Controls.Add(Me.pgMessageData)
         Me.Controls.Add(Me.cboDataBox)
         Me.Controls.Add(Me.lblDataBox)
-        Me.Controls.Add(Me.PropertyGrid1)
+        Me.Controls.Add(Me.pgMessage)
         Me.Controls.Add(Me.txtState)
-        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.lblState)
         Me.Controls.Add(Me.btnStahnout)
         Me.Controls.Add(Me.txtID)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblID)
         Me.Controls.Add(Me.btnClose)
         Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(238, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
@@ -167,20 +167,20 @@ Partial Class frmDownloadIncomingMsgToViewer
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
         Me.Text = "Stáhnutí DZ bez uložení - prohlížeč"
-        CType(Me.DataGridView1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.dgvFiles, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
         Me.PerformLayout()
 
     End Sub
     Friend WithEvents btnClose As Button
-    Friend WithEvents Label1 As Label
+    Friend WithEvents lblID As Label
     Friend WithEvents txtID As TextBox
     Friend WithEvents btnStahnout As Button
-    Friend WithEvents Label2 As Label
+    Friend WithEvents lblState As Label
     Friend WithEvents txtState As TextBox
-    Friend WithEvents PropertyGrid1 As PropertyGrid
+    Friend WithEvents pgMessage As PropertyGrid
     Friend WithEvents lblDataBox As Label
     Friend WithEvents cboDataBox As ComboBox
-    Friend WithEvents PropertyGrid2 As PropertyGrid
-    Friend WithEvents DataGridView1 As DataGridView
+    Friend WithEvents pgMessageData As PropertyGrid
+    Friend WithEvents dgvFiles As DataGridView
 End Class

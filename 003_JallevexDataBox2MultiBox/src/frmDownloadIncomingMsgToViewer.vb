@@ -56,9 +56,9 @@ Public Class frmDownloadIncomingMsgToViewer
 
         ' Views are cleared before the download, so a failed download never leaves the previous
         ' message on screen.
-        PropertyGrid1.SelectedObject = Nothing
-        PropertyGrid2.SelectedObject = Nothing
-        DataGridView1.DataSource = Nothing
+        pgMessage.SelectedObject = Nothing
+        pgMessageData.SelectedObject = Nothing
+        dgvFiles.DataSource = Nothing
 
         Dim ra As ConfigRunningValues.ConfigRunningAccount = ConfigRunningValues.GetAcctByDataBoxId(cboDataBox.SelectedValue)
 
@@ -82,9 +82,9 @@ Public Class frmDownloadIncomingMsgToViewer
             MsgBox(except.Message & vbNewLine & except.StackTrace)
         Else
             txtState.Text = "OK"
-            PropertyGrid1.SelectedObject = downloadedMsg.ReturnedMessage
-            PropertyGrid2.SelectedObject = downloadedMsg.ReturnedMessage.dmDm
-            DataGridView1.DataSource = New DMFiles(downloadedMsg.ReturnedMessage.dmDm.dmFiles).Files
+            pgMessage.SelectedObject = downloadedMsg.ReturnedMessage
+            pgMessageData.SelectedObject = downloadedMsg.ReturnedMessage.dmDm
+            dgvFiles.DataSource = New DMFiles(downloadedMsg.ReturnedMessage.dmDm.dmFiles).Files
         End If
 
         ' The connector is closed whether or not the download succeeded, and an error while

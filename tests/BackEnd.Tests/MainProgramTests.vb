@@ -353,7 +353,7 @@ Public Class MainProgramTests
                                                                  Ctl(Of Windows.Forms.TextBox)(d, "txtID").Text = ids(i)
                                                                  Ctl(Of Windows.Forms.Button)(d, "btnStahnout").PerformClick()
                                                                  Xunit.Assert.Equal("OK", Ctl(Of Windows.Forms.TextBox)(d, "txtState").Text)
-                                                                 shown = Ctl(Of Windows.Forms.PropertyGrid)(d, "PropertyGrid2").SelectedObject
+                                                                 shown = Ctl(Of Windows.Forms.PropertyGrid)(d, "pgMessageData").SelectedObject
                                                                  d.Close()
                                                              End Sub, Sub() Ctl(Of Windows.Forms.Button)(main, If(i = 0, "btnDownloadIncomingMsgToViewer", "ButtonVODZ")).PerformClick())
                 Xunit.Assert.Equal(ids(i), shown.dmID)
