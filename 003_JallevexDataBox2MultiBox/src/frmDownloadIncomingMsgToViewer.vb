@@ -60,11 +60,11 @@ Public Class frmDownloadIncomingMsgToViewer
         pgMessageData.SelectedObject = Nothing
         dgvFiles.DataSource = Nothing
 
-        Dim ra As ConfigRunningValues.ConfigRunningAccount = ConfigRunningValues.GetAcctByDataBoxId(cboDataBox.SelectedValue)
+        Dim acct As ConfigRunningValues.ConfigRunningAccount = ConfigRunningValues.GetAcctByDataBoxId(cboDataBox.SelectedValue)
 
         Dim connector As Connector
         Try
-            connector = New Connector(ra)
+            connector = New Connector(acct)
         Catch ex As Exception
             txtState.Text = ex.Message
             Exit Sub
