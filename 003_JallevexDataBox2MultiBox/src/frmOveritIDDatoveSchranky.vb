@@ -13,10 +13,10 @@ Public Class frmOveritIDDatoveSchranky
     Private Sub frmOveritIDDatoveSchranky_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         _acct = Nothing
-        Dim l As List(Of IConfigAccount) = ConfigRunningValues.GetListOfAccount
+        Dim accts As List(Of IConfigAccount) = ConfigRunningValues.GetListOfAccount
 
         ' With no account, both lookup controls are disabled, so the lookup handler cannot run.
-        If l.Count < 1 Then
+        If accts.Count < 1 Then
             btnDohledat.Enabled = False
             txtID.Enabled = False
             MsgBox("Neexistuje účet, přes který by bylo možné ověřovat datové schránky.",
@@ -24,12 +24,12 @@ Public Class frmOveritIDDatoveSchranky
                    "Ověření datových schránek")
         Else
             ' Lookups always go through the first configured account.
-            _acct = ConfigRunningValues.GetAcctByDataBoxId(l.Item(0).DataBoxId)
+            _acct = ConfigRunningValues.GetAcctByDataBoxId(accts.Item(0).DataBoxId)
         End If
 
     End Sub
 
-    Private Sub btnOverit_Click(sender As Object, e As EventArgs) Handles btnDohledat.Click
+    Private Sub btnDohledat_Click(sender As Object, e As EventArgs) Handles btnDohledat.Click
         Dim ex As Exception = Nothing
         ' Cleared first so that a failed lookup never leaves the previous owner's details on
         ' screen.
@@ -41,16 +41,16 @@ Public Class frmOveritIDDatoveSchranky
 
         ' The connector is created on the first lookup and reused for every later one.
         If _ci Is Nothing Then _ci = New Services.Connector(_acct)
-        Dim l As List(Of tDbOwnerInfoExt) = Operations.Search_FindDataBox(_ci, txtID.Text, ex)
+        Dim owners As List(Of tDbOwnerInfoExt) = Operations.Search_FindDataBox(_ci, txtID.Text, ex)
 
         If Not ex Is Nothing Then
             txtState.Text = ex.Message
-        ElseIf l.Count < 1 Then
+        ElseIf owners.Count < 1 Then
             txtState.Text = "Datová schránka nebyla nalezena."
         Else
             txtState.Text = "OK"
             ' Only the first returned owner is shown.
-            PropertyGrid1.SelectedObject = l.Item(0)
+            PropertyGrid1.SelectedObject = owners.Item(0)
         End If
 
     End Sub
