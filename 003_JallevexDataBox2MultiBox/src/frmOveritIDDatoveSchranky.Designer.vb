@@ -23,12 +23,12 @@ Partial Class frmOveritIDDatoveSchranky
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.btnClose = New System.Windows.Forms.Button()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblID = New System.Windows.Forms.Label()
         Me.txtID = New System.Windows.Forms.TextBox()
         Me.btnDohledat = New System.Windows.Forms.Button()
-        Me.Label2 = New System.Windows.Forms.Label()
+        Me.lblState = New System.Windows.Forms.Label()
         Me.txtState = New System.Windows.Forms.TextBox()
-        Me.PropertyGrid1 = New System.Windows.Forms.PropertyGrid()
+        Me.pgOwner = New System.Windows.Forms.PropertyGrid()
         Me.SuspendLayout()
         '
         'btnClose
@@ -40,14 +40,14 @@ Partial Class frmOveritIDDatoveSchranky
         Me.btnClose.Text = "Zavřít"
         Me.btnClose.UseVisualStyleBackColor = True
         '
-        'Label1
+        'lblID
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Location = New System.Drawing.Point(12, 16)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(22, 13)
-        Me.Label1.TabIndex = 1
-        Me.Label1.Text = "ID:"
+        Me.lblID.AutoSize = True
+        Me.lblID.Location = New System.Drawing.Point(12, 16)
+        Me.lblID.Name = "lblID"
+        Me.lblID.Size = New System.Drawing.Size(22, 13)
+        Me.lblID.TabIndex = 1
+        Me.lblID.Text = "ID:"
         '
         'txtID
         '
@@ -66,14 +66,14 @@ Partial Class frmOveritIDDatoveSchranky
         Me.btnDohledat.Text = "Dohledat"
         Me.btnDohledat.UseVisualStyleBackColor = True
         '
-        'Label2
+        'lblState
         '
-        Me.Label2.AutoSize = True
-        Me.Label2.Location = New System.Drawing.Point(12, 44)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(33, 13)
-        Me.Label2.TabIndex = 4
-        Me.Label2.Text = "Stav:"
+        Me.lblState.AutoSize = True
+        Me.lblState.Location = New System.Drawing.Point(12, 44)
+        Me.lblState.Name = "lblState"
+        Me.lblState.Size = New System.Drawing.Size(33, 13)
+        Me.lblState.TabIndex = 4
+        Me.lblState.Text = "Stav:"
         '
         'txtState
         '
@@ -83,26 +83,26 @@ Partial Class frmOveritIDDatoveSchranky
         Me.txtState.Size = New System.Drawing.Size(377, 21)
         Me.txtState.TabIndex = 5
         '
-        'PropertyGrid1
+        'pgOwner
         '
-        Me.PropertyGrid1.HelpVisible = False
-        Me.PropertyGrid1.Location = New System.Drawing.Point(51, 68)
-        Me.PropertyGrid1.Name = "PropertyGrid1"
-        Me.PropertyGrid1.Size = New System.Drawing.Size(377, 317)
-        Me.PropertyGrid1.TabIndex = 6
-        Me.PropertyGrid1.ToolbarVisible = False
+        Me.pgOwner.HelpVisible = False
+        Me.pgOwner.Location = New System.Drawing.Point(51, 68)
+        Me.pgOwner.Name = "pgOwner"
+        Me.pgOwner.Size = New System.Drawing.Size(377, 317)
+        Me.pgOwner.TabIndex = 6
+        Me.pgOwner.ToolbarVisible = False
         '
         'frmOveritIDDatoveSchranky
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(440, 426)
-        Me.Controls.Add(Me.PropertyGrid1)
+        Me.Controls.Add(Me.pgOwner)
         Me.Controls.Add(Me.txtState)
-        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.lblState)
         Me.Controls.Add(Me.btnDohledat)
         Me.Controls.Add(Me.txtID)
-        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.lblID)
         Me.Controls.Add(Me.btnClose)
         Me.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(238, Byte))
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
@@ -118,10 +118,10 @@ Partial Class frmOveritIDDatoveSchranky
     End Sub
 
     Friend WithEvents btnClose As System.Windows.Forms.Button
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblID As System.Windows.Forms.Label
     Friend WithEvents txtID As System.Windows.Forms.TextBox
     Friend WithEvents btnDohledat As System.Windows.Forms.Button
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lblState As System.Windows.Forms.Label
     Friend WithEvents txtState As System.Windows.Forms.TextBox
-    Friend WithEvents PropertyGrid1 As System.Windows.Forms.PropertyGrid
+    Friend WithEvents pgOwner As System.Windows.Forms.PropertyGrid
 End Class

@@ -33,7 +33,7 @@ Public Class frmOveritIDDatoveSchranky
         Dim ex As Exception = Nothing
         ' Cleared first so that a failed lookup never leaves the previous owner's details on
         ' screen.
-        PropertyGrid1.SelectedObject = Nothing
+        pgOwner.SelectedObject = Nothing
         If txtID.Text.Trim = "" Then
             txtState.Text = "Nebylo zadáno ID datové schránky."
             Exit Sub
@@ -50,7 +50,7 @@ Public Class frmOveritIDDatoveSchranky
         Else
             txtState.Text = "OK"
             ' Only the first returned owner is shown.
-            PropertyGrid1.SelectedObject = owners.Item(0)
+            pgOwner.SelectedObject = owners.Item(0)
         End If
 
     End Sub

@@ -311,7 +311,7 @@ Public Class MainProgramTests
             frm.Show()
             Dim id = Ctl(Of Windows.Forms.TextBox)(frm, "txtID")
             Dim state = Ctl(Of Windows.Forms.TextBox)(frm, "txtState")
-            Dim grid = Ctl(Of Windows.Forms.PropertyGrid)(frm, "PropertyGrid1")
+            Dim grid = Ctl(Of Windows.Forms.PropertyGrid)(frm, "pgOwner")
             id.Text = IsdsFixture.PoBox
             Ctl(Of Windows.Forms.Button)(frm, "btnDohledat").PerformClick()
             Xunit.Assert.Equal("OK", state.Text)
