@@ -26,11 +26,11 @@ Namespace Forms
             Me.btnClose = New System.Windows.Forms.Button()
             Me.lblDataBox = New System.Windows.Forms.Label()
             Me.cboDataBox = New System.Windows.Forms.ComboBox()
-            Me.Label1 = New System.Windows.Forms.Label()
+            Me.lblID = New System.Windows.Forms.Label()
             Me.txtID = New System.Windows.Forms.TextBox()
             Me.chckVoDZ = New System.Windows.Forms.CheckBox()
             Me.btnStahnout = New System.Windows.Forms.Button()
-            Me.Label2 = New System.Windows.Forms.Label()
+            Me.lblState = New System.Windows.Forms.Label()
             Me.txtState = New System.Windows.Forms.TextBox()
             Me.SuspendLayout()
             '
@@ -61,14 +61,14 @@ Namespace Forms
             Me.cboDataBox.Size = New System.Drawing.Size(242, 21)
             Me.cboDataBox.TabIndex = 1
             '
-            'Label1
+            'lblID
             '
-            Me.Label1.AutoSize = True
-            Me.Label1.Location = New System.Drawing.Point(12, 45)
-            Me.Label1.Name = "Label1"
-            Me.Label1.Size = New System.Drawing.Size(22, 13)
-            Me.Label1.TabIndex = 2
-            Me.Label1.Text = "ID:"
+            Me.lblID.AutoSize = True
+            Me.lblID.Location = New System.Drawing.Point(12, 45)
+            Me.lblID.Name = "lblID"
+            Me.lblID.Size = New System.Drawing.Size(22, 13)
+            Me.lblID.TabIndex = 2
+            Me.lblID.Text = "ID:"
             '
             'txtID
             '
@@ -97,14 +97,14 @@ Namespace Forms
             Me.btnStahnout.Text = "Stáhnout ZFO"
             Me.btnStahnout.UseVisualStyleBackColor = True
             '
-            'Label2
+            'lblState
             '
-            Me.Label2.AutoSize = True
-            Me.Label2.Location = New System.Drawing.Point(12, 99)
-            Me.Label2.Name = "Label2"
-            Me.Label2.Size = New System.Drawing.Size(33, 13)
-            Me.Label2.TabIndex = 6
-            Me.Label2.Text = "Stav:"
+            Me.lblState.AutoSize = True
+            Me.lblState.Location = New System.Drawing.Point(12, 99)
+            Me.lblState.Name = "lblState"
+            Me.lblState.Size = New System.Drawing.Size(33, 13)
+            Me.lblState.TabIndex = 6
+            Me.lblState.Text = "Stav:"
             '
             'txtState
             '
@@ -120,11 +120,11 @@ Namespace Forms
             Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
             Me.ClientSize = New System.Drawing.Size(440, 163)
             Me.Controls.Add(Me.txtState)
-            Me.Controls.Add(Me.Label2)
+            Me.Controls.Add(Me.lblState)
             Me.Controls.Add(Me.btnStahnout)
             Me.Controls.Add(Me.chckVoDZ)
             Me.Controls.Add(Me.txtID)
-            Me.Controls.Add(Me.Label1)
+            Me.Controls.Add(Me.lblID)
             Me.Controls.Add(Me.cboDataBox)
             Me.Controls.Add(Me.lblDataBox)
             Me.Controls.Add(Me.btnClose)
@@ -144,11 +144,11 @@ Namespace Forms
         Friend WithEvents btnClose As System.Windows.Forms.Button
         Friend WithEvents lblDataBox As System.Windows.Forms.Label
         Friend WithEvents cboDataBox As System.Windows.Forms.ComboBox
-        Friend WithEvents Label1 As System.Windows.Forms.Label
+        Friend WithEvents lblID As System.Windows.Forms.Label
         Friend WithEvents txtID As System.Windows.Forms.TextBox
         Friend WithEvents chckVoDZ As System.Windows.Forms.CheckBox
         Friend WithEvents btnStahnout As System.Windows.Forms.Button
-        Friend WithEvents Label2 As System.Windows.Forms.Label
+        Friend WithEvents lblState As System.Windows.Forms.Label
         Friend WithEvents txtState As System.Windows.Forms.TextBox
     End Class
 End Namespace
