@@ -57,8 +57,8 @@ Partial Class frmSettings
         Me.colUserName = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.colDisabled = New System.Windows.Forms.DataGridViewCheckBoxColumn()
         Me.colIsOVM = New System.Windows.Forms.DataGridViewCheckBoxColumn()
-        Me.ColumnDVR = New System.Windows.Forms.DataGridViewCheckBoxColumn()
-        Me.TEST = New System.Windows.Forms.DataGridViewCheckBoxColumn()
+        Me.colDVR = New System.Windows.Forms.DataGridViewCheckBoxColumn()
+        Me.colTest = New System.Windows.Forms.DataGridViewCheckBoxColumn()
         Me.pnlAccounts.SuspendLayout()
         CType(Me.dgv, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.tsAccounts.SuspendLayout()
@@ -141,7 +141,7 @@ Partial Class frmSettings
         Me.dgv.BackgroundColor = System.Drawing.Color.White
         Me.dgv.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
         Me.dgv.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
-        Me.dgv.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colName, Me.colId, Me.colUserName, Me.colDisabled, Me.colIsOVM, Me.ColumnDVR, Me.TEST})
+        Me.dgv.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.colName, Me.colId, Me.colUserName, Me.colDisabled, Me.colIsOVM, Me.colDVR, Me.colTest})
         Me.dgv.Dock = System.Windows.Forms.DockStyle.Fill
         Me.dgv.EditMode = System.Windows.Forms.DataGridViewEditMode.EditProgrammatically
         Me.dgv.GridColor = System.Drawing.Color.FromArgb(CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer), CType(CType(224, Byte), Integer))
@@ -398,20 +398,20 @@ Partial Class frmSettings
         Me.colIsOVM.Name = "colIsOVM"
         Me.colIsOVM.Width = 55
         '
-        'ColumnDVR
+        'colDVR
         '
-        Me.ColumnDVR.DataPropertyName = "DoVlastnichRukou"
-        Me.ColumnDVR.HeaderText = "DVR"
-        Me.ColumnDVR.Name = "ColumnDVR"
-        Me.ColumnDVR.Width = 55
+        Me.colDVR.DataPropertyName = "DoVlastnichRukou"
+        Me.colDVR.HeaderText = "DVR"
+        Me.colDVR.Name = "colDVR"
+        Me.colDVR.Width = 55
         '
-        'TEST
+        'colTest
         '
-        Me.TEST.DataPropertyName = "TestDS"
-        Me.TEST.HeaderText = "Test"
-        Me.TEST.Name = "TEST"
-        Me.TEST.ReadOnly = True
-        Me.TEST.Width = 55
+        Me.colTest.DataPropertyName = "TestDS"
+        Me.colTest.HeaderText = "Test"
+        Me.colTest.Name = "colTest"
+        Me.colTest.ReadOnly = True
+        Me.colTest.Width = 55
         '
         'frmSettings
         '
@@ -478,6 +478,6 @@ Partial Class frmSettings
     Friend WithEvents colUserName As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents colDisabled As System.Windows.Forms.DataGridViewCheckBoxColumn
     Friend WithEvents colIsOVM As System.Windows.Forms.DataGridViewCheckBoxColumn
-    Friend WithEvents ColumnDVR As DataGridViewCheckBoxColumn
-    Friend WithEvents TEST As DataGridViewCheckBoxColumn
+    Friend WithEvents colDVR As DataGridViewCheckBoxColumn
+    Friend WithEvents colTest As DataGridViewCheckBoxColumn
 End Class
