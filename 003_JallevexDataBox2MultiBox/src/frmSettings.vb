@@ -187,7 +187,7 @@ Public Class frmSettings
         End If
 
         Dim owner, data As String
-        Dim db() As Byte
+        Dim bytes() As Byte
         Dim parts() As String
         Dim newacct As ConfigAccount
         Dim newaccts As New List(Of ConfigAccount)
@@ -200,13 +200,13 @@ Public Class frmSettings
             Try
                 owner = node.Attribute(XName.Get("Owner")).Value
                 data = node.Attribute(XName.Get("Data")).Value
-                db = Convert.FromBase64String(data)
+                bytes = Convert.FromBase64String(data)
                 ' Data holds Base64 of encrypted bytes. After decryption it is UTF-16 text with fields
                 ' separated by Chr(4): Owner, DataBoxId, UserName, Pwd and Disabled. For example, "A"
                 ' & Chr(4) & "x1" & Chr(4) & "u" & Chr(4) & "p" & Chr(4) & "False" splits into 5
                 ' parts.
-                db = Global.Jallevex.DataBox2.Fncs.DataDecrypt(db).ToArray
-                data = System.Text.Encoding.Unicode.GetString(db)
+                bytes = Global.Jallevex.DataBox2.Fncs.DataDecrypt(bytes).ToArray
+                data = System.Text.Encoding.Unicode.GetString(bytes)
                 parts = Split(data, Chr(4))
 
                 newacct = New ConfigAccount
