@@ -19,7 +19,7 @@ Public Class frmProgress
                                                                                                  _ended = True
                                                                                                  btnClose.Text = "Zavřít"
                                                                                                  btnClose.Enabled = True
-                                                                                             End Sub), Nothing, -1, True)
+                                                                                             End Sub), Nothing, Threading.Timeout.Infinite, True)
     End Sub
 
     Private Sub OnUI(a As Action)
