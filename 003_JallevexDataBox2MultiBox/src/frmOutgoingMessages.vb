@@ -65,7 +65,7 @@ Public Class frmOutgoingMessages
         If chckSelection.Checked Then chckSelection.Checked = False
         CheckUncheckAll(True)
         ' Once the Staženo filter has been used, the grid shows a filtered copy; it is built again.
-        If BindingSourceZpravy.DataSource IsNot _lst Then CheckBoxStazeno_CheckedChanged(Nothing, Nothing)
+        If BindingSourceZpravy.DataSource IsNot _lst Then CheckBoxStazeno_CheckStateChanged(Nothing, Nothing)
     End Sub
 
     ''' <summary>
@@ -167,7 +167,7 @@ Public Class frmOutgoingMessages
     ''' The grid shows a new list built from _lst that holds the same items, so ticks made in the
     ''' grid reach _lst. In Zfo mode a message counts as downloaded when it has its ZFO.
     ''' </summary>
-    Private Sub CheckBoxStazeno_CheckedChanged(sender As Object, e As EventArgs) Handles CheckBoxStazeno.CheckStateChanged
+    Private Sub CheckBoxStazeno_CheckStateChanged(sender As Object, e As EventArgs) Handles CheckBoxStazeno.CheckStateChanged
         If CheckBoxStazeno.CheckState = CheckState.Checked Then
             BindingSourceZpravy.DataSource = New BindingList(Of OutgoingDownloadedMessage)((From x In _lst Where If(_processType = ProcessDownloadTypeEnum.Zfo, x.HasZfo, x.ISIsMessageIn)).ToList)
         End If
