@@ -103,7 +103,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub btnZFOVODZ_Click(sender As Object, e As EventArgs) Handles btnZFO.Click
+    Private Sub btnZFO_Click(sender As Object, e As EventArgs) Handles btnZFO.Click
         Dim zfoVodzForm = New frmZFOVODZ
         zfoVodzForm.ShowDialog()
         zfoVodzForm.Dispose()
