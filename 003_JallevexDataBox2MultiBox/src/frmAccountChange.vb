@@ -1,4 +1,3 @@
-Imports Jallevex.DataBox2.Common
 Imports Jallevex.DataBox2.Services
 
 Public Class frmAccountChange
@@ -21,7 +20,7 @@ Public Class frmAccountChange
             Me.CheckBoxdoVlastnichRukou.Checked = _acct.DoVlastnichRukou
             Me.chkTest.Checked = _acct.TestDS
             Me.txtVODZ.Text = _acct.VoDZURL
-            Me.CheckBoxVODTOut.Checked = _acct.OdesilatVODZ
+            Me.CheckBoxVODZOut.Checked = _acct.OdesilatVODZ
             Me.CheckBoxVODZIN.Checked = _acct.AutomatickyStahovatVODZ
             Me.TextBoxLimit.Text = _acct.LimitProObycejneZpravy.ToString()
         Else
@@ -38,7 +37,7 @@ Public Class frmAccountChange
                 Return
             End If
 
-            '2.4 jen unikatní Id of databox 
+            'jen unikatní Id of databox
             For Each o As ConfigAccount In _config.Accounts
                 ' The new ID is trimmed before this comparison, but the stored IDs are not.
                 If o.DataBoxId = databoxId Then
@@ -49,17 +48,17 @@ Public Class frmAccountChange
 
             _acct = New ConfigAccount With {.DataBoxId = txtId.Text.Trim(),
                     .Owner = txtOwner.Text,
-                .UserName = txtUser.Text,
+                    .UserName = txtUser.Text,
                     .Pwd = txtPwd.Text,
                     .Disabled = chckDisable.Checked,
-                     .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
+                    .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
                     .IsOVM = CheckBoxOVMDorucovani.Checked,
                     .TestDS = chkTest.Checked,
                     .VoDZURL = txtVODZ.Text(),
                     .AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked,
-                     .OdesilatVODZ = CheckBoxVODTOut.Checked,
+                    .OdesilatVODZ = CheckBoxVODZOut.Checked,
                     .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
-        }
+            }
             If Not _config.Accounts.Contains(_acct) Then
                 _config.Accounts.Add(_acct)
             End If
@@ -73,7 +72,7 @@ Public Class frmAccountChange
             _acct.TestDS = chkTest.Checked
             _acct.VoDZURL = txtVODZ.Text
             _acct.AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked
-            _acct.OdesilatVODZ = CheckBoxVODTOut.Checked
+            _acct.OdesilatVODZ = CheckBoxVODZOut.Checked
             ' Long.Parse throws on empty or non-numeric limit text.
             _acct.LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
         End If
@@ -101,23 +100,23 @@ Public Class frmAccountChange
     ''' for this check and taken out again at the end.
     ''' </summary>
     Private Sub ButtonValid_Click(sender As Object, e As EventArgs) Handles ButtonValid.Click
-        Dim bFirstTime As Boolean = False
+        Dim bAddedForCheck As Boolean = False
 
         If _acct Is Nothing Then
-            bFirstTime = True
+            bAddedForCheck = True
             _acct = New ConfigAccount With {.DataBoxId = txtId.Text.Trim(),
                     .Owner = txtOwner.Text,
                     .UserName = txtUser.Text,
                     .Pwd = txtPwd.Text,
                     .Disabled = chckDisable.Checked,
-                     .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
+                    .DoVlastnichRukou = CheckBoxdoVlastnichRukou.Checked,
                     .IsOVM = CheckBoxOVMDorucovani.Checked,
                     .TestDS = chkTest.Checked,
                     .VoDZURL = txtVODZ.Text(),
                     .AutomatickyStahovatVODZ = CheckBoxVODZIN.Checked,
-                     .OdesilatVODZ = CheckBoxVODTOut.Checked,
-                     .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
-        }
+                    .OdesilatVODZ = CheckBoxVODZOut.Checked,
+                    .LimitProObycejneZpravy = Long.Parse(TextBoxLimit.Text)
+            }
             If Not _config.Accounts.Contains(_acct) Then
                 _config.Accounts.Add(_acct)
             End If
@@ -138,21 +137,21 @@ Public Class frmAccountChange
         Else
             Dim wsConnector = New Connector(accts(0))
             Dim ex As Exception = Nothing
-            Dim timeout As DateTime = Operations.GetPasswordInfoExpirationDate(wsConnector, ex)
+            Dim expiry As DateTime = Operations.GetPasswordInfoExpirationDate(wsConnector, ex)
             If Not ex Is Nothing Then
                 System.Windows.Forms.MessageBox.Show("Nesprávné přihlašovací údaje. " + ex.Message, "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
             Else
                 ' A DateTime.MaxValue expiry is shown as a password that never expires.
-                If timeout = DateTime.MaxValue Then
+                If expiry = DateTime.MaxValue Then
                     System.Windows.Forms.MessageBox.Show("Platnost hesla neomezena.", "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                 Else
-                    System.Windows.Forms.MessageBox.Show("Platnost hesla do " + timeout.ToString(), "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
+                    System.Windows.Forms.MessageBox.Show("Platnost hesla do " + expiry.ToString(), "Validace účtu", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information)
                 End If
             End If
         End If
 
         ' _acct is reset so a later check builds the account again from the form.
-        If (bFirstTime) Then
+        If (bAddedForCheck) Then
             If _config.Accounts.Contains(_acct) Then
                 _config.Accounts.Remove(_acct)
             End If

@@ -29,7 +29,7 @@ Public Class frmDownloadIncomingMsgToViewer
         Me.Close()
     End Sub
 
-    Private Sub frmOveritIDDatoveSchranky_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frmDownloadIncomingMsgToViewer_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim lstAccts As List(Of IConfigAccount) = ConfigRunningValues.GetListOfAccount
 
         cboDataBox.DataSource = lstAccts
@@ -47,7 +47,7 @@ Public Class frmDownloadIncomingMsgToViewer
         End If
     End Sub
 
-    Private Sub btnOverit_Click(sender As Object, e As EventArgs) Handles btnStahnout.Click
+    Private Sub btnStahnout_Click(sender As Object, e As EventArgs) Handles btnStahnout.Click
         Dim except As Exception = Nothing
         If txtID.Text.Trim = "" Then
             txtState.Text = "Nebylo zadáno ID zprávy."
@@ -56,15 +56,15 @@ Public Class frmDownloadIncomingMsgToViewer
 
         ' Views are cleared before the download, so a failed download never leaves the previous
         ' message on screen.
-        PropertyGrid1.SelectedObject = Nothing
-        PropertyGrid2.SelectedObject = Nothing
-        DataGridView1.DataSource = Nothing
+        pgMessage.SelectedObject = Nothing
+        pgMessageData.SelectedObject = Nothing
+        dgvFiles.DataSource = Nothing
 
-        Dim ra As ConfigRunningValues.ConfigRunningAccount = ConfigRunningValues.GetAcctByDataBoxId(cboDataBox.SelectedValue)
+        Dim acct As ConfigRunningValues.ConfigRunningAccount = ConfigRunningValues.GetAcctByDataBoxId(cboDataBox.SelectedValue)
 
         Dim connector As Connector
         Try
-            connector = New Connector(ra)
+            connector = New Connector(acct)
         Catch ex As Exception
             txtState.Text = ex.Message
             Exit Sub
@@ -82,9 +82,9 @@ Public Class frmDownloadIncomingMsgToViewer
             MsgBox(except.Message & vbNewLine & except.StackTrace)
         Else
             txtState.Text = "OK"
-            PropertyGrid1.SelectedObject = downloadedMsg.ReturnedMessage
-            PropertyGrid2.SelectedObject = downloadedMsg.ReturnedMessage.dmDm
-            DataGridView1.DataSource = New DMFiles(downloadedMsg.ReturnedMessage.dmDm.dmFiles).Files
+            pgMessage.SelectedObject = downloadedMsg.ReturnedMessage
+            pgMessageData.SelectedObject = downloadedMsg.ReturnedMessage.dmDm
+            dgvFiles.DataSource = New DMFiles(downloadedMsg.ReturnedMessage.dmDm.dmFiles).Files
         End If
 
         ' The connector is closed whether or not the download succeeded, and an error while

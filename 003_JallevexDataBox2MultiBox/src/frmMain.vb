@@ -86,13 +86,13 @@ Public Class frmMain
     ''' the viewer; the large-message button makes it download a large (VoDZ) message.
     ''' </summary>
     Private Sub btnDownloadIncomingMsgToViewer_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDownloadIncomingMsgToViewer.Click, ButtonVODZ.Click
-        Dim downloadVodzForm As New frmDownloadIncomingMsgToViewer
-        downloadVodzForm.IsVoDZ = sender Is ButtonVODZ
-        downloadVodzForm.ShowDialog()
-        downloadVodzForm.Dispose()
+        Dim viewerForm As New frmDownloadIncomingMsgToViewer
+        viewerForm.IsVoDZ = sender Is ButtonVODZ
+        viewerForm.ShowDialog()
+        viewerForm.Dispose()
     End Sub
 
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub btnDeliveryInfoIncoming_Click(sender As Object, e As EventArgs) Handles btnDeliveryInfoIncoming.Click
         For Each acctId In ConfigRunningValues.GetEnabledAcctIds()
             OpDeliveryInfo.GetDeliveryInfoIncominngMessages(acctId, DateTimePickerOdData.Value, Nothing, Nothing, "-1")
         Next
@@ -103,7 +103,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub btnZFOVODZ_Click(sender As Object, e As EventArgs) Handles btnZFO.Click
+    Private Sub btnZFO_Click(sender As Object, e As EventArgs) Handles btnZFO.Click
         Dim zfoVodzForm = New frmZFOVODZ
         zfoVodzForm.ShowDialog()
         zfoVodzForm.Dispose()

@@ -271,8 +271,8 @@ Public Class MainProgramTests
             frm.Show()
             Dim said = ""
             WithDialog("frmAcctExport", Sub(d)
-                                            Ctl(Of Windows.Forms.TextBox)(d, "TextBox1").Text = file
-                                            Ctl(Of Windows.Forms.ListView)(d, "ListView1").Items.Cast(Of Windows.Forms.ListViewItem).Single(Function(i) i.SubItems(1).Text = IsdsFixture.FoBox).Checked = True
+                                            Ctl(Of Windows.Forms.TextBox)(d, "txtFileName").Text = file
+                                            Ctl(Of Windows.Forms.ListView)(d, "lvAccounts").Items.Cast(Of Windows.Forms.ListViewItem).Single(Function(i) i.SubItems(1).Text = IsdsFixture.FoBox).Checked = True
                                             said = WithMsgBox(Sub() Ctl(Of Windows.Forms.Button)(d, "btnOK").PerformClick())
                                         End Sub, Sub() frm.tsbExport.PerformClick())
             Xunit.Assert.Equal("Export proběhl úspěšně.", said)
@@ -281,7 +281,7 @@ Public Class MainProgramTests
             ' the exported login differs from the one in the settings now; the import brings it back
             DirectCast(frm.dgv.DataSource, ComponentModel.BindingList(Of Jallevex.DataBox2.ConfigAccount)).First(Function(a) a.DataBoxId = IsdsFixture.FoBox).Pwd = "jine"
             WithDialog("frmAcctImport", Sub(d)
-                                            Ctl(Of Windows.Forms.ListView)(d, "ListView1").Items(0).Checked = True
+                                            Ctl(Of Windows.Forms.ListView)(d, "lvAccounts").Items(0).Checked = True
                                             said = WithMsgBox(Sub() Ctl(Of Windows.Forms.Button)(d, "btnOK").PerformClick())
                                         End Sub,
                        Sub() WithDialog("DialogForm", Sub(o)
@@ -311,7 +311,7 @@ Public Class MainProgramTests
             frm.Show()
             Dim id = Ctl(Of Windows.Forms.TextBox)(frm, "txtID")
             Dim state = Ctl(Of Windows.Forms.TextBox)(frm, "txtState")
-            Dim grid = Ctl(Of Windows.Forms.PropertyGrid)(frm, "PropertyGrid1")
+            Dim grid = Ctl(Of Windows.Forms.PropertyGrid)(frm, "pgOwner")
             id.Text = IsdsFixture.PoBox
             Ctl(Of Windows.Forms.Button)(frm, "btnDohledat").PerformClick()
             Xunit.Assert.Equal("OK", state.Text)
@@ -353,7 +353,7 @@ Public Class MainProgramTests
                                                                  Ctl(Of Windows.Forms.TextBox)(d, "txtID").Text = ids(i)
                                                                  Ctl(Of Windows.Forms.Button)(d, "btnStahnout").PerformClick()
                                                                  Xunit.Assert.Equal("OK", Ctl(Of Windows.Forms.TextBox)(d, "txtState").Text)
-                                                                 shown = Ctl(Of Windows.Forms.PropertyGrid)(d, "PropertyGrid2").SelectedObject
+                                                                 shown = Ctl(Of Windows.Forms.PropertyGrid)(d, "pgMessageData").SelectedObject
                                                                  d.Close()
                                                              End Sub, Sub() Ctl(Of Windows.Forms.Button)(main, If(i = 0, "btnDownloadIncomingMsgToViewer", "ButtonVODZ")).PerformClick())
                 Xunit.Assert.Equal(ids(i), shown.dmID)
